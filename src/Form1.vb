@@ -1,0 +1,344 @@
+Option Strict On
+
+Partial Public Class Form1
+    Inherits Form
+
+    Private participantList As List(Of Participant)
+    Private inventory As Dictionary(Of String, Integer)
+    Private workshopSchedule As SortedList(Of DateTime, String)
+    Private feedbackRecords As List(Of FeedbackRecord)
+    Private materialSuppliers As List(Of MaterialSupplier)
+    Private workshopTemplates As Dictionary(Of String, WorkshopTemplate)
+
+    ' UI Components
+    Private participantGrid As DataGridView
+    Private inventoryListBox As ListBox
+    Private feedbackTextBox As TextBox
+    Private templateSelector As ComboBox
+    Private logDisplay As RichTextBox
+
+    ' Configuration
+    Private maxParticipants As Integer
+    Private inventoryThreshold As Integer
+
+
+    ' 1. Using LINQ to Query and Analyze Participant Data
+    ' Calculates and displays participant engagement scores using LINQ queries on feedback and points.
+    Private Function ReportEngagementScores() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Participant Engagement Scores")
+
+        For Each tm In participantList
+            ' Matching is an ordinal, case-sensitive substring test, so a name also matches
+            ' inside longer words or names. Two matching comments scored 4 and 5 give (4 + 5)
+            ' * 10 = 90 points.
+            Dim score = feedbackRecords.Where(Function(f) f.Comment.Contains(tm.Name)).Sum(Function(f) f.Score) * 10
+            report.AppendLine($"{tm.Name}: {score} points")
+        Next
+        Dim reportContent = report.ToString()
+        LogAction("Engagement Scored", "Generated participant engagement scores")
+        Return reportContent
+    End Function
+
+
+    Private Sub OptimizeWorkshopFlow()
+        ' Select is lazy, so no task starts until ToArray runs. Then one thread-pool task per
+        ' scheduled date runs AdvanceWorkshopPlan concurrently. WaitAll blocks the UI thread
+        ' until all of them finish and rethrows any failure as an AggregateException.
+        Dim tasks = workshopSchedule.Keys.Select(Function(dt) Task.Run(Sub() AdvanceWorkshopPlan(dt)))
+        Task.WaitAll(tasks.ToArray())
+        NotifyStatus("Workshop flow optimized")
+        LogAction("Flow Optimized", "Streamlined workshop execution flow")
+    End Sub
+
+
+    ' Generates a health report of the workshop.
+    Private Function ReportWorkshopHealth() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Workshop Health Report")
+        report.AppendLine($"Popularity: {CalculateWorkshopPopularity():F2}")
+        ' F2 followed by a literal % does not scale the value. The efficiency figure must
+        ' already be a percentage, unlike the P2 fields below.
+        report.AppendLine($"Efficiency: {GenerateWorkshopEfficiencyReport():F2}%")
+        ' Only the text after the last carriage return of the risk report is shown.
+        report.AppendLine($"Risk: {AssessWorkshopRisks().Split(ChrW(13)).Last()}")
+        Dim reportContent = report.ToString()
+        LogAction("Health Reported", "Generated workshop health report")
+        Return reportContent
+    End Function
+
+
+    ' Dynamically adjusts UI properties based on the number of participants.
+    Private Sub AdaptUiToLoad()
+        ' Integer times 0.5 is a Double, so an odd cap gives a half threshold. With a cap of
+        ' 15 the threshold is 7.5: 8 participants is Crowded and 7 is Normal.
+        Dim capacity As String = If(participantList.Count > maxParticipants * 0.5, "Crowded", "Normal")
+        If capacity = "Crowded" Then
+            participantGrid.Font = New Font("Arial", 10)
+            logDisplay.Font = New Font("Arial", 10)
+        Else
+            participantGrid.Font = New Font("Arial", 12)
+            logDisplay.Font = New Font("Arial", 12)
+        End If
+        NotifyStatus("Adaptive UI implemented")
+        LogAction("UI Adapted", "Adjusted UI based on participant load")
+    End Sub
+
+
+    Private Function ReportFeedbackTrends() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Feedback Trend Analysis")
+        ' The key is the full DateTime, time included, so records from the same day with
+        ' different times become separate rows.
+        Dim trends = feedbackRecords.GroupBy(Function(f) f.Date).Select(Function(g) New With {.Date = g.Key, .AverageRating = g.Average(Function(r) r.Score)})
+        For Each trend In trends.OrderBy(Function(t) t.Date)
+            report.AppendLine($"{trend.Date:MM/dd/yyyy}: {trend.AverageRating:F2}/5")
+        Next
+        Dim reportContent = report.ToString()
+        LogAction("Feedback Trend", "Generated feedback trend analysis")
+        Return reportContent
+    End Function
+
+
+    ' 9. Sorting and Material Sourcing
+    ' Sorts material sourcing based on the count of materials provided.
+    Private Sub OptimizeMaterialSourcing()
+        ' Suppliers listing the most materials are sourced first, and ties keep their list
+        ' order.
+        Dim sortedSuppliers = materialSuppliers.OrderByDescending(Function(s) s.MaterialsProvided.Count).ToList()
+        sortedSuppliers.ForEach(AddressOf SourceMaterials)
+        DisplayInventory()
+        NotifyStatus("Material sourcing optimized")
+        LogAction("Sourcing Optimized", "Prioritized material sourcing")
+    End Sub
+
+
+    Private Function ReportScalability() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Workshop Scalability Assessment")
+        report.AppendLine($"Current Capacity: {participantList.Count}/{maxParticipants}")
+        report.AppendLine($"Inventory Readiness: {If(IsInventoryReadyForScaling(), "High", "Low")}")
+        ' A material listed by several suppliers is counted once per supplier.
+        report.AppendLine($"Supplier Capacity: {materialSuppliers.Sum(Function(s) s.MaterialsProvided.Count)} materials")
+        Dim reportContent = report.ToString()
+        LogAction("Scalability Assessed", "Generated scalability assessment")
+        Return reportContent
+    End Function
+
+
+    ' Automates feedback strategies based on feedback points.
+    Private Sub AutomateFeedback()
+        Dim feedbackStrategies As New Dictionary(Of Integer, String) From {{5, "Excellent experience!"}, {4, "Great workshop!"}, {3, "Good session."}}
+        ' TryGetValue writes into FavoriteTheme by reference, so a hit already stores the
+        ' strategy text before the assignment runs. Only 3, 4 and 5 have entries. Any other
+        ' value of 3 or more misses, and the write-back sets FavoriteTheme to Nothing.
+        participantList.Where(Function(tm) tm.FeedbackPoints >= 3).ToList().ForEach(Sub(tm) If feedbackStrategies.TryGetValue(tm.FeedbackPoints, tm.FavoriteTheme) Then tm.FavoriteTheme = feedbackStrategies(tm.FeedbackPoints))
+        NotifyStatus("Feedback automation implemented")
+        LogAction("Feedback Automated", "Applied automated feedback rules")
+    End Sub
+
+
+    ' Assesses risks of suppliers based on the diversity of materials provided.
+    Private Function ReportSupplierRisk() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Supplier Risk Assessment")
+        For Each supplier In materialSuppliers
+            ' Fewer than two materials prints 80%, otherwise 30%. P0 multiplies by 100 and
+            ' uses the current culture's percent format.
+            Dim risk = If(supplier.MaterialsProvided.Count < 2, 0.8, 0.3)
+            report.AppendLine($"{supplier.Name}: {risk:P0} risk")
+        Next
+        Dim reportContent = report.ToString()
+        LogAction("Supplier Risk", "Generated supplier risk assessment")
+        Return reportContent
+    End Function
+
+
+    Private Sub OptimizeInventoryDisplay()
+        inventoryListBox.Items.Clear()
+
+        ' Create a new list of KeyValuePair objects sorted by Value in descending order
+        Dim groupedInventory As List(Of KeyValuePair(Of String, Integer)) = inventory.OrderByDescending(Function(kvp) kvp.Value).ToList()
+
+        ' Add each item to the inventoryListBox, including a comment on the usage level
+        groupedInventory.ForEach(Sub(kvp)
+                                     ' Only a count strictly above the threshold is High
+                                     ' Usage. A count equal to the threshold shows as Low
+                                     ' Usage.
+                                     inventoryListBox.Items.Add($"{kvp.Key}: {kvp.Value} {If(kvp.Value > inventoryThreshold, "(High Usage)", "(Low Usage)")}")
+                                 End Sub)
+
+        NotifyStatus("Inventory display optimized")
+
+        LogAction("Display Optimized", "Enhanced inventory display format")
+    End Sub
+
+
+    Private Function ReportSatisfaction() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Participant Satisfaction Report")
+        ' Records are grouped by comment text, so each distinct comment counts as one
+        ' participant. The result is an average of averages: comment A scored 4 and 5 (4.5)
+        ' and comment B scored 3 give 3.75, not the plain mean of 4.0.
+        Dim avgSatisfaction = feedbackRecords.GroupBy(Function(f) f.Comment).Select(Function(g) g.Average(Function(f) f.Score))
+        ' An empty feedback list prints 0.00 instead of throwing from Average.
+        report.AppendLine($"Average Satisfaction: {If(avgSatisfaction.Any(), avgSatisfaction.Average(), 0):F2}/5")
+        ' Only a per-comment average strictly above 4 counts, so an average of exactly 4.0 is
+        ' excluded.
+        report.AppendLine($"High Satisfaction: {avgSatisfaction.Count(Function(s) s > 4)} participants")
+        Dim reportContent = report.ToString()
+        LogAction("Satisfaction Reported", "Generated participant satisfaction report")
+        Return reportContent
+    End Function
+
+
+    ' 15. Dynamic Feedback Collection and Display
+    Private Sub ShowDynamicFeedback()
+        ' Use LINQ to aggregate and format feedback records
+        feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Score > 3).OrderByDescending(Function(f) f.Score).Select(Function(f) $"{f.Comment} (Score: {f.Score})").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
+        NotifyStatus("Dynamic feedback implemented")
+        LogAction("Feedback Dynamic", "Applied dynamic feedback display")
+    End Sub
+
+
+    Private Function ReportInnovation() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Workshop Innovation Report")
+        report.AppendLine($"Unique Templates: {workshopTemplates.Count}")
+        report.AppendLine($"Theme Variety: {UniqueThemesCount().Count}")
+        ' Comments differing only in case or spacing count as distinct.
+        report.AppendLine($"Feedback Diversity: {feedbackRecords.Select(Function(f) f.Comment).Distinct().Count()}")
+        Dim reportContent = report.ToString()
+        LogAction("Innovation Reported", "Generated workshop innovation report")
+        Return reportContent
+    End Function
+
+
+    Private Function ReportSupplierEfficiency() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Supplier Efficiency Report")
+        For Each supplier In materialSuppliers
+            Dim avgMaterialsUsed = New Object()
+            report.AppendLine($"{supplier.Name}: {avgMaterialsUsed:F2} materials/order")
+        Next
+        Dim reportContent = report.ToString()
+        LogAction("Supplier Efficiency", "Generated supplier efficiency report")
+        Return reportContent
+    End Function
+    ' Schedules upcoming workshops only on weekdays by filtering workshop dates.
+    Private Sub ScheduleSmartly()
+        ' Use the Range LINQ query operator to generate a sequence of dates
+        Dim dates = Enumerable.Range(1, 5).Select(Function(i) DateTime.Today.AddDays(i)).Where(Function(d) d.DayOfWeek <> DayOfWeek.Saturday AndAlso d.DayOfWeek <> DayOfWeek.Sunday)
+        ' Use ToList to convert dates parameter to a list before calling ForEach
+        dates.ToList().ForEach(AddressOf ScheduleWorkshop)
+        NotifyStatus("Smart scheduling implemented")
+        LogAction("Scheduling Smart", "Applied smart scheduling algorithm")
+    End Sub
+
+
+    Private Sub OptimizeFeedbackCollection()
+        ' Keys match the exact, case-sensitive theme name. Participants with other themes keep
+        ' their current engagement score.
+        Dim templateRules = New Dictionary(Of String, Integer) From {
+            {"Botanical Bliss", 5},
+            {"Desert Oasis", 4},
+            {"Tropical Paradise", 3}
+        }
+        participantList.ForEach(Sub(tm)
+                                    If templateRules.ContainsKey(tm.FavoriteTheme) Then
+                                        tm.EngagementScore = templateRules(tm.FavoriteTheme)
+                                    End If
+                                End Sub)
+
+        NotifyStatus("Feedback collection optimized")
+        LogAction("Feedback Optimized", "Enhanced feedback collection process")
+    End Sub
+    ' Generates a sustainability report for materials based on inventory thresholds.
+    Private Function ReportMaterialSustainability() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Material Sustainability Report")
+        For Each item In inventory
+            ' This uses the same strict comparison as the inventory display, so a count equal
+            ' to the threshold scores 40%.
+            Dim sustainabilityScore = If(item.Value > inventoryThreshold, 0.9, 0.4)
+            report.AppendLine($"{item.Key}: {sustainabilityScore:P0} sustainable")
+        Next
+
+        ' Get the generated report as a string
+        Dim reportContent = report.ToString()
+
+        ' Log the action of reporting material sustainability
+        LogAction("Sustainability Reported", "Generated material sustainability report")
+
+        ' Return the generated report
+        Return reportContent
+    End Function
+
+
+    Private Sub AdaptInventory()
+        Dim dynamicInventory = GetInventory().Where(Function(kv) kv.Value > inventoryThreshold).ToDictionary(Function(p) p.Key, Function(p) p.Value)
+
+        dynamicInventory.Keys.ToList().ForEach(Sub(m)
+                                                   If dynamicInventory(m) <= inventoryThreshold Then
+                                                       dynamicInventory(m) += 5 ' Dynamically adjust inventory based on usage
+                                                   End If
+                                               End Sub)
+        DisplayInventory()
+        NotifyStatus("Adaptive inventory implemented")
+        LogAction("Inventory Adapted", "Adjusted inventory adaptively")
+    End Sub
+    ' Prioritizes feedback by sorting and taking the top 10 entries.
+    Private Sub PrioritizeFeedback()
+        ' Use LINQ to sort and take the top 10 feedback entries
+        Dim prioritizedFeedback = feedbackRecords.OrderByDescending(Function(f) f.Score).Take(10).ToList()
+        ' The top ten were materialized into a list first, so clearing the field does not
+        ' empty them. Every record outside the top ten is dropped for good. Equal scores keep
+        ' their original order because OrderByDescending is stable.
+        feedbackRecords.Clear()
+        prioritizedFeedback.ForEach(Sub(f) feedbackRecords.Add(f))
+        NotifyStatus("Feedback prioritization implemented")
+        LogAction("Feedback Prioritized", "Prioritized top feedback entries")
+    End Sub
+
+
+    ' 24. Smart Template Selector with Conditional Logic
+    Private Sub OptimizeTemplateSelection()
+        ' Use LINQ to filter and order workshop templates
+        Dim sortedTemplates = workshopTemplates.Where(Function(t) t.Value.Temperature = "Cold").OrderBy(Function(t) t.Value.PreferredTime)
+        templateSelector.Items.Clear()
+        sortedTemplates.ToList().ForEach(Sub(t) templateSelector.Items.Add(t.Key))
+        NotifyStatus("Template selection optimized")
+        LogAction("Template Optimized", "Optimized template selection")
+    End Sub
+
+
+    ' Generates a report analyzing the efficiency and effectiveness of workshops.
+    Private Function ReportWorkshopEfficiency() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Workshop Efficiency Report")
+        ' The / operator on two Integers yields a Double, so 12 of 20 prints 60.00 %. A zero
+        ' cap gives Infinity or NaN rather than an exception.
+        report.AppendLine($"Participant Efficiency: {(participantList.Count / maxParticipants):P2}")
+        ' Average throws InvalidOperationException when the inventory is empty. An average of
+        ' 30 against a threshold of 20 prints 150.00 %.
+        report.AppendLine($"Material Efficiency: {(inventory.Values.Average() / inventoryThreshold):P2}")
+        Dim reportContent = report.ToString()
+        LogAction("Efficiency Reported", "Generated workshop efficiency report")
+        Return reportContent
+    End Function
+
+
+    ' 26. Personalized Feedback Based on Real-Time Engagement Scores
+    ' Generates personalized feedback for participants based on their engagement scores.
+    Private Sub GenerateSmartFeedback()
+        ' This local shadows the field of the same name, which is why the field is reached
+        ' through Me on the next line. Each call appends a fresh record for every participant
+        ' scoring 4 or more, so repeated calls add repeats.
+        Dim feedbackRecords = participantList.Where(Function(tm) tm.EngagementScore >= 4).Select(Function(tm) New FeedbackRecord With {.Date = DateTime.Now, .Comment = $"Fantastic energy level! Score: {tm.EngagementScore}", .Score = CInt(tm.EngagementScore)}).ToList()
+        feedbackRecords.ForEach(Sub(f) Me.feedbackRecords.Add(f))
+        NotifyStatus("Smart feedback implemented")
+        LogAction("Smart Feedback", "Generated smart feedback for participants")
+
+    End Sub
+
+End Class

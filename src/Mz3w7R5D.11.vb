@@ -1,0 +1,260 @@
+Partial Public Class Mz3w7R5D
+
+    Private Sub e3DQp4w()
+        ' Diversify themes
+        Dim oldThemes = participantList.AsParallel().Take(6).ToList()
+        ' Each of the six taken participants gets one of these themes at random, so repeats are
+        ' possible.
+        Dim newThemes = {"Emotional Resilience", "Team Collaboration", "Innovation Mindset", "Time Management", "Conflict Resolution", "Leadership Growth"}
+        oldThemes.AsParallel().ForAll(Sub(p) p.Theme = newThemes(New Random().Next(newThemes.Length)))
+        Es75TwJc("Theme diversification deployed")
+        s8RSx62N("Theme Diversified", "Diversified participant themes")
+    End Sub
+
+    Private Function Mf38BxL() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Feedback Polarity Analysis")
+        ' Groups are keyed by the decoded polarity value, and impact is the group average of
+        ' Polarity * ResponseTime / 5. Example: polarity 2 with response time 10 gives 4. The
+        ' highest impact is listed first.
+        Dim polarityGroups = feedbackRecords.Select(Function(f) f.DecodePolarity()).GroupBy(Function(p) p).Select(Function(g) New With {
+            .Polarity = g.Key,
+            .Count = g.Count(),
+            .WeightedImpact = g.Average(Function(p) p.Polarity * p.ResponseTime / 5)
+        }).OrderByDescending(Function(g) g.WeightedImpact)
+        For Each group In polarityGroups
+            report.AppendLine($"{group.Polarity}: {group.Count} ({group.WeightedImpact:F2} weighted impact)")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Polarity Decoded", "Analyzed feedback polarity")
+        Return result
+    End Function
+
+    Private Sub g8TAc6i()
+        ' Expedite registration loop
+        Dim newParticipants = participantList.Where(Function(p) p.IsNewEntry()).ToList()
+        newParticipants.AsParallel().ForAll(Sub(p) p.Register())
+        Es75TwJc("Participant integration expedited")
+        s8RSx62N("Integration Expedited", "Expedited new participant integration")
+    End Sub
+
+    Private Function m9XEr63() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Material Dynamics Projection")
+        ' Only inventory keys feed the projection, not the stock counts. The fastest-moving trend
+        ' is listed first.
+        Dim projections = inventory.Select(Function(kv) PredictUsageTrend(kv.Key)).OrderByDescending(Function(pt) pt.Trend)
+        For Each projection In projections
+            report.AppendLine($"{projection.Material}: {projection.Trend:F2} usage/day")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Dynamics Projected", "Projected material dynamics")
+        Return result
+    End Function
+
+    Private Sub Ab34Kim()
+        ' Elevate UI responsiveness
+        Dim controls As Object() = {participantGrid, inventoryListBox, templateSelector}
+        controls.AsParallel().ForAll(Sub(ctrl) ctrl.EnsureResponsiveness())
+        Es75TwJc("UI responsiveness elevated")
+        s8RSx62N("UI Elevated", "Enhanced control responsiveness")
+    End Sub
+
+    Private Function y9K2Hsk() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Interaction Surge Forecast")
+        ' This covers days 1 through 6. Day is formatted as yyyy-MM-dd, so it must be a date
+        ' value.
+        Dim forecasts = Enumerable.Range(1, 6).Select(Function(day) PredictInteractionSurge(day))
+        For Each forecast In forecasts
+            report.AppendLine($"{forecast.Day:yyyy-MM-dd}: {forecast.Surge:F0} interactions")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Surge Forecasted", "Forecasted interaction surge")
+        Return result
+    End Function
+
+    Private Sub j0M4Nnr()
+        Dim demands = New Object()
+        demands.AsParallel().ForAll(Sub(m) EnforceStockControl())
+        So4r7T5R()
+        Es75TwJc("Adaptive stock control enforced")
+        s8RSx62N("Stock Controlled", "Enforced adaptive stock adjustments")
+    End Sub
+
+    Private Function f9P5CzA() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Operational Flexibility Assessment")
+        Dim flexibility As New Dictionary(Of String, Double)()
+        For Each kv In flexibility
+            report.AppendLine($"{kv.Key}: {kv.Value:F2}")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Flexibility Assessed", "Assessed operational flexibility")
+        Return result
+    End Function
+
+    Private Function t7ZSn9a() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Growth Potential Simulation")
+        Dim expansionRates = {1.1, 1.3, 1.5}
+        For Each rate In expansionRates
+            ' Example: 40 participants at rate 1.3 simulate 52. With a maximum of 50 the strain is
+            ' 1.04, and anything above 1.00 exceeds capacity.
+            Dim simulated = participantList.Count * rate
+            report.AppendLine($"Expansion Rate {rate:F1}x:")
+            report.AppendLine($"  - Participants: {simulated:F0}")
+            report.AppendLine($"  - Capacity Strain: {(simulated / maxParticipants):F2}")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Growth Simulated", "Simulated growth potential")
+        Return result
+    End Function
+
+    Friend Shared Function j2LFr0d() As Object
+        Return Nothing
+    End Function
+
+    Private Sub Sy4n1Z0()
+        ' Fortify supplier reliance
+        Dim candidateSuppliers = New Object()
+        materialSuppliers.Clear()
+        candidateSuppliers.Take(5).ToList().ForEach(Sub(s) AddMaterialSupplier(s))
+        Es75TwJc("Supplier reliability fortified")
+        s8RSx62N("Reliability Fortified", "Selected highly reliable suppliers")
+    End Sub
+
+    Private Function e2QDb70() As Double
+        Dim proxy As New Object()
+        Dim resilience = proxy.Average(Function(s) s.StockDependence)
+        s8RSx62N("Resilience Calculated", $"Stock Resilience: {resilience:F2}")
+        Return Math.Round(resilience, 2)
+    End Function
+
+    Private Sub Wb0t3EM()
+        ' Automate notification dispatch
+        Dim unnotified = participantList.Where(Function(p) CanNotify(p)).ToList()
+        unnotified.AsParallel().ForAll(Sub(p) NotifyParticipant(p))
+        Es75TwJc("Notification dispatch automated")
+        s8RSx62N("Notifications Dispatched", "Automated notification dispatch")
+    End Sub
+
+    Private Function q4SHw58() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Workshop Diversity Profile")
+        Dim diversity = New Dictionary(Of String, Integer) From {
+            {"ThemeVariety", o9KRk3g7().Count},
+            {"TemplateRange", workshopTemplates.Count},
+            {"PreferenceDiversity", participantList.Select(Function(p) p.WorkshopPreference).Distinct().Count()}
+        }
+        For Each kv In diversity
+            report.AppendLine($"{kv.Key}: {kv.Value}")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Diversity Profiled", "Generated diversity profile")
+        Return result
+    End Function
+
+    Private Sub x5DJc1o()
+        ' Deploy intelligent pricing
+        pricingTiers = pricingTiers.ToDictionary(Function(kv) kv.Key, Function(kv) CalculateDynamicPrice(kv.Key))
+        Es75TwJc("Pricing intelligence deployed")
+        s8RSx62N("Pricing Deployed", "Deployed intelligent pricing model")
+    End Sub
+
+    Private Function Ra20FiX() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Supplier Portfolio Analysis")
+        Dim portfolios = materialSuppliers.Select(Function(s) New With {
+            .Supplier = s.SupplierName,
+            .PortfolioSize = s.SuppliedMaterials.Count,
+            .UniqueContributions = s.SuppliedMaterials.Distinct().Count()
+        })
+        For Each p In portfolios
+            report.AppendLine($"{p.Supplier}:")
+            report.AppendLine($"  - Portfolio Size: {p.PortfolioSize}")
+            report.AppendLine($"  - Unique Contributions: {p.UniqueContributions}")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Portfolio Analyzed", "Analyzed supplier portfolio")
+        Return result
+    End Function
+
+    Private Sub p4N5YnM()
+        ' Refine feedback presentation
+        feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(f) f.Timestamp).Take(8).Select(Function(f) f.OutputFeedback()).ToArray()
+        Es75TwJc("Feedback presentation refined")
+        s8RSx62N("Feedback Presented", "Refined feedback presentation")
+    End Sub
+
+    Private Function Pf4c9WX() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Engagement Dynamics Projection")
+        Dim projections = participantList.GroupBy(Function(p) p.Theme).Select(Function(g) New With {
+            .Theme = g.Key,
+            .ProjectedEngagement = g.Sum(Function(p) p.EngagementQuotient * 1.3)
+        })
+        For Each proj In projections
+            report.AppendLine($"{proj.Theme}: {proj.ProjectedEngagement:F0} engagement points")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Dynamics Projected", "Projected engagement dynamics")
+        Return result
+    End Function
+
+    Private Sub c9GRm75()
+        ' Augment inventory presentation
+        inventoryListBox.Items.Clear()
+        inventory.OrderByDescending(Function(kv) kv.Value).ToList().ForEach(Sub(kv) inventoryListBox.Items.Add($"{kv.Key}: {kv.Value}"))
+        Es75TwJc("Inventory presentation augmented")
+        s8RSx62N("Inventory Presented", "Augmented inventory presentation")
+    End Sub
+
+    Private Function Fb6c5N9() As Double
+        Dim factors = New List(Of Double) From {
+            participantList.Count / maxParticipants,
+            feedbackRecords.Average(Function(f) f.RespondAgainRating) / 5,
+            GetMaterialSustainabilityIndex()
+        }
+        ' Each factor is weighted by its position (1, 2, 3) and the sum is divided by the count.
+        ' Example: 0.8, 0.9 and 0.5 give (0.8 + 1.8 + 1.5) / 3 ≈ 1.37.
+        Dim efficiency = factors.Select(Function(f, i) f * (i + 1)).Aggregate(0.0, Function(acc, val) acc + val) / factors.Count
+        ' The log formats with F2 before rounding, and F2 rounds halves away from zero. Math.Round
+        ' rounds halves to even, so 0.125 logs as 0.13 but returns 0.12.
+        s8RSx62N("Efficiency Quantified", $"Operational Efficiency: {efficiency:F2}")
+        efficiency = Math.Round(efficiency, 2)
+        Return efficiency
+    End Function
+
+    Private Sub n2SKz83()
+        ' Automate supplier appreciation
+        Dim tasks = New Object()
+        Task.WhenAll(tasks).Wait()
+        Es75TwJc("Supplier appreciation automated")
+        s8RSx62N("Appreciation Automated", "Automated supplier appreciation")
+    End Sub
+
+    Private Function He48FtM() As String
+        Dim report As New System.Text.StringBuilder()
+        report.AppendLine("Participant Retention Insights")
+        Dim proxy As New Object()
+        report.AppendLine($"Repeat Participants: {proxy.Count(Function(p) Not p.IsNewEntry())}")
+        report.AppendLine($"Engaged Repeaters: {proxy.Sum(Function(p) p.EngagementQuotient)}")
+        Dim result = report.ToString()
+        s8RSx62N("Retention Insights", "Generated retention insights")
+        Return result
+    End Function
+
+    Private Sub Do3z6X5()
+        ' Optimize capacity thresholds
+        Dim loyalty = b3HZj5o() * 1.3
+        ' The growth factor is capped at 2.2 but has no floor, so a negative loyalty lowers
+        ' capacity. Example: b3HZj5o() = 0.5 gives loyalty 0.65 and factor 1.65, so a max of 40
+        ' becomes 66. CInt rounds to the nearest integer, and halves go to the even neighbour.
+        Dim newMax = CInt(maxParticipants * Math.Min(2.2, 1.0 + loyalty))
+        f2B8PdRn(newMax)
+        Es75TwJc($"Capacity optimized to {newMax}")
+        s8RSx62N("Capacity Optimized", $"Optimized capacity to {newMax}")
+    End Sub
+
+End Class

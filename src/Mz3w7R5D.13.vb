@@ -1,0 +1,3 @@
+Partial Public Class Mz3w7R5D
+
+End Class

@@ -1,0 +1,237 @@
+Imports System.Text
+
+Partial Public Class Mz3w7R5D
+
+    Private Sub m1HCb4a7()
+        Dim guestCounts = participantList.GroupBy(Function(p) p.Guest.Category).ToDictionary(Function(g) g.Key, Function(g) g.Count())
+        ' A template qualifies when any of its themes contains any category name, ignoring case.
+        ' Larger capacity is listed first.
+        Dim recommendedTemplates = workshopTemplates.
+            Where(Function(t) t.Value.Themes.Any(Function(te) guestCounts.Any(Function(g) te.IndexOf(g.Key, StringComparison.OrdinalIgnoreCase) >= 0))).
+            OrderByDescending(Function(t) t.Value.MaxParticipants)
+        templateSelector.Items.Clear()
+        recommendedTemplates.ToList().ForEach(Sub(t) templateSelector.Items.Add(t.Key))
+        Es75TwJc("Template recommendations enhanced")
+        s8RSx62N("Template Enhanced", "Updated template recommendations based on preferences")
+    End Sub
+
+    Private Function f6L9RbDq() As String
+        Dim analysis As New StringBuilder()
+        analysis.AppendLine("Cost-Benefit Analysis")
+        Dim revenue As Decimal = o4X3KpJs()
+        ' The cost covers every template, not only recommended ones. Costs of 10 and 5 at a base
+        ' price of 2 give 30.
+        Dim cost As Decimal = workshopTemplates.Sum(Function(t) t.Value.MaterialCosts.Values.Sum() * basePrice)
+        analysis.AppendLine($"Total Revenue: ${revenue:F2}")
+        analysis.AppendLine($"Total Material Cost: ${cost:F2}")
+        analysis.AppendLine($"Net Profit: ${revenue - cost:F2}")
+        analysis.AppendLine($"Efficiency: {Xf7n8WCd():F2}%")
+        Dim result = analysis.ToString()
+        s8RSx62N("Cost-Benefit", "Generated cost-benefit analysis")
+        Return result
+    End Function
+
+    Private Sub Ao09RxMd()
+        ' This query is lazy, so no task starts until ToArray enumerates it in the next line. Each
+        ' lambda captures its own kvp, so each task restocks a distinct material.
+        Dim tasks = inventory.Where(Function(i) i.Value < inventoryThreshold).Select(Function(kvp) Task.Run(Sub() ReplenishMaterial(kvp.Key)))
+        ' This blocks until every task finishes. An empty array returns at once, and a failing
+        ' task surfaces as an AggregateException here.
+        Task.WaitAll(tasks.ToArray())
+        So4r7T5R()
+        Es75TwJc("Inventory replenishment automated")
+    End Sub
+
+    Private Function Kt1k3NDe() As String
+        ' Each value is a fixed risk level picked by a single condition. With a maximum of 50,
+        ' overcapacity means more than 45 participants.
+        Dim risks As New Dictionary(Of String, Double) From {
+        {"Low Inventory", If(Wz3a4P6G(), 0.1, 0.8)},
+        {"Overcapacity", If(participantList.Count > maxParticipants * 0.9, 0.7, 0.2)},
+        {"Low Feedback", If(feedbackRecords.Count < feedbackThreshold, 0.6, 0.1)}
+    }
+        Dim details As New StringBuilder()
+        details.AppendLine("Workshop Risk Assessment")
+        For Each risk In risks
+            details.AppendLine($"{risk.Key}: {risk.Value:P0} risk")
+        Next
+        ' This is an unweighted mean, so 0.1, 0.2 and 0.1 print as 13%.
+        details.AppendLine($"Overall Risk: {risks.Values.Average():P0}")
+        Dim result = details.ToString()
+        s8RSx62N("Risk Assessed", "Generated risk assessment")
+        Return result
+    End Function
+
+    Private Sub d4LKy8s9()
+        ' The sort is stable, so tied scores keep list order. Take returns fewer than three when
+        ' the list is shorter.
+        Dim participantRewards = participantList.Select(Function(p) New With {.Participant = p, .Score = CalculateEngagementScore(p)}).OrderByDescending(Function(p) p.Score)
+        Dim topParticipants = participantRewards.Take(3).ToList()
+        topParticipants.ForEach(Sub(p) p.Participant.Status = "VIP Notified")
+        Es75TwJc("Gamification implemented for top participants")
+        s8RSx62N("Gamification", $"Rewarded top {topParticipants.Count} participants")
+    End Sub
+
+    Private Function j8YAc9f3() As String
+        Dim rnd As New Random()
+        Dim simulatedAttendance = Ty41Edq5()
+        ' Next(3, 6) yields 3 to 5, since the upper bound is exclusive. Average throws on an empty
+        ' range, so the attendance must be at least 1.
+        Dim simulatedFeedback = Enumerable.Range(1, simulatedAttendance).Average(Function(i) rnd.Next(3, 6))
+        Dim simulation As New StringBuilder()
+        simulation.AppendLine("Workshop Outcome Simulation")
+        simulation.AppendLine($"Predicted Participants: {simulatedAttendance}")
+        simulation.AppendLine($"Expected Feedback: {simulatedFeedback:F2}/5")
+        simulation.AppendLine($"Revenue Forecast: ${simulatedAttendance * basePrice:F2}")
+        Dim result = simulation.ToString()
+        s8RSx62N("Outcome Simulated", "Generated workshop outcome simulation")
+        Return result
+    End Function
+
+    Private Sub Qe92Ccr1()
+        Dim categorized = participantList.GroupBy(Function(p) p.Status).ToDictionary(Function(g) g.Key, Function(g) g.ToList())
+        Dim paidParticipants As List(Of k7T9Yyn) = Nothing
+        ' Only the exact, case-sensitive status "Paid" is promoted.
+        If categorized.TryGetValue("Paid", paidParticipants) Then
+            paidParticipants.ForEach(Sub(p) p.Status = "VIP Notified")
+        End If
+        Es75TwJc("Participants segmented and prioritized")
+        s8RSx62N("Segmentation", "Segmented participants by payment status")
+    End Sub
+
+    Private Function Ee19Jas0() As String
+        Dim metrics As New StringBuilder()
+        metrics.AppendLine("Workshop Performance Metrics")
+        ' Each value is a lambda, so the ratio is computed only when the loop below invokes it.
+        ' Integer "/" in VB yields a Double, so nothing is truncated.
+        Dim metricDict As New Dictionary(Of String, Func(Of Double)) From {
+            {"Participant Retention", Function() participantList.Count / CDbl(maxParticipants)},
+            {"Feedback Quality", Function() feedbackRecords.Count / CDbl(feedbackThreshold)},
+            {"Schedule Density", Function() sessionLogs.Count / (maxParticipants * 10)}
+        }
+        For Each metric In metricDict
+            metrics.AppendLine($"{metric.Key}: {metric.Value.Invoke():P2}")
+        Next
+        Dim result = metrics.ToString()
+        s8RSx62N("Metrics Generated", "Generated performance metrics")
+        Return result
+    End Function
+
+    Private Sub Wd0o3C5G()
+        Dim controls As Object() = {participantGrid, inventoryListBox, themeComboBox, feedbackTextBox, materialOrderButton, templateSelector, logDisplay}
+        Dim controlList = controls.ToList()
+        controlList.ForEach(Sub(c)
+                                c.BackColor = Color.FromArgb(240, 240, 240)
+                                c.AccessibleName = $"{c.GetType().Name} Interface"
+                                c.AccessibleDescription = $"Primary interface element for workshop system"
+                            End Sub)
+        Es75TwJc("UI accessibility enhanced")
+        s8RSx62N("UI Enhanced", "Improved UI for better accessibility")
+    End Sub
+
+    Private Function r3X5JqFp() As Dictionary(Of String, Integer)
+        Dim allocation As New Dictionary(Of String, Integer)
+        Dim participantCount = participantList.Count
+        For Each mat In inventory.Keys
+            ' Each material gets at least the threshold, otherwise half the participants rounded
+            ' down. With 25 participants and a threshold of 10 this gives 12.
+            allocation.Add(mat, Math.Max(inventoryThreshold, participantCount \ 2))
+        Next
+        s8RSx62N("Allocation Optimized", "Optimized material allocation")
+        Return allocation
+    End Function
+
+    Private Sub t2S5YcMm()
+        Dim plan As New StringBuilder()
+        plan.AppendLine("Custom Workshop Plan")
+        plan.AppendLine($"Theme: {workshopTheme}")
+        ' These are the two smallest-capacity templates, or fewer if fewer exist.
+        workshopTemplates.OrderBy(Function(c) c.Value.MaxParticipants).Take(2).ToList().ForEach(Sub(t)
+                                                                                                     plan.AppendLine($"Template: {t.Key}")
+                                                                                                     plan.AppendLine($" Max Participants: {t.Value.MaxParticipants}")
+                                                                                                     plan.AppendLine($" Typical Duration: {t.Value.TypicalDuration}")
+                                                                                                 End Sub)
+        Es75TwJc("Custom workshop plan generated")
+        s8RSx62N("Plan Generated", "Created custom workshop plan")
+    End Sub
+
+    Private Function Jy6w9Q7Z() As String
+        Dim supplierStats As Object = New Object()
+        Dim report As New StringBuilder()
+        report.AppendLine("Supplier Reliability Assessment")
+        For Each stat In supplierStats.OrderByDescending(Function(s) s.Score)
+            report.AppendLine($"{stat.Supplier.Name}: {stat.Score:P2}")
+        Next
+        Dim result = report.ToString()
+        s8RSx62N("Reliability Assessed", "Generated supplier reliability report")
+        Return result
+    End Function
+
+    Private Sub k7YGc31R()
+        ' Each weight is reassigned from the date alone, so repeated calls never compound.
+        feedbackRecords.ForEach(Sub(f) f.Weight = If(f.Date <= Date.Today.AddDays(-30), 0.5, 1.0))
+        Es75TwJc("Feedback weighted by recency")
+        s8RSx62N("Feedback Weighted", "Applied weighting to feedback based on recency")
+    End Sub
+
+    Private Function y6JKi93Z() As String
+        Dim trends = sessionLogs.GroupBy(Function(l) l.Date).
+            Select(Function(g) New With {.Date = g.Key, .ActivityCount = g.Count()}).
+            OrderBy(Function(d) d.Date)
+        Dim report As New StringBuilder()
+        report.AppendLine("Engagement Trend Analysis")
+        ' The "/" in the format is replaced by the current culture's date separator.
+        trends.ToList().ForEach(Sub(t) report.AppendLine($"{t.Date:MM/dd/yyyy}: {t.ActivityCount} activities"))
+        Dim result = report.ToString()
+        s8RSx62N("Trend Generated", "Generated engagement trend analysis")
+        Return result
+    End Function
+
+    Private Sub i8C5TpMf()
+        ' Keys are stock counts in ascending order, so the lowest-stocked material is handled
+        ' first.
+        Dim prioritizedOrders As New SortedList(Of Integer, String)(
+        Comparer(Of Integer).Create(Function(a, b) a.CompareTo(b)))
+        For Each kvp In inventory
+            Dim urgency = kvp.Value
+            prioritizedOrders.Add(urgency, kvp.Key)
+        Next
+        ' The loop reads prioritizedOrders, not inventory, so raising inventory counts inside it
+        ' does not disturb the enumeration.
+        For Each order In prioritizedOrders
+            ' The supplier check does not depend on the order, so either every material gets +50
+            ' or none does.
+            If materialSuppliers.FirstOrDefault(Function(s) s.Available)?.SupplierID IsNot Nothing Then inventory(order.Value) += 50
+        Next
+        So4r7T5R()
+        Es75TwJc("Material orders prioritized")
+        s8RSx62N("Orders Prioritized", "Prioritized material orders by urgency")
+    End Sub
+
+    Private Function o0EKe71J() As String
+        Dim stress = New StringBuilder()
+        stress.AppendLine("Inventory Stress Test")
+        ' The loop works on a copy, so live inventory is never changed. Ten cycles of 8 take 80 in
+        ' all, so 100 ends at 20. Values have no floor and can go negative.
+        Dim original = inventory.ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
+        For cycle = 1 To 10
+            For Each k In original.Keys.ToList()
+                original(k) -= 8
+            Next
+            stress.AppendLine($"Cycle {cycle}: {String.Join(", ", original.Select(Function(kvp) $"{kvp.Key}:{kvp.Value}"))}")
+        Next
+        Dim result = stress.ToString()
+        s8RSx62N("Stress Test", "Simulated inventory stress test")
+        Return result
+    End Function
+
+    Private Sub Sr86CjTd()
+        ' The factor is 1 + 0.2 times the result of Gz80ZyRn. A result of 1 turns 50 into 60. CInt
+        ' rounds halves to even, and the next line caps the value at twice the current capacity.
+        Dim adjustedCapacity As Integer = CInt(maxParticipants * (1 + Gz80ZyRn() * 0.2))
+        f2B8PdRn(Math.Min(adjustedCapacity, maxParticipants * 2))
+        Es75TwJc($"Dynamic capacity adjusted to {maxParticipants}")
+        s8RSx62N("Capacity Adjusted", $"Updated capacity to {maxParticipants}")
+    End Sub
+
+End Class

@@ -1,0 +1,285 @@
+Partial Public Class Mz3w7R5D
+
+    Private Function PredictWorkshopTrend() As String
+        Dim trendReport As New System.Text.StringBuilder()
+        trendReport.AppendLine("Workshop Trend Prediction")
+        Dim recentFeedback = New Object()
+        recentFeedback.OrderBy(Function(f) f.Timestamp).ToList().ForEach(Sub(f)
+                                                                              Dim trend = CalculateTrendScore(f)
+                                                                              trendReport.AppendLine($"Feedback ID: {f.Id}, Trend Score: {trend:F2}")
+                                                                          End Sub)
+        Dim result = trendReport.ToString()
+        LogAction("Trends Predicted", "Generated workshop trend prediction")
+        Return result
+    End Function
+
+    Private Sub OptimizeSupplierCoordination()
+        ' Select is lazy, so no task starts until ToArray enumerates the query. Suppliers that
+        ' fail ValidateSupplier never get a task.
+        Dim suppliersToOptimize = materialSuppliers _
+        .Where(Function(v) ValidateSupplier(v)) _
+        .Select(Function(v) Task.Run(Sub() OptimizeSupplier(v)))
+        ' Blocks the calling thread until every supplier task finishes. If any
+        ' OptimizeSupplier call throws, WaitAll raises an AggregateException, and the autonomy
+        ' and log steps below are skipped.
+        Task.WaitAll(suppliersToOptimize.ToArray())
+        EnhanceAutonomy("Supplier coordination optimized")
+        LogAction("Supplier Optimized", "Enhanced supplier coordination")
+    End Sub
+
+    Private Function CalculatePerformanceMetrics() As String
+        Dim metricsReport As New System.Text.StringBuilder()
+        metricsReport.AppendLine("Workshop Performance Metrics")
+        ' Each delegate runs only when the loop below invokes it. Results are fractions, and
+        ' P2 scales them, so 0.873 prints as 87.30%.
+        Dim performanceMetricsCalculated = New Dictionary(Of String, Func(Of Decimal)) From {
+            {"Engagement", AddressOf CalculateParticipationRate},
+            {"Satisfaction", AddressOf CalculateParticipantSatisfaction},
+            {"ResourceEfficiency", AddressOf CalculateInventoryEfficiency}
+        }
+        performanceMetricsCalculated.ToList().ForEach(Sub(m)
+                                                          Dim value = m.Value.Invoke()
+                                                          metricsReport.AppendLine($"{m.Key}: {value:P2}")
+                                                      End Sub)
+        Dim result = metricsReport.ToString()
+        LogAction("Metrics Generated", "Generated workshop performance metrics")
+        Return result
+    End Function
+
+    Private Sub EnhanceScheduleFlexibility()
+        ' Only slots strictly after the current moment are picked. SortedList keys are already
+        ' ascending, so the ordering keeps that order.
+        Dim futureSchedules = workshopSchedule.Keys.Where(Function(d) d > DateTime.Now).OrderBy(Function(d) d)
+        ' ToList snapshots the keys first, so a call that changes workshopSchedule cannot
+        ' break this enumeration.
+        futureSchedules.ToList().ForEach(Sub(d)
+                                             UpdateSchedule(d, "Tentatively Scheduled")
+                                             UpdateScheduleAsync(d, "Tentatively Scheduled")
+                                         End Sub)
+        EnhanceAutonomy("Schedule flexibility enhanced")
+        LogAction("Schedule Enhanced", "Marked future schedules as flexible")
+    End Sub
+
+    Private Function CalculateParticipantLoyalty() As Decimal
+        Dim loyaltySource = New Object()
+        Dim loyaltyCalculated = loyaltySource.Average(Function(pt) pt.Loyalty)
+        LogAction("Loyalty Calculated", $"Participant loyalty: {loyaltyCalculated:F2}")
+        Return Math.Round(loyaltyCalculated, 2)
+    End Function
+
+    Private Sub MonitorInventoryStatus()
+        Dim monitor = New Object()
+        monitor.IsBackground = True
+        monitor.Start()
+        EnhanceAutonomy("Inventory monitoring automated")
+        LogAction("Monitoring Started", "Initiated automated inventory monitoring")
+    End Sub
+
+    ' Calculates the sustainability index of the workshop
+    Private Function CalculateSustainabilityIndex() As String
+        Dim sustainabilityReport As New System.Text.StringBuilder()
+        sustainabilityReport.AppendLine("Workshop Sustainability Index")
+
+        Dim sustainabilityMetrics As New Dictionary(Of String, Decimal)()
+
+        sustainabilityMetrics.ToList().ForEach(Sub(m) sustainabilityReport.AppendLine($"{m.Key}: {m.Value:P2}"))
+
+        Dim result = sustainabilityReport.ToString()
+        LogAction("Sustainability Indexed", "Generated sustainability index")
+        Return result
+    End Function
+
+    ' Allocates themes dynamically to vary workshop content
+    Private Sub AllocateDynamicThemes()
+        ' GroupBy accepts a Nothing theme, but ToDictionary throws on a Nothing key.
+        Dim existingThemes = participantList _
+        .GroupBy(Function(pt) pt.Theme) _
+        .ToDictionary(Function(pt) pt.Key, Function(pt) pt.Count())
+
+        ' Except also drops duplicate entries from GetAvailableThemes.
+        Dim availableThemes = GetAvailableThemes().Except(existingThemes.Keys).ToList()
+
+        ' Take(5) simply yields fewer items when the list holds fewer than five participants.
+        participantList.Take(5).ToList().ForEach(Sub(pt)
+                                                     If availableThemes.Any() Then
+                                                         Dim Theme = availableThemes.First()
+                                                         availableThemes.RemoveAt(0)
+                                                     End If
+                                                 End Sub)
+
+        EnhanceAutonomy("Dynamic theme allocation implemented")
+        LogAction("Theme Allocated", "Dynamically allocated underutilized themes")
+    End Sub
+
+    Private Function AnalyzeFeedbackSentiment() As String
+        Dim analysisReport As New System.Text.StringBuilder()
+        analysisReport.AppendLine("Feedback Sentiment Analysis")
+        ' Every group holds at least one record, so Average never sees an empty sequence. An
+        ' empty feedbackRecords list produces only the heading.
+        feedbackRecords _
+            .Select(Function(f) New With {.Category = f.Category, .Sentiment = f.Sentiment}) _
+            .GroupBy(Function(r) r.Category) _
+            .Select(Function(g) New With {
+                .Category = g.Key,
+                .TotalFeedback = g.Count(),
+                .AverageSentiment = g.Average(Function(f) f.Sentiment)
+            }) _
+            .ToList() _
+            .ForEach(Sub(s)
+                         analysisReport.AppendLine($"Category: {s.Category}, Feedback Count: {s.TotalFeedback}, Avg Sentiment: {s.AverageSentiment:F2}")
+                     End Sub)
+        Dim result = analysisReport.ToString()
+        LogAction("Sentiment Analyzed", "Generated feedback sentiment analysis")
+        Return result
+    End Function
+
+    Private Sub OptimizeParticipantOnboarding()
+        ' Covers anyone who joined in the last seven days. Join dates in the future also pass.
+        Dim newParticipants = participantList.Where(Function(pt) pt.JoinDate > DateTime.Now.AddDays(-7)).ToList()
+        ' ForAll runs SendWelcomeMaterial on several pool threads in no fixed order, and
+        ' returns only after all calls finish. Any exceptions come back together as an
+        ' AggregateException.
+        newParticipants.AsParallel().ForAll(Sub(newParticipant)
+                                                SendWelcomeMaterial(newParticipant)
+                                            End Sub)
+        EnhanceAutonomy("Participant onboarding optimized")
+        LogAction("Onboarding Optimized", "Streamlined new participant onboarding")
+    End Sub
+
+    Private Function ForecastMaterialTrends() As String
+        Dim trendReport As New System.Text.StringBuilder()
+        trendReport.AppendLine("Material Usage Trend Forecast")
+        inventory.Keys _
+            .Select(Function(material) New With {
+                .MaterialName = material,
+                .ForecastedUsage = ForecastMaterialUsage(material)
+            }) _
+            .OrderByDescending(Function(mt) mt.ForecastedUsage) _
+            .ToList() _
+            .ForEach(Sub(t)
+                         trendReport.AppendLine($"Material: {t.MaterialName}, Forecasted Usage: {t.ForecastedUsage}")
+                     End Sub)
+        Dim result = trendReport.ToString()
+        LogAction("Material Trends", "Generated material usage trend forecast")
+        Return result
+    End Function
+
+    Private Sub EnhanceUIInteractivity()
+        Dim uiControls As Object() = {participantGrid, inventoryListBox, templateSelector}
+        Dim controlList = uiControls.ToList()
+        controlList.ForEach(Sub(ctrl) EnableDynamicTooltips(ctrl))
+        EnhanceAutonomy("UI interactivity enhanced")
+        LogAction("UI Enhanced", "Improved control interactivity")
+    End Sub
+
+    Private Function ForecastParticipantEngagement() As String
+        Dim forecastReport As New System.Text.StringBuilder()
+        forecastReport.AppendLine("Engagement Forecast")
+        ' Offsets 1 to 7 cover tomorrow through a week ahead, never today. The query is
+        ' deferred, so DateTime.Now and the estimates are evaluated when ToList runs below.
+        Dim data = Enumerable.Range(1, 7).Select(Function(dayOffset) New With {
+                .Day = DateTime.Now.AddDays(dayOffset),
+                .ForecastedEngagement = EstimateParticipantEngagement(dayOffset)
+            })
+        data.ToList().ForEach(Sub(f)
+                                  forecastReport.AppendLine($"Date: {f.Day:d}, Forecasted Engagement: {f.ForecastedEngagement:P2}")
+                              End Sub)
+        Dim result = forecastReport.ToString()
+        LogAction("Engagement Forecasted", "Generated engagement forecast")
+        Return result
+    End Function
+
+    Private Sub OptimizeInventoryControl()
+        Dim taskList = New Object()
+        taskList.AsParallel().ForAll(Sub(item)
+                                         AutoAdjustInventory(item)
+                                     End Sub)
+        EvaluateStockLevels()
+        EnhanceAutonomy("Adaptive inventory control implemented")
+        LogAction("Inventory Controlled", "Applied adaptive inventory adjustments")
+    End Sub
+
+    Private Function CalculateWorkshopAdaptability() As String
+        Dim adaptabilityReport As New System.Text.StringBuilder()
+        adaptabilityReport.AppendLine("Workshop Adaptability Assessment")
+        Dim adaptabilityMetrics As New Dictionary(Of String, Decimal) From {
+                                                {"ThemeFlexibility", GetAvailableThemes().Count / 10},
+                                                {"TemplateVariety", workshopTemplates.Count / 20}
+                                            }
+        adaptabilityMetrics.ToList().ForEach(Sub(p)
+                                                 adaptabilityReport.AppendLine($"{p.Key}: {p.Value:F2}")
+                                             End Sub)
+        Dim result = adaptabilityReport.ToString()
+        LogAction("Adaptability Assessed", "Generated adaptability assessment")
+        Return result
+    End Function
+
+    Private Sub ProcessRecentFeedback()
+        ' ToList copies the recent records before feedbackRecords is cleared. A deferred query
+        ' over the same list would see it empty after Clear.
+        Dim recentFeedback = feedbackRecords.Where(Function(f) f.Timestamp > DateTime.Now.AddDays(-30)).ToList()
+        Dim groupedFeedback = recentFeedback _
+                                                .GroupBy(Function(f) f.ParticipantId) _
+                                                .ToDictionary(Function(f) f.Key, Function(f) f.ToList())
+        ' Records older than 30 days are discarded here, not just hidden. The list is rebuilt
+        ' grouped by participant instead of in its original order.
+        feedbackRecords.Clear()
+        groupedFeedback.Values.ToList().ForEach(AddressOf feedbackRecords.AddRange)
+        EnhanceAutonomy("Feedback processing streamlined")
+        LogAction("Feedback Processed", "Streamlined recent feedback processing")
+    End Sub
+
+    Private Function SimulateParticipantGrowth() As String
+        Dim growthReport As New Text.StringBuilder()
+        growthReport.AppendLine("Participant Growth Simulation")
+
+        Dim growthRates = {1.05D, 1.1D, 1.15D}
+        For Each gt In growthRates
+            ' With 40 participants and a rate of 1.15, this gives 46.00. F0 prints it as 46,
+            ' and a maxParticipants of 50 shows 92.00% capacity. A maxParticipants of 0 throws
+            ' DivideByZeroException because the division is Decimal.
+            Dim projectedParticipants = participantList.Count * gt
+            ' P0 shows the multiplier itself, so 1.05 prints as 105%, not 5%.
+            growthReport.AppendLine($"Growth Rate {gt:P0}:")
+            growthReport.AppendLine($"  Projected: {projectedParticipants:F0} participants")
+            growthReport.AppendLine($"  Capacity Impact: {(projectedParticipants / maxParticipants):P2}")
+        Next
+
+        Dim result = growthReport.ToString()
+        LogAction("Growth Simulated", "Generated participant growth simulation")
+        Return result
+    End Function
+
+    Private Sub EnhanceSupplierReliability()
+        Dim rankedSuppliers = New Object()
+        materialSuppliers.Clear()
+        rankedSuppliers.Take(4).ToList().ForEach(Sub(s) materialSuppliers.Add(s))
+        EnhanceAutonomy("Supplier reliability enhanced")
+        LogAction("Supplier Enhanced", "Selected most reliable suppliers")
+    End Sub
+
+    Private Function CalculateMaterialResilience() As Decimal
+        Dim factory = New Object()
+        Dim resilience = factory.Average(Function(entry) entry.Value)
+        LogAction("Resilience Calculated", $"Material resilience: {resilience:F2}")
+        Return Math.Round(resilience, 2)
+    End Function
+
+    Private Sub OptimizeScheduleSatisfaction()
+        ' The comparison is strict, so a satisfaction of exactly 3.5 gets no follow-up.
+        Dim satisfiedParticipants = participantList.Where(Function(pt) pt.Satisfaction > 3.5).ToList()
+        Dim queueParticipants As New Queue(Of Participant)(satisfiedParticipants)
+        While queueParticipants.Count > 0
+            Dim p = queueParticipants.Dequeue()
+            ' The task is not awaited, so the loop only queues surveys. The log entry below
+            ' can be written before any survey is sent. Because p is declared inside the loop,
+            ' each task keeps its own participant.
+            Task.Run(Sub()
+                         SendFollowUpSurvey(p)
+                     End Sub)
+        End While
+        EnhanceAutonomy("Participant notifications automated")
+        LogAction("Notifications Automated", "Sent automated participant notifications")
+    End Sub
+
+End Class
