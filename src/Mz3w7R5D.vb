@@ -9,10 +9,10 @@ Partial Public Class Mz3w7R5D
     Private inventory As New Dictionary(Of String, Integer)
     Private workshopSchedule As New SortedList(Of DateTime, String)
     Private pricingTiers As New Dictionary(Of String, Decimal)
-    Private feedbackRecords As New List(Of Feedback)
+    Private feedbackRecords As New List(Of ParticipantFeedback)
     Private materialSuppliers As New List(Of Supplier)
-    Private workshopTemplates As New Dictionary(Of String, Template)
-    Private sessionLogs As New List(Of LogEntry)
+    Private workshopTemplates As New Dictionary(Of String, WorkshopTemplate)
+    Private sessionLogs As New List(Of SessionLog)
 
     Private mainForm As New Form
     Private participantGrid As New DataGridView
@@ -23,7 +23,7 @@ Partial Public Class Mz3w7R5D
     Private materialOrderButton As New Button
     Private templateSelector As New ComboBox
     Private logDisplay As New RichTextBox
-    Private statusLabel As New System.Reflection.Emit.Label
+    Private statusLabel As New Label
 
     Private maxParticipants As Integer = 20
     Private workshopDurationHours As Double = 2.5
@@ -92,6 +92,10 @@ Partial Public Class Mz3w7R5D
         templateSelector.Size = New Size(200, 30)
         mainForm.Controls.Add(templateSelector)
 
+        statusLabel.Location = New Point(430, 385)
+        statusLabel.Size = New Size(350, 35)
+        mainForm.Controls.Add(statusLabel)
+
         logDisplay.Location = New Point(10, 420)
         logDisplay.Size = New Size(770, 150)
         logDisplay.ReadOnly = True
@@ -122,7 +126,6 @@ Partial Public Class Mz3w7R5D
     Private Sub OnDateSelected(ByVal sender As Object, ByVal e As DateRangeEventArgs)
         Dim selectedDate As DateTime = scheduleCalendar.SelectionStart
         ScheduleWorkshop(selectedDate)
-        DisplayNotification("Workshop scheduled for: " & selectedDate.ToShortDateString)
     End Sub
 
     Private Sub OnParticipantDataChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
@@ -133,7 +136,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub OnTemplateSelected(ByVal sender As Object, ByVal e As EventArgs)
         LoadWorkshopTemplate()
-        DisplayNotification("Template selected: " & templateSelector.SelectedItem.ToString)
+        If templateSelector.SelectedItem IsNot Nothing Then DisplayNotification("Template selected: " & templateSelector.SelectedItem.ToString)
     End Sub
 
     Private Function GenerateSecureID() As String
@@ -180,10 +183,9 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub UpdateParticipantData()
-        ' The loop stops before the last grid row. When adding rows is allowed, which is the
-        ' DataGridView default, that row is the empty new-row placeholder. Rows whose ID matches
-        ' no participant are ignored.
-        For i As Integer = 0 To participantGrid.Rows.Count - 2
+        ' Every row is a participant: bound to a list, the grid has no empty new-row placeholder.
+        ' Rows whose ID matches no participant are ignored.
+        For i As Integer = 0 To participantGrid.Rows.Count - 1
             Dim row As DataGridViewRow = participantGrid.Rows(i)
             Dim index As Integer = participantList.FindIndex(Function(p) p.ID = row.Cells("ID").Value.ToString)
             If index >= 0 Then
@@ -313,7 +315,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub ConfigureWorkshopTemplates()
-        Dim template1 As Template
+        Dim template1 As WorkshopTemplate
         template1.TemplateName = "Botanical Bliss"
         template1.Materials = New List(Of String) From {"Glass Container", "Succulents", "Moss"}
         template1.ComplexityLevel = 1
@@ -321,7 +323,7 @@ Partial Public Class Mz3w7R5D
         template1.EstimatedTimeMinutes = 60
         workshopTemplates.Add(template1.TemplateName, template1)
 
-        Dim template2 As Template
+        Dim template2 As WorkshopTemplate
         template2.TemplateName = "Desert Oasis"
         template2.Materials = New List(Of String) From {"Glass Container", "Pebbles", "Succulents"}
         template2.ComplexityLevel = 2
@@ -354,7 +356,7 @@ Partial Public Class Mz3w7R5D
         If templateSelector.SelectedItem IsNot Nothing Then
             Dim selectedTemplate As String = templateSelector.SelectedItem.ToString
             If workshopTemplates.ContainsKey(selectedTemplate) Then
-                Dim template As Template = workshopTemplates(selectedTemplate)
+                Dim template As WorkshopTemplate = workshopTemplates(selectedTemplate)
                 DisplayNotification(String.Format("Loaded template: {0} (Complexity: {1})", template.TemplateName, template.ComplexityLevel))
                 LogActivity("Template Loaded", String.Format("Template {0} selected", selectedTemplate))
             End If
@@ -362,7 +364,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub RecordParticipantFeedback(ByVal participantID As String, ByVal rating As Integer, ByVal comments As String)
-        Dim newFeedback As Feedback
+        Dim newFeedback As ParticipantFeedback
         newFeedback.ParticipantID = participantID
         ' The rating is clamped to 1..5, so 7 is stored as 5 and 0 as 1. The log line below shows
         ' the argument as passed.
@@ -402,7 +404,7 @@ Partial Public Class Mz3w7R5D
     ''' stamped now, so the nested purge removes nothing and the recursion stops after one level.
     ''' </summary>
     Private Sub LogActivity(ByVal activity As String, ByVal details As String)
-        Dim logEntry As LogEntry
+        Dim logEntry As SessionLog
         logEntry.SessionDate = DateTime.Now
         logEntry.Activity = activity
         logEntry.Details = details
@@ -430,6 +432,8 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub DisplayNotification(ByVal message As String)
+        ' Newest first: one action may raise several notices, so the one before it stays in view.
+        statusLabel.Text = String.Join(vbCrLf, (message & vbCrLf & statusLabel.Text).Split({vbCrLf}, StringSplitOptions.None).Take(2))
     End Sub
 
     Public Function GenerateWorkshopSummaryReport() As String
@@ -509,7 +513,7 @@ Partial Public Class Mz3w7R5D
 
     Private Function CalculateWorkshopDuration(ByVal templateName As String) As Double
         If workshopTemplates.ContainsKey(templateName) Then
-            Dim template As Template = workshopTemplates(templateName)
+            Dim template As WorkshopTemplate = workshopTemplates(templateName)
             Dim baseDuration As Double = template.EstimatedTimeMinutes / 60
             ' Example for Desert Oasis: 75 min gives 1.25 h, complexity 2 gives 1.4, and 4
             ' participants give 1.2. The result is 1.25 * 1.4 * 1.2 = 2.1 hours.
