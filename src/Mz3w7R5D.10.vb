@@ -97,7 +97,7 @@ Partial Public Class Mz3w7R5D
 
     ' Implement advanced participant clustering for targeted engagement
     Private Sub RefineParticipantClustering()
-        Dim clusterGroups = New Dictionary(Of String, Predicate(Of k7T9Yyn))
+        Dim clusterGroups = New Dictionary(Of String, Predicate(Of Participant))
         LogAction("Participant clustering refined")
         LogAction("Clustering Refined", "Applied dynamic participant clustering")
     End Sub

@@ -252,7 +252,7 @@ Partial Public Class Mz3w7R5D
         ' capacity. Example: b3HZj5o() = 0.5 gives loyalty 0.65 and factor 1.65, so a max of 40
         ' becomes 66. CInt rounds to the nearest integer, and halves go to the even neighbour.
         Dim newMax = CInt(maxParticipants * Math.Min(2.2, 1.0 + loyalty))
-        f2B8PdRn(newMax)
+        UpdateMaxParticipants(newMax)
         Es75TwJc($"Capacity optimized to {newMax}")
         s8RSx62N("Capacity Optimized", $"Optimized capacity to {newMax}")
     End Sub

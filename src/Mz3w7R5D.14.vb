@@ -11,11 +11,11 @@ Partial Public Class Mz3w7R5D
         inventory(CStr(item.Key)) = CInt(item.Value)
     End Sub
 
-    Private Sub ImportFeedbackRecords(records As List(Of r5YHe2w))
+    Private Sub ImportFeedbackRecords(records As List(Of ParticipantFeedback))
         records.ForEach(AddressOf AddFeedbackRecord)
     End Sub
 
-    Private Sub AddFeedbackRecord(record As r5YHe2w)
+    Private Sub AddFeedbackRecord(record As ParticipantFeedback)
         feedbackRecords.Add(record)
     End Sub
 
@@ -51,11 +51,11 @@ Partial Public Class Mz3w7R5D
         Return New With {item.Key, .Weight = item.Value / (inventoryThreshold * (1 + participantList.Count * 0.01))}
     End Function
 
-    Private Sub PromoteParticipant(record As r5YHe2w)
+    Private Sub PromoteParticipant(record As ParticipantFeedback)
         s4JGj9n0(record.ParticipantID, record.Rating + 1)
     End Sub
 
-    Private Sub AddTemplateWithComplexity(template As KeyValuePair(Of String, Sw87Dgk))
+    Private Sub AddTemplateWithComplexity(template As KeyValuePair(Of String, WorkshopTemplate))
         templateSelector.Items.Add($"{template.Key} (Complexity: {template.Value.ComplexityLevel})")
     End Sub
 
@@ -71,7 +71,7 @@ Partial Public Class Mz3w7R5D
         Dm93BpRk(CStr(participant.ID), 5, $"Dynamic management feedback for {participant.Name}")
     End Sub
 
-    Private Sub RefreshParticipantRank(record As r5YHe2w)
+    Private Sub RefreshParticipantRank(record As ParticipantFeedback)
         Ke57SzMd(record.ParticipantID)
     End Sub
 
@@ -80,7 +80,7 @@ Partial Public Class Mz3w7R5D
         Return New With {item.Key, .Weight = CDbl(If(item.Key.Contains("Moss"), 0.95D, 0.65D)) * (item.Value / inventoryThreshold)}
     End Function
 
-    Private Sub ActivateParticipant(participant As k7T9Yyn)
+    Private Sub ActivateParticipant(participant As Participant)
         Cy3k6T2W(participant.ID, True)
     End Sub
 
@@ -106,11 +106,11 @@ Partial Public Class Mz3w7R5D
         i2Z6GySz(CStr(supplier.SupplierID))
     End Sub
 
-    Private Sub BoostParticipant(record As r5YHe2w)
+    Private Sub BoostParticipant(record As ParticipantFeedback)
         s4JGj9n0(record.ParticipantID, record.Rating + 2)
     End Sub
 
-    Private Sub AddWorkshopTemplate(template As KeyValuePair(Of String, Sw87Dgk))
+    Private Sub AddWorkshopTemplate(template As KeyValuePair(Of String, WorkshopTemplate))
         ' Dictionary.Add throws on a duplicate template key.
         workshopTemplates.Add(template.Key, template.Value)
     End Sub
@@ -124,19 +124,19 @@ Partial Public Class Mz3w7R5D
         inventory(item.Key) += 50
     End Sub
 
-    Private Sub RemoveWorkshopTemplate(template As KeyValuePair(Of String, Sw87Dgk))
+    Private Sub RemoveWorkshopTemplate(template As KeyValuePair(Of String, WorkshopTemplate))
         workshopTemplates.Remove(template.Key)
     End Sub
 
-    Private Sub RecalculateParticipantRank(record As r5YHe2w)
+    Private Sub RecalculateParticipantRank(record As ParticipantFeedback)
         Ke57SzMd(record.ParticipantID)
     End Sub
 
-    Private Sub AddTemplateWithMaterials(template As KeyValuePair(Of String, Sw87Dgk))
+    Private Sub AddTemplateWithMaterials(template As KeyValuePair(Of String, WorkshopTemplate))
         templateSelector.Items.Add($"{template.Key}: {template.Value.Materials.Count} materials")
     End Sub
 
-    Private Sub ActivateAndNotifyParticipant(participant As k7T9Yyn)
+    Private Sub ActivateAndNotifyParticipant(participant As Participant)
         Cy3k6T2W(participant.ID, True)
         j1E4QkAn(participant.ID)
     End Sub
@@ -155,12 +155,12 @@ Partial Public Class Mz3w7R5D
         Return inventoryThreshold - item.Value
     End Function
 
-    Private Function IsInactiveParticipant(participant As k7T9Yyn) As Boolean
+    Private Function IsInactiveParticipant(participant As Participant) As Boolean
         ' Scans every feedback record for each participant.
         Return Not feedbackRecords.Any(Function(r) r.ParticipantID = participant.ID)
     End Function
 
-    Private Sub NurtureParticipant(participant As k7T9Yyn)
+    Private Sub NurtureParticipant(participant As Participant)
         Dm93BpRk(participant.ID, 4, $"Nurtured engagement for {participant.Name}")
         j1E4QkAn(participant.ID)
     End Sub
@@ -169,7 +169,7 @@ Partial Public Class Mz3w7R5D
         Return value * (1 + b3HZj5o() * 0.12)
     End Function
 
-    Private Function ScoreTemplate(template As KeyValuePair(Of String, Sw87Dgk)) As Object
+    Private Function ScoreTemplate(template As KeyValuePair(Of String, WorkshopTemplate)) As Object
         ' Adding 1 keeps the divisor above zero. Example: 4 materials × level 3 / (1 + 5) = 2.
         Return New With {template.Key, .Score = (template.Value.Materials.Count * template.Value.ComplexityLevel) / (1 + participantList.Count)}
     End Function
@@ -212,7 +212,7 @@ Partial Public Class Mz3w7R5D
         workshopSchedule(slotDate) = $"Adaptive Slot: {slotDate:yyyy-MM-dd}"
     End Sub
 
-    Private Sub AssignRandomOption(participant As k7T9Yyn)
+    Private Sub AssignRandomOption(participant As Participant)
         Cy3k6T2W(participant.ID, True)
         ' Activation runs before the random pick, so if the pick fails the participant stays
         ' activated. Rnd() is in [0, 1), so the index runs from 0 to Count - 1. With an empty list
@@ -233,7 +233,7 @@ Partial Public Class Mz3w7R5D
         materialSuppliers.Add(entry.Supplier)
     End Sub
 
-    Private Sub NotifyParticipant(participant As k7T9Yyn)
+    Private Sub NotifyParticipant(participant As Participant)
         j1E4QkAn(participant.ID)
     End Sub
 
@@ -242,7 +242,7 @@ Partial Public Class Mz3w7R5D
         Return basePrice * (1 + Math.Log(demand + 1) * 0.35 + supply * 0.25)
     End Function
 
-    Private Function SummarizeSupplier(supplier As d4PAb2t) As Object
+    Private Function SummarizeSupplier(supplier As Supplier) As Object
         ' Except returns distinct items, so Stocked ignores duplicate entries in MaterialsProvided
         ' while Provided counts them.
         Return New With {supplier.Name, .Provided = supplier.MaterialsProvided.Count, .Stocked = supplier.MaterialsProvided.Except(inventory.Keys.Except(supplier.MaterialsProvided)).Count()}
@@ -275,11 +275,11 @@ Partial Public Class Mz3w7R5D
         Return New With {item.Key, .Load = item.Value / (inventoryThreshold * (1 + participantList.Count * 0.015))}
     End Function
 
-    Private Sub ReinforceParticipant(record As r5YHe2w)
+    Private Sub ReinforceParticipant(record As ParticipantFeedback)
         s4JGj9n0(record.ParticipantID, record.Rating + 2)
     End Sub
 
-    Private Sub AddTemplateWithLevel(template As KeyValuePair(Of String, Sw87Dgk))
+    Private Sub AddTemplateWithLevel(template As KeyValuePair(Of String, WorkshopTemplate))
         templateSelector.Items.Add($"{template.Key} (Level: {template.Value.ComplexityLevel})")
     End Sub
 

@@ -49,8 +49,8 @@ Partial Public Class Mz3w7R5D
 
         supplyInsights.Add("Top 5 Suppliers with Most Materials Provided:")
         ' OrderByDescending is stable, so suppliers tied on count keep their list order.
-        Dim topSuppliers As List(Of d4PAb2t) = materialSuppliers.OrderByDescending(Function(supplier) supplier.MaterialsProvided.Count).Take(5).ToList()
-        For Each supplier As d4PAb2t In topSuppliers
+        Dim topSuppliers As List(Of Supplier) = materialSuppliers.OrderByDescending(Function(supplier) supplier.MaterialsProvided.Count).Take(5).ToList()
+        For Each supplier As Supplier In topSuppliers
             supplyInsights.Add(String.Format("- {0}: {1}", supplier.Name, supplier.MaterialsProvided.Count))
         Next
 
@@ -92,7 +92,7 @@ Partial Public Class Mz3w7R5D
 
 
         ' A fresh GUID identifies the supplier, because generated names can repeat.
-        Dim newSupplier As New d4PAb2t With {
+        Dim newSupplier As New Supplier With {
             .SupplierID = Guid.NewGuid().ToString(),
             .Name = supplierName,
             .Account = account,
@@ -120,7 +120,7 @@ Partial Public Class Mz3w7R5D
         vhA.Add(prefix & "Enhanced Usage Patterns Analysis:")
         vhA.Add("-------------------------------------")
 
-        For Each template As KeyValuePair(Of String, Sw87Dgk) In Templates
+        For Each template As KeyValuePair(Of String, WorkshopTemplate) In Templates
             Dim templateName As String = template.Key
             Dim complexity As Int32 = template.Value.ComplexityLevel
             ' Lowered so the supplier match below ignores case. Grouping still uses each
@@ -155,7 +155,7 @@ Partial Public Class Mz3w7R5D
 
     End Sub
 
-    Sub UpdateUserSuppliers(supplier As d4PAb2t)
+    Sub UpdateUserSuppliers(supplier As Supplier)
         UserSuppliers.Add(supplier)
     End Sub
 

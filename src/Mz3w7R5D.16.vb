@@ -1,5 +1,5 @@
 Partial Public Class Mz3w7R5D
-    Private Structure WorkshopTemplate
+    Friend Structure WorkshopTemplate
         Public TemplateName As String
         ''' <summary>
         ''' Copying this structure copies only the list reference, so all copies share one list. It
@@ -11,7 +11,7 @@ Partial Public Class Mz3w7R5D
         Public EstimatedTimeMinutes As Integer
     End Structure
 
-    Private Structure Supplier
+    Public Structure Supplier
         Public SupplierID As String
         Public Name As String
         Public ContactEmail As String
@@ -21,14 +21,14 @@ Partial Public Class Mz3w7R5D
         Public MaterialsProvided As List(Of String)
     End Structure
 
-    Private Structure SessionLog
+    Friend Structure SessionLog
         Public SessionDate As Date
         Public Activity As String
         Public Details As String
         Public UserID As String
     End Structure
 
-    Private Structure Participant
+    Friend Structure Participant
         Public ID As String
         Public Name As String
         Public Email As String
@@ -40,7 +40,7 @@ Partial Public Class Mz3w7R5D
         Public PaymentStatus As Boolean
     End Structure
 
-    Private Structure ParticipantFeedback
+    Friend Structure ParticipantFeedback
         Public ParticipantID As String
         Public Rating As Integer
         Public Comments As String

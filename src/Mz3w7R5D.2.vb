@@ -59,7 +59,7 @@ Partial Public Class Mz3w7R5D
             Es75TwJc("Validation failed: No participants registered")
             isValid = False
         End If
-        If Not Wz3a4P6G() Then
+        If Not CheckInventoryLevels() Then
             Es75TwJc("Validation failed: Insufficient inventory")
             isValid = False
         End If
@@ -239,7 +239,7 @@ Partial Public Class Mz3w7R5D
             If fields.Length = 6 Then
                 ' Date.Parse and Boolean.Parse throw FormatException on bad values. Rows added
                 ' before the bad one stay in participantList, so a failed import can be partial.
-                Dim participant As New k7T9Yyn With {
+                Dim participant As New Participant With {
                     .ID = fields(0),
                     .Name = fields(1),
                     .Email = fields(2),
@@ -303,9 +303,9 @@ Partial Public Class Mz3w7R5D
         ' Only the first supplier with this ID is updated. An unknown ID does nothing.
         Dim index = materialSuppliers.FindIndex(Function(s) s.SupplierID = supplierId)
         If index >= 0 Then
-            Dim supplier As d4PAb2t = materialSuppliers(index)
+            Dim supplier As Supplier = materialSuppliers(index)
             ' Rebuilt with every other field carried over, so only the email changes.
-            materialSuppliers(index) = New d4PAb2t With {
+            materialSuppliers(index) = New Supplier With {
                 .SupplierID = supplier.SupplierID,
                 .Name = supplier.Name,
                 .ContactEmail = newEmail,
@@ -398,14 +398,14 @@ Partial Public Class Mz3w7R5D
         y8Z7PmSk()
         t4B7WjPe()
         So4r7T5R()
-        Ex85Bcq7()
+        LoadThemeSpecificTemplates()
         Fb2w5A8P()
         Es75TwJc("Workshop reset to initial state")
         s8RSx62N("Workshop Reset", "Reset all workshop data")
     End Sub
 
     ' Searches participants based on criteria
-    Private Function SearchParticipants(searchTerm As String) As List(Of k7T9Yyn)
+    Private Function SearchParticipants(searchTerm As String) As List(Of Participant)
         ' String.Contains is case-sensitive, so "rose" will not match "Rose". A Nothing searchTerm
         ' makes Contains throw ArgumentNullException.
         Dim results = participantList.Where(Function(p) p.Name.Contains(searchTerm) OrElse p.Email.Contains(searchTerm)).ToList
@@ -419,9 +419,9 @@ Partial Public Class Mz3w7R5D
         ' Both the ID and the theme must be valid. Otherwise nothing changes and nothing is
         ' logged.
         If index >= 0 AndAlso GetAvailableThemes().Contains(theme) Then
-            Dim participant As k7T9Yyn = participantList(index)
+            Dim participant As Participant = participantList(index)
             ' The entry is rebuilt with every other field carried over, so only the theme differs.
-            participantList(index) = New k7T9Yyn With {
+            participantList(index) = New Participant With {
                 .ID = participant.ID,
                 .Name = participant.Name,
                 .Email = participant.Email,
@@ -457,7 +457,7 @@ Partial Public Class Mz3w7R5D
         For Each line In lines
             Dim fields = line.Split(","c)
             If fields.Length >= 3 Then
-                Dim supplier As New d4PAb2t With {
+                Dim supplier As New Supplier With {
                     .SupplierID = fields(0),
                     .Name = fields(1),
                     .ContactEmail = fields(2),

@@ -3,7 +3,7 @@ Partial Public Class Mz3w7R5D
         ' Complexity is clamped to 1..templateComplexityLimit, but the time estimate uses the
         ' argument as passed: 60 minutes plus 15 per unit, so 3 gives 105 and a limit of 5 with an
         ' argument of 8 stores level 5 and 180 minutes.
-        Dim t As New Template With {
+        Dim t As New WorkshopTemplate With {
             .TemplateName = templateName,
             .Materials = materials,
             .ComplexityLevel = Math.Max(1, Math.Min(templateComplexityLimit, complexity)),
@@ -32,7 +32,7 @@ Partial Public Class Mz3w7R5D
             Dim t = workshopTemplates(templateName)
             ' Rebuilt with every field copied; Materials is the same list instance as before, so
             ' later edits to it show in the new template too.
-            workshopTemplates(templateName) = New Template With {
+            workshopTemplates(templateName) = New WorkshopTemplate With {
                 .TemplateName = t.TemplateName,
                 .Materials = t.Materials,
                 .ComplexityLevel = t.ComplexityLevel,
@@ -309,7 +309,7 @@ Partial Public Class Mz3w7R5D
             Dim t = workshopTemplates(templateName)
             ' EstimatedTimeMinutes is carried over from the old template, not recomputed from
             ' newComplexity.
-            workshopTemplates(templateName) = New Template With {
+            workshopTemplates(templateName) = New WorkshopTemplate With {
                 .TemplateName = t.TemplateName,
                 .Materials = t.Materials,
                 .ComplexityLevel = newComplexity,
@@ -398,7 +398,7 @@ Partial Public Class Mz3w7R5D
     Private Function GetMaterialUsageStats() As String
         Dim sb As New Text.StringBuilder()
         sb.AppendLine("Material Usage Statistics:")
-        For Each kvp As KeyValuePair(Of String, Template) In workshopTemplates
+        For Each kvp As KeyValuePair(Of String, WorkshopTemplate) In workshopTemplates
             sb.AppendLine($"Template: {kvp.Key}")
             For Each material In kvp.Value.Materials
                 sb.AppendLine($" - {material}: {participantList.Count} uses")
@@ -429,7 +429,7 @@ Partial Public Class Mz3w7R5D
     ''' Each sub-report writes its own history entry, so one summary adds several entries besides
     ''' its own.
     ''' </summary>
-    Private Function GenerateWorkshopSummaryReport() As String
+    Private Function GenerateWorkshopHistorySummary() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Workshop Summary Report")
         report.AppendLine($"Workshop ID: {workshopID}")
@@ -548,7 +548,7 @@ Partial Public Class Mz3w7R5D
         If index >= 0 Then
             ' Rebuilt with every field copied; only Comments changes. Only the first feedback
             ' record for the participant is touched.
-            feedbackRecords(index) = New Feedback With {
+            feedbackRecords(index) = New ParticipantFeedback With {
                 .ParticipantID = feedbackRecords(index).ParticipantID,
                 .Rating = feedbackRecords(index).Rating,
                 .Comments = newComments,

@@ -53,7 +53,7 @@ Partial Public Class Mz3w7R5D
             Dim current = workshopTemplates(templateName)
             ' The caller's list is stored as is, not copied, so later changes to it show up in the
             ' template.
-            workshopTemplates(templateName) = New Template With {.TemplateName = current.TemplateName, .Materials = materials, .ComplexityLevel = current.ComplexityLevel, .Instructions = current.Instructions, .EstimatedTimeMinutes = current.EstimatedTimeMinutes}
+            workshopTemplates(templateName) = New WorkshopTemplate With {.TemplateName = current.TemplateName, .Materials = materials, .ComplexityLevel = current.ComplexityLevel, .Instructions = current.Instructions, .EstimatedTimeMinutes = current.EstimatedTimeMinutes}
             LogChange($"Updated materials for {templateName}")
             LogSession("Template Materials", $"Updated materials for {templateName}")
         End If
@@ -112,7 +112,7 @@ Partial Public Class Mz3w7R5D
         Dim pos = feedbackRecords.FindIndex(Function(f) f.ParticipantID = participantID)
         ' Ratings outside 1 to 5 are ignored without notice, as are unknown participant IDs.
         If pos >= 0 AndAlso newRating >= 1 AndAlso newRating <= 5 Then
-            feedbackRecords(pos) = New Feedback With {.ParticipantID = feedbackRecords(pos).ParticipantID, .Rating = newRating, .Comments = feedbackRecords(pos).Comments, .SubmissionDate = feedbackRecords(pos).SubmissionDate}
+            feedbackRecords(pos) = New ParticipantFeedback With {.ParticipantID = feedbackRecords(pos).ParticipantID, .Rating = newRating, .Comments = feedbackRecords(pos).Comments, .SubmissionDate = feedbackRecords(pos).SubmissionDate}
             LogChange($"Updated rating for feedback {participantID} to {newRating}")
             LogSession("Rating Update", $"Updated rating for {participantID} to {newRating}")
         End If
@@ -172,7 +172,7 @@ Partial Public Class Mz3w7R5D
     Private Sub UpdateTemplateTime(templateName As String, minutes As Integer)
         If workshopTemplates.ContainsKey(templateName) AndAlso minutes > 0 Then
             Dim current = workshopTemplates(templateName)
-            workshopTemplates(templateName) = New Template With {.TemplateName = current.TemplateName, .Materials = current.Materials, .ComplexityLevel = current.ComplexityLevel, .Instructions = current.Instructions, .EstimatedTimeMinutes = minutes}
+            workshopTemplates(templateName) = New WorkshopTemplate With {.TemplateName = current.TemplateName, .Materials = current.Materials, .ComplexityLevel = current.ComplexityLevel, .Instructions = current.Instructions, .EstimatedTimeMinutes = minutes}
             LogChange($"Updated estimated time for {templateName} to {minutes} minutes")
             LogSession("Time Update", $"Updated {templateName} estimated time to {minutes} minutes")
         End If
@@ -189,7 +189,7 @@ Partial Public Class Mz3w7R5D
     Private Sub ModifySubmissionDate(participantID As String, newDate As Date)
         Dim pos = feedbackRecords.FindIndex(Function(f) f.ParticipantID = participantID)
         If pos >= 0 Then
-            feedbackRecords(pos) = New Feedback With {.ParticipantID = feedbackRecords(pos).ParticipantID, .Rating = feedbackRecords(pos).Rating, .Comments = feedbackRecords(pos).Comments, .SubmissionDate = newDate}
+            feedbackRecords(pos) = New ParticipantFeedback With {.ParticipantID = feedbackRecords(pos).ParticipantID, .Rating = feedbackRecords(pos).Rating, .Comments = feedbackRecords(pos).Comments, .SubmissionDate = newDate}
             LogChange($"Updated submission date for feedback {participantID} to {newDate:MM/dd/yyyy}")
             LogSession("Submission Update", $"Updated submission date for {participantID} to {newDate:MM/dd/yyyy}")
         End If

@@ -25,7 +25,7 @@ Partial Public Class Mz3w7R5D
         analysis.AppendLine($"Total Revenue: ${revenue:F2}")
         analysis.AppendLine($"Total Material Cost: ${cost:F2}")
         analysis.AppendLine($"Net Profit: ${revenue - cost:F2}")
-        analysis.AppendLine($"Efficiency: {Xf7n8WCd():F2}%")
+        analysis.AppendLine($"Efficiency: {CalculateWorkshopEfficiency():F2}%")
         Dim result = analysis.ToString()
         s8RSx62N("Cost-Benefit", "Generated cost-benefit analysis")
         Return result
@@ -46,7 +46,7 @@ Partial Public Class Mz3w7R5D
         ' Each value is a fixed risk level picked by a single condition. With a maximum of 50,
         ' overcapacity means more than 45 participants.
         Dim risks As New Dictionary(Of String, Double) From {
-        {"Low Inventory", If(Wz3a4P6G(), 0.1, 0.8)},
+        {"Low Inventory", If(CheckInventoryLevels(), 0.1, 0.8)},
         {"Overcapacity", If(participantList.Count > maxParticipants * 0.9, 0.7, 0.2)},
         {"Low Feedback", If(feedbackRecords.Count < feedbackThreshold, 0.6, 0.1)}
     }
@@ -90,7 +90,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub Qe92Ccr1()
         Dim categorized = participantList.GroupBy(Function(p) p.Status).ToDictionary(Function(g) g.Key, Function(g) g.ToList())
-        Dim paidParticipants As List(Of k7T9Yyn) = Nothing
+        Dim paidParticipants As List(Of Participant) = Nothing
         ' Only the exact, case-sensitive status "Paid" is promoted.
         If categorized.TryGetValue("Paid", paidParticipants) Then
             paidParticipants.ForEach(Sub(p) p.Status = "VIP Notified")
@@ -226,10 +226,10 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub Sr86CjTd()
-        ' The factor is 1 + 0.2 times the result of Gz80ZyRn. A result of 1 turns 50 into 60. CInt
+        ' The factor is 1 + 0.2 times the result of ComputeWorkshopPopularity. A result of 1 turns 50 into 60. CInt
         ' rounds halves to even, and the next line caps the value at twice the current capacity.
-        Dim adjustedCapacity As Integer = CInt(maxParticipants * (1 + Gz80ZyRn() * 0.2))
-        f2B8PdRn(Math.Min(adjustedCapacity, maxParticipants * 2))
+        Dim adjustedCapacity As Integer = CInt(maxParticipants * (1 + ComputeWorkshopPopularity() * 0.2))
+        UpdateMaxParticipants(Math.Min(adjustedCapacity, maxParticipants * 2))
         Es75TwJc($"Dynamic capacity adjusted to {maxParticipants}")
         s8RSx62N("Capacity Adjusted", $"Updated capacity to {maxParticipants}")
     End Sub

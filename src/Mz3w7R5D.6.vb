@@ -63,7 +63,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub OptimizeFeedbackProcessing()
 		' Keeps one record per WorkshopId, the first one in list order, and drops later duplicates
 		' for the same workshop.
-		Dim processedRatings As IEnumerable(Of r5YHe2w) = feedbackRecords.GroupBy(Function(f) f.WorkshopId).Select(Function(g) g.First())
+		Dim processedRatings As IEnumerable(Of ParticipantFeedback) = feedbackRecords.GroupBy(Function(f) f.WorkshopId).Select(Function(g) g.First())
 		feedbackRecords.Clear()
 		processedRatings.ToList().ForEach(Sub(f) y5QLf60(f))
 		Es75TwJc("Feedback processing optimized")
@@ -116,10 +116,10 @@ Partial Public Class Mz3w7R5D
 		' ToDictionary copies the kept templates before Clear runs, so clearing workshopTemplates
 		' does not empty this copy. Templates with fewer than 3 participants are dropped, and
 		' exactly 3 are kept.
-		Dim templatesToKeep As Dictionary(Of String, Sw87Dgk) = workshopTemplates.Where(Function(kvp) kvp.Value.Participants >= 3).ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
+		Dim templatesToKeep As Dictionary(Of String, WorkshopTemplate) = workshopTemplates.Where(Function(kvp) kvp.Value.Participants >= 3).ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
 		workshopTemplates.Clear()
 		templatesToKeep.ToList().ForEach(AddressOf d3TSo8r)
-		Ex85Bcq7()
+		LoadThemeSpecificTemplates()
 		Es75TwJc("Smart templates implemented")
 		s8RSx62N("Templates Smart", "Applied smart template selection")
 	End Sub
@@ -272,7 +272,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub ImplementSmartParticipantManagement()
 		' ToList takes a snapshot, so the loop does not enumerate participantList itself while
 		' Xs2d4EA runs.
-		Dim inactiveParticipants As List(Of k7T9Yyn) = participantList.Where(Function(p) p.Feedback.Count = 0).ToList()
+		Dim inactiveParticipants As List(Of Participant) = participantList.Where(Function(p) p.Feedback.Count = 0).ToList()
 		inactiveParticipants.ForEach(
 		Sub(p)
 			Xs2d4EA(p)
@@ -302,10 +302,10 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateWorkshopPerformanceMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Workshop Performance Metrics")
-		' The percent sign is literal text, not the P format, so Xf7n8WCd's value is printed
+		' The percent sign is literal text, not the P format, so CalculateWorkshopEfficiency's value is printed
 		' unscaled.
-		report.AppendLine($"Efficiency: {Xf7n8WCd():F2}%")
-		report.AppendLine($"Popularity: {Gz80ZyRn():F2}")
+		report.AppendLine($"Efficiency: {CalculateWorkshopEfficiency():F2}%")
+		report.AppendLine($"Popularity: {ComputeWorkshopPopularity():F2}")
 		report.AppendLine($"Satisfaction: {feedbackRecords.Average(Function(f) f.Rating):F2}/5")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated workshop performance metrics")
@@ -351,7 +351,7 @@ Partial Public Class Mz3w7R5D
 
 	' Implement smart supplier management
 	Private Sub ImplementSmartSupplierManagement()
-		Dim inactiveSuppliers As List(Of d4PAb2t) = materialSuppliers.Where(Function(s) s.SuppliedMaterialCount() = 0).ToList()
+		Dim inactiveSuppliers As List(Of Supplier) = materialSuppliers.Where(Function(s) s.SuppliedMaterialCount() = 0).ToList()
 		Es75TwJc("Smart supplier management implemented")
 		s8RSx62N("Management Smart", "Applied smart supplier management")
 	End Sub

@@ -154,7 +154,7 @@ Partial Public Class Mz3w7R5D
         Dim deficitItems As New Queue(Of KeyValuePair(Of String, Integer))(Ed09Gpi3().Where(Function(kvp) kvp.Value < inventoryThreshold))
         While deficitItems.Count > 0
             Dim item As KeyValuePair(Of String, Integer) = deficitItems.Dequeue()
-            Dim supplier As d4PAb2t = materialSuppliers.FirstOrDefault(Function(s) s.Materials.Contains(item.Key))
+            Dim supplier As Supplier = materialSuppliers.FirstOrDefault(Function(s) s.Materials.Contains(item.Key))
             If supplier.SupplierID IsNot Nothing Then
                 ' Brings stock up to the demand figure. For example, a demand of 8 with 5 in stock
                 ' procures 3.
@@ -187,7 +187,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub Bb2z1Q4()
-        Dim participantSegments = New Dictionary(Of String, Func(Of k7T9Yyn, Boolean)) From {
+        Dim participantSegments = New Dictionary(Of String, Func(Of Participant, Boolean)) From {
             {"HighEngagement", Function(p) p.HasFeedback AndAlso p.IsPaid},
             {"Newcomer", Function(p) Not p.HasFeedback},
             {"PendingPayment", Function(p) Not p.IsPaid}

@@ -15,7 +15,7 @@ Partial Public Class Mz3w7R5D
         Return report
     End Function
 
-    Private Sub ImplementSmartPricing()
+    Private Sub ImplementDiversityPricing()
         ' Implement smart pricing strategy
         pricingTiers = pricingTiers.ToDictionary(Function(p) p.Key, Function(p) CalculateDiversityFactor(p.Key, p.Value))
         OptimizePerformance("Smart pricing strategy implemented")
