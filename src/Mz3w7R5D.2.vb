@@ -82,7 +82,7 @@ Partial Public Class Mz3w7R5D
             If supplier.SupplierID IsNot Nothing Then
                 ' Simulate sending notification
                 Es75TwJc($"Low inventory notification sent for {item.Key} to {supplier.Name}")
-                s8RSx62N("Lowучу Inventory Notification", $"Notified {supplier.Name} about low {item.Key}")
+                s8RSx62N("Low Inventory Notification", $"Notified {supplier.Name} about low {item.Key}")
             End If
         Next
     End Sub
@@ -90,7 +90,7 @@ Partial Public Class Mz3w7R5D
     ' Generates participant statistics report
     Private Function GenerateParticipantStatistics() As String
         ' Counts participants whose PaymentStatus is True.
-        Dim paidParticipants As Integer = participantList.Count(Function(p) p.PaymentStatus)
+        Dim paidParticipants As Integer = participantList.Where(Function(p) p.PaymentStatus).Count
         ' Aggregate participant statistics
         Dim themeStats = participantList.GroupBy(Function(p) p.ThemePreference).ToDictionary(Function(g) g.Key, Function(g) g.Count)
         ' Generate report on participant statistics
@@ -128,7 +128,7 @@ Partial Public Class Mz3w7R5D
         If participant.ID Is Nothing Then Return "Participant not found"
 
         ' Calculate total due based on tier
-        Dim totalDue = Bg52Dar1(participantId, tier)
+        Dim totalDue = CalculateWorkshopFee(participant.Name, tier)
 
         ' Generate invoice text
         Dim invoice As New System.Text.StringBuilder
@@ -386,7 +386,7 @@ Partial Public Class Mz3w7R5D
         metrics.AppendLine($"Feedback Count: {feedbackRecords.Count}")
         ' Needs at least one template, since Enumerable.Average throws InvalidOperationException
         ' on an empty sequence.
-        metrics.AppendLine($"Average Material Cost: ${workshopTemplates.Average(AddressOf a2FEj50):F2}")
+        metrics.AppendLine($"Average Material Cost: ${workshopTemplates.Keys.Average(AddressOf CalculateMaterialCost):F2}")
 
         Dim res = metrics.ToString
         s8RSx62N("Metrics Generated", "Generated workshop metrics")
@@ -399,7 +399,7 @@ Partial Public Class Mz3w7R5D
         t4B7WjPe()
         So4r7T5R()
         LoadThemeSpecificTemplates()
-        Fb2w5A8P()
+        ConfigureWorkshopTemplates()
         Es75TwJc("Workshop reset to initial state")
         s8RSx62N("Workshop Reset", "Reset all workshop data")
     End Sub
@@ -526,7 +526,7 @@ Partial Public Class Mz3w7R5D
             costReport.AppendLine($"Template: {template.Key}")
             ' Each call to CalculateMaterialCost also logs its own entry, once per template.
             costReport.AppendLine($"Material Cost: ${CalculateMaterialCost(template.Key):F2}")
-            costReport.AppendLine($"Estimated Duration: {w4SBr63W(template.Key):F2} hours")
+            costReport.AppendLine($"Estimated Duration: {CalculateWorkshopDuration(template.Key):F2} hours")
         Next
 
         Dim res = costReport.ToString

@@ -13,7 +13,7 @@ Partial Public Class Mz3w7R5D
         ' Dictionary.Add throws on a duplicate template name, so a repeated name stops here before
         ' anything is logged.
         workshopTemplates.Add(templateName, t)
-        LogTemplateAction()
+        LoadThemeSpecificTemplates()
         LogAction($"Added new template: {templateName}")
         LogWorkshopHistory("Template Added", $"Created new template {templateName}")
     End Sub
@@ -80,7 +80,7 @@ Partial Public Class Mz3w7R5D
         ' without a log. The value replaces the stock level; it is not added to it.
         If inventory.ContainsKey(materialName) AndAlso quantity >= 0 Then
             inventory(materialName) = quantity
-            LogInventoryChange()
+            UpdateInventoryDisplay()
             LogAction($"Updated {materialName} inventory to {quantity}")
             LogWorkshopHistory("Inventory Update", $"Updated {materialName} to {quantity} units")
         End If
@@ -106,7 +106,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub NotifyParticipants(workshopDate As DateTime)
         For Each p In participantList
-            NotifyParticipant(p.ID)
+            NotifyParticipant(p)
         Next
         LogAction($"Notifications sent for workshop on {workshopDate:MM/dd/yyyy}")
         LogWorkshopHistory("Participant Notification", $"Sent notifications for {workshopDate:MM/dd/yyyy}")
@@ -149,11 +149,11 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub UpdateBasePrice(newPrice As Decimal)
-        ' Zero and negative prices are rejected without a log. UpdateTotalRevenue runs before the
+        ' Zero and negative prices are rejected without a log. CalculateWorkshopRevenue runs before the
         ' change is logged.
         If newPrice > 0 Then
             basePrice = newPrice
-            UpdateTotalRevenue()
+            CalculateWorkshopRevenue()
             LogAction($"Base price updated to ${newPrice:F2}")
             LogWorkshopHistory("Price Update", $"Updated base price to ${newPrice:F2}")
         End If
@@ -162,7 +162,7 @@ Partial Public Class Mz3w7R5D
     Private Function GetFeedbackSummary() As String
         Dim summary As New Text.StringBuilder()
         summary.AppendLine("Feedback Summary:")
-        summary.AppendLine(GetFeedbackStats())
+        summary.AppendLine(GenerateFeedbackAnalysis())
         Dim result As String = summary.ToString()
         LogWorkshopHistory("Feedback Summary", "Generated feedback summary")
         Return result
@@ -279,10 +279,10 @@ Partial Public Class Mz3w7R5D
 
     Private Sub ClearInventory()
         inventory.Clear()
-        ' Defaults are loaded after Clear so they are not wiped. LogInventoryChange then sees the
+        ' Defaults are loaded after Clear so they are not wiped. UpdateInventoryDisplay then sees the
         ' reset state.
-        InitializeDefaultInventory()
-        LogInventoryChange()
+        LoadInitialInventory()
+        UpdateInventoryDisplay()
         LogAction("Inventory cleared and reset")
         LogWorkshopHistory("Inventory Clear", "Cleared and reset inventory")
     End Sub
@@ -434,7 +434,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Workshop Summary Report")
         report.AppendLine($"Workshop ID: {workshopID}")
         report.AppendLine($"Theme: {workshopTheme}")
-        report.AppendLine(GetAttendanceSummary())
+        report.AppendLine(GenerateParticipantAttendance())
         report.AppendLine(GetInventoryStatus())
         report.AppendLine(GetFeedbackSummary())
         Dim result As String = report.ToString()
@@ -445,7 +445,7 @@ Partial Public Class Mz3w7R5D
     Private Sub UpdateParticipantEmail(participantID As String, newEmail As String)
         ' The email is checked before the lookup. An invalid address logs a message without the
         ' participant ID, and an unknown ID logs nothing.
-        If IsValidEmail(newEmail) Then
+        If ValidateEmail(newEmail) Then
             Dim index = participantList.FindIndex(Function(x) x.ID = participantID)
             If index >= 0 Then
                 ' Same full-copy rebuild as TogglePaymentStatus; only Email changes.
@@ -483,7 +483,7 @@ Partial Public Class Mz3w7R5D
         ' The key is tested first, so an unknown name logs nothing.
         If workshopTemplates.ContainsKey(templateName) Then
             workshopTemplates.Remove(templateName)
-            LogTemplateAction()
+            LoadThemeSpecificTemplates()
             LogAction($"Removed template {templateName}")
             LogWorkshopHistory("Template Removed", $"Removed template {templateName}")
         End If
@@ -497,7 +497,7 @@ Partial Public Class Mz3w7R5D
         receipt.AppendLine("Payment Receipt")
         receipt.AppendLine($"Participant: {p.Name}")
         receipt.AppendLine($"Workshop ID: {workshopID}")
-        receipt.AppendLine($"Amount: ${CalculatePrice(participantID, "Standard"):F2}")
+        receipt.AppendLine($"Amount: ${CalculateWorkshopFee(p.Name, "Standard"):F2}")
         receipt.AppendLine($"Date: {DateTime.Now:MM/dd/yyyy}")
         Dim result As String = receipt.ToString()
         LogWorkshopHistory("Receipt Generated", $"Generated receipt for {participantID}")
