@@ -35,4 +35,43 @@ Partial Public Class Mz3w7R5D
     Private Function o9KRk3g7() As List(Of String)
         Return GetAvailableThemes()
     End Function
+
+    Private Sub LogSession(ByVal activity As String, ByVal details As String)
+        LogActivity(activity, details)
+    End Sub
+
+    Private Sub LogChange(ByVal activity As String)
+        LogActivity(activity, "")
+    End Sub
+
+    Private ReadOnly partsOrderLock As New Object
+
+    ' Called from pool threads at the same time, so the log list is only touched under the lock.
+    Private Sub LogParts(ByVal material As String, ByVal quantity As Integer)
+        SyncLock partsOrderLock
+            LogActivity("Parts Ordered", $"Ordered {quantity} units of {material}")
+        End SyncLock
+    End Sub
+
+    Private Sub ReplenishMaterial(ByVal material As String)
+        inventory(material) += 50
+        LogParts(material, 50)
+    End Sub
+
+    Private Function CalculateEngagementScore(ByVal participant As Participant) As Double
+        ' Each feedback entry adds its rating, so more and better-rated feedback scores higher.
+        Return feedbackRecords.Where(Function(f) f.ParticipantID = participant.ID).Sum(Function(f) f.Rating)
+    End Function
+
+    Private Function GetParticipantBreakdown() As String
+        Return String.Join(vbCrLf, participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) $" - {g.Key}: {g.Count()}"))
+    End Function
+
+    ' Participant is a structure, so the list entry is replaced by an updated copy.
+    Private Sub SetParticipantStatus(ByVal participantID As String, ByVal status As String)
+        Dim index = participantList.FindIndex(Function(p) p.ID = participantID)
+        Dim participant = participantList(index)
+        participant.Status = status
+        participantList(index) = participant
+    End Sub
 End Class

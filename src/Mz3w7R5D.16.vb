@@ -9,6 +9,8 @@ Partial Public Class Mz3w7R5D
         Public ComplexityLevel As Integer
         Public Instructions As String
         Public EstimatedTimeMinutes As Integer
+        Public Themes As List(Of String)
+        Public MaxParticipants As Integer
     End Structure
 
     Public Structure Supplier
@@ -19,6 +21,7 @@ Partial Public Class Mz3w7R5D
         ''' Copies share this list too, and it is Nothing until assigned.
         ''' </summary>
         Public MaterialsProvided As List(Of String)
+        Public Available As Boolean
     End Structure
 
     Friend Structure SessionLog
@@ -38,6 +41,7 @@ Partial Public Class Mz3w7R5D
         ''' A default-initialized participant reads as False here.
         ''' </summary>
         Public PaymentStatus As Boolean
+        Public Status As String
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -45,5 +49,6 @@ Partial Public Class Mz3w7R5D
         Public Rating As Integer
         Public Comments As String
         Public SubmissionDate As Date
+        Public Weight As Double
     End Structure
 End Class

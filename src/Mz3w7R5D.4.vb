@@ -8,7 +8,7 @@ Partial Public Class Mz3w7R5D
             ' Records are rebuilt field by field. A field added to Participant must be copied here
             ' too, or it resets to its default. Only the first match of the ID is changed.
             participantList(pos) = New Participant With {.ID = participantList(pos).ID, .Name = newName, .Email = participantList(pos).Email, .RegisteredDate = participantList(pos).RegisteredDate, .ThemePreference = participantList(pos).ThemePreference, .PaymentStatus = participantList(pos).PaymentStatus}
-            SaveParticipantData()
+            RefreshParticipantDisplay()
             LogChange($"Updated name for {identifier} to {newName}")
             LogSession("Name Update", $"Updated {identifier} name to {newName}")
         End If
@@ -26,8 +26,8 @@ Partial Public Class Mz3w7R5D
         workshopTemplates.Clear()
         ' Templates are cleared before defaults are loaded so none of the previous ones survive.
         ' The list refresh comes after so it shows the restored set.
-        InitializeTemplates()
-        RefreshTemplateList()
+        ConfigureWorkshopTemplates()
+        LoadThemeSpecificTemplates()
         LogChange("Templates cleared and reset")
         LogSession("Templates Clear", "Cleared and reset templates")
     End Sub
@@ -137,7 +137,7 @@ Partial Public Class Mz3w7R5D
         Dim pos = participantList.FindIndex(Function(p) p.ID = identifier)
         If pos >= 0 Then
             participantList(pos) = New Participant With {.ID = participantList(pos).ID, .Name = participantList(pos).Name, .Email = participantList(pos).Email, .RegisteredDate = newDate, .ThemePreference = participantList(pos).ThemePreference, .PaymentStatus = participantList(pos).PaymentStatus}
-            SaveParticipantData()
+            RefreshParticipantDisplay()
             LogChange($"Updated registration date for {identifier} to {newDate:MM/dd/yyyy}")
             LogSession("Registration Update", $"Updated {identifier} registration to {newDate:MM/dd/yyyy}")
         End If
@@ -216,7 +216,7 @@ Partial Public Class Mz3w7R5D
             ' already exists makes Add throw ArgumentException.
             inventory.Remove(oldName)
             inventory.Add(newName, count)
-            SaveInventoryState()
+            UpdateInventoryDisplay()
             LogChange($"Renamed inventory item {oldName} to {newName}")
             LogSession("Inventory Rename", $"Renamed {oldName} to {newName}")
         End If
@@ -315,7 +315,7 @@ Partial Public Class Mz3w7R5D
         Parallel.ForEach(tasks, Sub(task)
                                     LogParts(task.Key, 50)
                                 End Sub)
-        SaveInventoryState()
+        UpdateInventoryDisplay()
         LogChange("Automated supplier orders completed")
     End Sub
 
@@ -346,12 +346,12 @@ Partial Public Class Mz3w7R5D
         ' registered.
         Dim avgTheme = If(themeCounts.Count = 0, 0, participantList.Count \ themeCounts.Count)
         For Each theme In themeCounts.Where(Function(kv) kv.Value > avgTheme)
-            Dim toMove = participantList.Where(Function(p) p.ThemePreference = theme.Key).Take(theme.Value - avgTheme)
+            Dim toMove = participantList.Where(Function(p) p.ThemePreference = theme.Key).Take(theme.Value - avgTheme).ToList()
             For Each participant In toMove
-                ' The target is picked at random from GetAvailableMaterials() minus the current
+                ' The target is picked at random from GetAvailableThemes() minus the current
                 ' theme. First() throws when nothing else remains.
-                Dim targetTheme = GetAvailableMaterials().Except({theme.Key}).OrderBy(Function(t) Rnd()).First()
-                ModifyParticipantTheme(participant.ID, targetTheme)
+                Dim targetTheme = GetAvailableThemes().Except({theme.Key}).OrderBy(Function(t) Rnd()).First()
+                UpdateParticipantTheme(participant.ID, targetTheme)
             Next
         Next
         LogChange("Workshop themes balanced")
@@ -382,7 +382,7 @@ Partial Public Class Mz3w7R5D
             ' rating within the 1 to 5 range.
             Dim autoRating = CInt(Math.Floor(Rnd() * 5)) + 1
             Dim autoComments = $"Auto-generated feedback for {participant.Name}"
-            LogFeedback(participant.ID, autoRating, autoComments)
+            RecordParticipantFeedback(participant.ID, autoRating, autoComments)
         Next
         LogChange("Streamlined feedback collection completed")
         LogSession("Feedback Streamlined", "Automated feedback for unregistered participants")
@@ -392,7 +392,7 @@ Partial Public Class Mz3w7R5D
     Private Function PredictFutureAttendance() As Integer
         ' Workshop-category log entries are counted per calendar day, and the baseline is the
         ' average daily count, falling back to 10 when there are none.
-        Dim attendance = sessionLogs.Where(Function(log) log.Category = "Workshop").GroupBy(Function(log) log.Timestamp.Date).Select(Function(g) g.Count())
+        Dim attendance = sessionLogs.Where(Function(log) log.Activity = "Workshop").GroupBy(Function(log) log.SessionDate.Date).Select(Function(g) g.Count())
         Dim baseline As Double = If(attendance.Any(), attendance.Average(), 10)
         ' For example, a baseline of 8 with popularity 2.2 gives 8 * 1.22 = 9.76, truncated by
         ' CInt to 10, then capped at maxParticipants.

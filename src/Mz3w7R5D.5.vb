@@ -3,7 +3,7 @@ Imports System.Text
 Partial Public Class Mz3w7R5D
 
     Private Sub m1HCb4a7()
-        Dim guestCounts = participantList.GroupBy(Function(p) p.Guest.Category).ToDictionary(Function(g) g.Key, Function(g) g.Count())
+        Dim guestCounts = participantList.GroupBy(Function(p) p.ThemePreference).ToDictionary(Function(g) g.Key, Function(g) g.Count())
         ' A template qualifies when any of its themes contains any category name, ignoring case.
         ' Larger capacity is listed first.
         Dim recommendedTemplates = workshopTemplates.
@@ -18,10 +18,10 @@ Partial Public Class Mz3w7R5D
     Private Function f6L9RbDq() As String
         Dim analysis As New StringBuilder()
         analysis.AppendLine("Cost-Benefit Analysis")
-        Dim revenue As Decimal = o4X3KpJs()
+        Dim revenue As Decimal = CalculateWorkshopRevenue()
         ' The cost covers every template, not only recommended ones. Costs of 10 and 5 at a base
         ' price of 2 give 30.
-        Dim cost As Decimal = workshopTemplates.Sum(Function(t) t.Value.MaterialCosts.Values.Sum() * basePrice)
+        Dim cost As Decimal = workshopTemplates.Sum(Function(t) CalculateMaterialCost(t.Key) * basePrice)
         analysis.AppendLine($"Total Revenue: ${revenue:F2}")
         analysis.AppendLine($"Total Material Cost: ${cost:F2}")
         analysis.AppendLine($"Net Profit: ${revenue - cost:F2}")
@@ -67,14 +67,14 @@ Partial Public Class Mz3w7R5D
         ' the list is shorter.
         Dim participantRewards = participantList.Select(Function(p) New With {.Participant = p, .Score = CalculateEngagementScore(p)}).OrderByDescending(Function(p) p.Score)
         Dim topParticipants = participantRewards.Take(3).ToList()
-        topParticipants.ForEach(Sub(p) p.Participant.Status = "VIP Notified")
+        topParticipants.ForEach(Sub(p) SetParticipantStatus(p.Participant.ID, "VIP Notified"))
         Es75TwJc("Gamification implemented for top participants")
         s8RSx62N("Gamification", $"Rewarded top {topParticipants.Count} participants")
     End Sub
 
     Private Function j8YAc9f3() As String
         Dim rnd As New Random()
-        Dim simulatedAttendance = Ty41Edq5()
+        Dim simulatedAttendance = PredictFutureAttendance()
         ' Next(3, 6) yields 3 to 5, since the upper bound is exclusive. Average throws on an empty
         ' range, so the attendance must be at least 1.
         Dim simulatedFeedback = Enumerable.Range(1, simulatedAttendance).Average(Function(i) rnd.Next(3, 6))
@@ -149,7 +149,7 @@ Partial Public Class Mz3w7R5D
         workshopTemplates.OrderBy(Function(c) c.Value.MaxParticipants).Take(2).ToList().ForEach(Sub(t)
                                                                                                      plan.AppendLine($"Template: {t.Key}")
                                                                                                      plan.AppendLine($" Max Participants: {t.Value.MaxParticipants}")
-                                                                                                     plan.AppendLine($" Typical Duration: {t.Value.TypicalDuration}")
+                                                                                                     plan.AppendLine($" Typical Duration: {t.Value.EstimatedTimeMinutes}")
                                                                                                  End Sub)
         Es75TwJc("Custom workshop plan generated")
         s8RSx62N("Plan Generated", "Created custom workshop plan")
@@ -169,13 +169,13 @@ Partial Public Class Mz3w7R5D
 
     Private Sub k7YGc31R()
         ' Each weight is reassigned from the date alone, so repeated calls never compound.
-        feedbackRecords.ForEach(Sub(f) f.Weight = If(f.Date <= Date.Today.AddDays(-30), 0.5, 1.0))
+        feedbackRecords.ForEach(Sub(f) f.Weight = If(f.SubmissionDate <= Date.Today.AddDays(-30), 0.5, 1.0))
         Es75TwJc("Feedback weighted by recency")
         s8RSx62N("Feedback Weighted", "Applied weighting to feedback based on recency")
     End Sub
 
     Private Function y6JKi93Z() As String
-        Dim trends = sessionLogs.GroupBy(Function(l) l.Date).
+        Dim trends = sessionLogs.GroupBy(Function(l) l.SessionDate.Date).
             Select(Function(g) New With {.Date = g.Key, .ActivityCount = g.Count()}).
             OrderBy(Function(d) d.Date)
         Dim report As New StringBuilder()
@@ -201,7 +201,7 @@ Partial Public Class Mz3w7R5D
         For Each order In prioritizedOrders
             ' The supplier check does not depend on the order, so either every material gets +50
             ' or none does.
-            If materialSuppliers.FirstOrDefault(Function(s) s.Available)?.SupplierID IsNot Nothing Then inventory(order.Value) += 50
+            If materialSuppliers.FirstOrDefault(Function(s) s.Available).SupplierID IsNot Nothing Then inventory(order.Value) += 50
         Next
         So4r7T5R()
         Es75TwJc("Material orders prioritized")
