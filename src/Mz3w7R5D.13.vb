@@ -35,4 +35,52 @@ Partial Public Class Mz3w7R5D
     Private Function o9KRk3g7() As List(Of String)
         Return GetAvailableThemes()
     End Function
+
+    ' The next adaptive slot dates run weekly after today or, when later, after the last
+    ' scheduled workshop, so a proposed slot never replaces a booked one.
+    Private Function d0AQs28(ByVal weeksAhead As Integer) As DateTime
+        Dim lastDate As DateTime = If(workshopSchedule.Count > 0, workshopSchedule.Keys.Last(), DateTime.Today)
+        Return If(lastDate > DateTime.Today, lastDate, DateTime.Today).AddDays(7 * weeksAhead)
+    End Function
+
+    ' Tells one supplier which of its materials are below the inventory threshold.
+    Private Function t9W1Cjc(ByVal supplier As Supplier) As Task
+        Dim lowMaterials As List(Of String) = supplier.MaterialsProvided.Where(Function(m) inventory.ContainsKey(m) AndAlso inventory(m) < inventoryThreshold).ToList()
+        If lowMaterials.Count > 0 Then
+            s8RSx62N("Supplier Engaged", $"Notified {supplier.Name} about low {String.Join(", ", lowMaterials)}")
+        End If
+        Return Task.CompletedTask
+    End Function
+
+    ' These Task helpers do their work on the calling (UI) thread and hand back a finished task,
+    ' so the controls and lists are never touched from another thread.
+    Private Function f2XNw1q(ByVal participant As Participant) As Task
+        BoostInteraction(participant)
+        Return Task.CompletedTask
+    End Function
+
+    Private Function g8E7Ctm(ByVal participant As Participant) As Task
+        SendManagementFeedback(participant)
+        Return Task.CompletedTask
+    End Function
+
+    Private Function Fj3g7J6(ByVal participant As Participant) As Task
+        NurtureParticipant(participant)
+        Return Task.CompletedTask
+    End Function
+
+    Private Function k8HCm7b(ByVal participant As Participant) As Task
+        NotifyParticipant(participant)
+        Return Task.CompletedTask
+    End Function
+
+    Private Function Kg61Lqj(ByVal workshopDate As DateTime) As Task
+        CancelWorkshop(workshopDate)
+        Return Task.CompletedTask
+    End Function
+
+    ' Premium rate: rises with occupancy, by up to 10% when the workshop is full.
+    Private Function Bb98Dyg(ByVal price As Double) As Decimal
+        Return CDec(price * (1 + GetOccupancyRate() * 0.1))
+    End Function
 End Class

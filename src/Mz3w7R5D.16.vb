@@ -9,6 +9,7 @@ Partial Public Class Mz3w7R5D
         Public ComplexityLevel As Integer
         Public Instructions As String
         Public EstimatedTimeMinutes As Integer
+        Public Participants As Integer
     End Structure
 
     Public Structure Supplier
@@ -19,6 +20,11 @@ Partial Public Class Mz3w7R5D
         ''' Copies share this list too, and it is Nothing until assigned.
         ''' </summary>
         Public MaterialsProvided As List(Of String)
+        Public QualityScore As Double
+
+        Public Function SuppliedMaterialCount() As Integer
+            Return MaterialsProvided.Count
+        End Function
     End Structure
 
     Friend Structure SessionLog
@@ -38,6 +44,27 @@ Partial Public Class Mz3w7R5D
         ''' A default-initialized participant reads as False here.
         ''' </summary>
         Public PaymentStatus As Boolean
+        ''' <summary>
+        ''' This participant's feedback. Copies share the list, and it is Nothing until assigned.
+        ''' </summary>
+        Public Feedback As List(Of ParticipantFeedback)
+
+        Public ReadOnly Property IsPaid As Boolean
+            Get
+                Return PaymentStatus
+            End Get
+        End Property
+
+        Public ReadOnly Property HasFeedback As Boolean
+            Get
+                Return Feedback IsNot Nothing AndAlso Feedback.Count > 0
+            End Get
+        End Property
+
+        ' The average rating of this participant's feedback, or 0 without any.
+        Public Function GetSatisfaction() As Double
+            Return If(HasFeedback, Feedback.Average(Function(f) f.Rating), 0)
+        End Function
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -45,5 +72,6 @@ Partial Public Class Mz3w7R5D
         Public Rating As Integer
         Public Comments As String
         Public SubmissionDate As Date
+        Public WorkshopId As String
     End Structure
 End Class

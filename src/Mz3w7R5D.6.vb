@@ -19,7 +19,7 @@ Partial Public Class Mz3w7R5D
 		' Range(1, 3) yields 1, 2 and 3, so d0AQs28 runs three times. The query only runs when
 		' ToList enumerates it.
 		Dim adaptedDates As IEnumerable(Of DateTime) = Enumerable.Range(1, 3).Select(Function(i) d0AQs28(i))
-		adaptedDates.ToList().ForEach(Sub(dt) Nc23Jwt(dt))
+		adaptedDates.ToList().ForEach(Sub(dt) SetAdaptiveSlot(dt))
 		Es75TwJc("Adaptive scheduling implemented")
 		s8RSx62N("Scheduling Adapted", "Applied adaptive scheduling")
 	End Sub
@@ -65,7 +65,7 @@ Partial Public Class Mz3w7R5D
 		' for the same workshop.
 		Dim processedRatings As IEnumerable(Of ParticipantFeedback) = feedbackRecords.GroupBy(Function(f) f.WorkshopId).Select(Function(g) g.First())
 		feedbackRecords.Clear()
-		processedRatings.ToList().ForEach(Sub(f) y5QLf60(f))
+		processedRatings.ToList().ForEach(Sub(f) AddFeedbackRecord(f))
 		Es75TwJc("Feedback processing optimized")
 		s8RSx62N("Feedback Processed", "Optimized feedback processing")
 	End Sub
@@ -118,7 +118,7 @@ Partial Public Class Mz3w7R5D
 		' exactly 3 are kept.
 		Dim templatesToKeep As Dictionary(Of String, WorkshopTemplate) = workshopTemplates.Where(Function(kvp) kvp.Value.Participants >= 3).ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
 		workshopTemplates.Clear()
-		templatesToKeep.ToList().ForEach(AddressOf d3TSo8r)
+		templatesToKeep.ToList().ForEach(AddressOf AddWorkshopTemplate)
 		LoadThemeSpecificTemplates()
 		Es75TwJc("Smart templates implemented")
 		s8RSx62N("Templates Smart", "Applied smart template selection")
@@ -147,7 +147,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub EnhanceLowRatedFeedback()
 		feedbackRecords.ForEach(
 		Sub(f)
-			Fm5x4JL(f)
+			BoostParticipant(f)
 		End Sub)
 		Es75TwJc("Feedback enhancement implemented")
 		s8RSx62N("Feedback Enhanced", "Enhanced low-rated feedback")
@@ -157,7 +157,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub OptimizeScheduleManagement()
 		' Only keys earlier than the local DateTime.Now are passed on. A key equal to the current
 		' instant is kept.
-		Dim tasks As IEnumerable(Of Task) = workshopSchedule.Keys.Where(Function(dt) dt < DateTime.Now).Select(Function(dt) Kg61Lqj(dt))
+		Dim tasks As IEnumerable(Of Task) = workshopSchedule.Keys.Where(Function(dt) dt < DateTime.Now).ToList().Select(Function(dt) Kg61Lqj(dt))
 		Task.WaitAll(tasks.ToArray())
 		Es75TwJc("Schedule management optimized")
 		s8RSx62N("Schedule Optimized", "Cleaned up past schedules")
@@ -178,7 +178,7 @@ Partial Public Class Mz3w7R5D
 	' Implement smart pricing
 	Private Sub ImplementSmartPricing()
 		Dim tierRates As New Dictionary(Of String, Func(Of Double, Decimal)) From {
-		{"Standard", AddressOf Mp04Ddj},
+		{"Standard", AddressOf ApplyGrowthFactor},
 		{"Premium", AddressOf Bb98Dyg}
 	}
 		' Builds a new dictionary and then swaps the reference, so pricingTiers is never changed
@@ -194,7 +194,7 @@ Partial Public Class Mz3w7R5D
 		Dim obj As New Object()
 		obj.ForEach(
 			Sub(item)
-				Aw29MdZ(item)
+				AssignRandomOption(item)
 			End Sub)
 		Es75TwJc("Dynamic engagement implemented")
 		s8RSx62N("Engagement Dynamic", "Applied dynamic engagement rules")
@@ -232,7 +232,7 @@ Partial Public Class Mz3w7R5D
 
 	' Implement dynamic participant engagement
 	Private Sub ImplementDynamicParticipantEngagement()
-		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) Qm8p4Y0(p)).Select(Function(p) g8E7Ctm(p))
+		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) IsInactiveParticipant(p)).Select(Function(p) g8E7Ctm(p))
 		Task.WaitAll(tasks.ToArray())
 		Es75TwJc("Dynamic participant engagement implemented")
 		s8RSx62N("Engagement Dynamic", "Applied dynamic participant engagement")
@@ -271,11 +271,11 @@ Partial Public Class Mz3w7R5D
 	' Implement smart participant management
 	Private Sub ImplementSmartParticipantManagement()
 		' ToList takes a snapshot, so the loop does not enumerate participantList itself while
-		' Xs2d4EA runs.
+		' ActivateParticipant runs.
 		Dim inactiveParticipants As List(Of Participant) = participantList.Where(Function(p) p.Feedback.Count = 0).ToList()
 		inactiveParticipants.ForEach(
 		Sub(p)
-			Xs2d4EA(p)
+			ActivateParticipant(p)
 		End Sub)
 		Es75TwJc("Smart participant management implemented")
 		s8RSx62N("Management Smart", "Applied smart participant management")

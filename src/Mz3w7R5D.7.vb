@@ -68,7 +68,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Supplier Impact Metrics")
         report.AppendLine($"Total Suppliers: {materialSuppliers.Count}")
         ' A material offered by two suppliers is counted once for each.
-        report.AppendLine($"Materials Supplied: {materialSuppliers.Sum(Function(s) s.Materials.Count)}")
+        report.AppendLine($"Materials Supplied: {materialSuppliers.Sum(Function(s) s.MaterialsProvided.Count)}")
         Dim result = report.ToString()
         s8RSx62N("Metrics Reported", "Generated supplier impact metrics")
         Return result
@@ -93,7 +93,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub k3JZe4q()
         Dim rebalanced = inventory.ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
-        For Each demand In Ed09Gpi3().Where(Function(d) d.Value > inventoryThreshold)
+        For Each demand In PredictMaterialDemand().Where(Function(d) d.Value > inventoryThreshold)
             If rebalanced.ContainsKey(demand.Key) Then
                 ' Only raises counts for materials already in inventory and never lowers them.
                 rebalanced(demand.Key) = Math.Max(rebalanced(demand.Key), demand.Value)
@@ -151,10 +151,10 @@ Partial Public Class Mz3w7R5D
     Private Sub Wm41Msr()
         ' Only demand entries below the threshold are queued. The first supplier listing the
         ' material is used.
-        Dim deficitItems As New Queue(Of KeyValuePair(Of String, Integer))(Ed09Gpi3().Where(Function(kvp) kvp.Value < inventoryThreshold))
+        Dim deficitItems As New Queue(Of KeyValuePair(Of String, Integer))(PredictMaterialDemand().Where(Function(kvp) kvp.Value < inventoryThreshold))
         While deficitItems.Count > 0
             Dim item As KeyValuePair(Of String, Integer) = deficitItems.Dequeue()
-            Dim supplier As Supplier = materialSuppliers.FirstOrDefault(Function(s) s.Materials.Contains(item.Key))
+            Dim supplier As Supplier = materialSuppliers.FirstOrDefault(Function(s) s.MaterialsProvided.Contains(item.Key))
             If supplier.SupplierID IsNot Nothing Then
                 ' Brings stock up to the demand figure. For example, a demand of 8 with 5 in stock
                 ' procures 3.
@@ -236,7 +236,7 @@ Partial Public Class Mz3w7R5D
     Private Sub c2XCw1j()
         ' Keeps the five templates with the fewest material needs, in ascending order. Ties keep
         ' dictionary order.
-        Dim usageOrdered = workshopTemplates.ToDictionary(Function(t) t.Key, Function(t) CDbl(t.Value.MaterialNeeds.Count)).OrderBy(Function(kvp) kvp.Value).Take(5)
+        Dim usageOrdered = workshopTemplates.ToDictionary(Function(t) t.Key, Function(t) CDbl(t.Value.Materials.Count)).OrderBy(Function(kvp) kvp.Value).Take(5)
         ' Cleared first so repeated runs do not accumulate entries.
         templateSelector.Items.Clear()
         usageOrdered.ToList().ForEach(Sub(kvp) templateSelector.Items.Add(kvp.Key))
