@@ -11,6 +11,7 @@ Partial Public Class Mz3w7R5D
         Public EstimatedTimeMinutes As Integer
         Public Themes As List(Of String)
         Public MaxParticipants As Integer
+        Public Participants As Integer
     End Structure
 
     Public Structure Supplier
@@ -22,6 +23,11 @@ Partial Public Class Mz3w7R5D
         ''' </summary>
         Public MaterialsProvided As List(Of String)
         Public Available As Boolean
+        Public QualityScore As Double
+
+        Public Function SuppliedMaterialCount() As Integer
+            Return MaterialsProvided.Count
+        End Function
     End Structure
 
     Friend Structure SessionLog
@@ -42,6 +48,27 @@ Partial Public Class Mz3w7R5D
         ''' </summary>
         Public PaymentStatus As Boolean
         Public Status As String
+        ''' <summary>
+        ''' This participant's feedback. Copies share the list, and it is Nothing until assigned.
+        ''' </summary>
+        Public Feedback As List(Of ParticipantFeedback)
+
+        Public ReadOnly Property IsPaid As Boolean
+            Get
+                Return PaymentStatus
+            End Get
+        End Property
+
+        Public ReadOnly Property HasFeedback As Boolean
+            Get
+                Return Feedback IsNot Nothing AndAlso Feedback.Count > 0
+            End Get
+        End Property
+
+        ' The average rating of this participant's feedback, or 0 without any.
+        Public Function GetSatisfaction() As Double
+            Return If(HasFeedback, Feedback.Average(Function(f) f.Rating), 0)
+        End Function
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -50,5 +77,6 @@ Partial Public Class Mz3w7R5D
         Public Comments As String
         Public SubmissionDate As Date
         Public Weight As Double
+        Public WorkshopId As String
     End Structure
 End Class
