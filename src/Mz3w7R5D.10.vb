@@ -8,10 +8,10 @@ Partial Public Class Mz3w7R5D
         factors.Add(participantList.Count / maxParticipants)
         ' Math.Max(1, ...) keeps the denominator nonzero when there is no feedback. For example, 3
         ' of 4 scores at 4 or above gives 0.75.
-        factors.Add(feedbackRecords.Where(Function(f) f.Score >= 4).Count / Math.Max(1, feedbackRecords.Count))
+        factors.Add(feedbackRecords.Where(Function(f) f.Rating >= 4).Count / Math.Max(1, feedbackRecords.Count))
         ' This is the average number of log entries per day over the last 30 days, and it is not
         ' capped at 1.
-        factors.Add(sessionLogs.Where(Function(s) s.Timestamp > DateTime.Now.AddDays(-30)).Count / 30.0)
+        factors.Add(sessionLogs.Where(Function(s) s.SessionDate > DateTime.Now.AddDays(-30)).Count / 30.0)
         ' The weights fall off as 0.6/(i+1), which is 0.6, 0.3 and 0.2. Factors of 0.5, 0.75 and
         ' 1.0 give 0.3 + 0.225 + 0.2 = 0.725.
         Dim engagementIndex = factors.Select(Function(f, i) f * (0.6 / (i + 1))).Aggregate(0.0, Function(x, y) x + y)
@@ -47,8 +47,8 @@ Partial Public Class Mz3w7R5D
         ' Average throws InvalidOperationException when no feedback has a score of 4 or higher.
         ' Dividing by 5.0 turns an average of 4.5 into 0.9.
         Dim feedbackFactor = feedbackRecords.
-                                Where(Function(fb) fb.Score >= 4).
-                                Average(Function(fb) fb.Score) / 5.0
+                                Where(Function(fb) fb.Rating >= 4).
+                                Average(Function(fb) fb.Rating) / 5.0
         LogAction("Pricing dynamism calibrated")
         LogAction("Pricing Calibrated", "Adjusted pricing with dynamic calibration")
     End Sub
@@ -117,7 +117,7 @@ Partial Public Class Mz3w7R5D
         Dim nurtureTasks = participantList.Where(Function(m) m.Tasks.Count > 0).Take(10)
         ' Reminders run concurrently in no fixed order, so SendEngagementReminder must tolerate
         ' parallel calls. ForEach returns only after all of them finish.
-        Parallel.ForEach(nurtureTasks, Sub(nurture) SendEngagementReminder(nurture))
+        Parallel.ForEach(nurtureTasks, Sub(nurture) NotifyParticipant(nurture))
         LogAction("Engagement nurturing automated")
         LogAction("Engagement Nurtured", "Nurtured participant engagement")
     End Sub
@@ -172,7 +172,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Participant Sentiment Overview")
         ' Feedback is grouped by Rating and listed highest first. RecentCount counts only entries
         ' from the last 7 days.
-        For Each sentiment In feedbackRecords.GroupBy(Function(f) f.Rating).Select(Function(g) New With {.Rating = g.Key, .Count = g.Count, .RecentCount = g.Count(Function(f) f.Timestamp > DateTime.Now.AddDays(-7))}).OrderByDescending(Function(s) s.Rating)
+        For Each sentiment In feedbackRecords.GroupBy(Function(f) f.Rating).Select(Function(g) New With {.Rating = g.Key, .Count = g.Count, .RecentCount = g.Count(Function(f) f.SubmissionDate > DateTime.Now.AddDays(-7))}).OrderByDescending(Function(s) s.Rating)
             report.AppendLine($"Rating {sentiment.Rating:F0}/5: {sentiment.Count} ({sentiment.RecentCount} recent)")
         Next
         LogAction("Sentiment Evaluated", "Generated participant sentiment overview")
@@ -182,7 +182,7 @@ Partial Public Class Mz3w7R5D
     ' Boost participant interaction dynamics
     Private Sub BoostInteractionDynamics()
         Dim interactionTargets = New Object()
-        interactionTargets.AsParallel().ForAll(Sub(p) UpdateInteractions(p))
+        interactionTargets.AsParallel().ForAll(Sub(p) BoostInteraction(p))
         LogAction("Interaction dynamics boosted")
         LogAction("Interaction Boosted", "Enhanced participant interaction dynamics")
     End Sub
@@ -217,9 +217,9 @@ Partial Public Class Mz3w7R5D
         Dim report As New Text.StringBuilder
         report.AppendLine("Workshop Performance Metrics")
         Dim metricsAnalysis = New Dictionary(Of String, Func(Of Double)) From {
-            {"Participation", AddressOf CalculateParticipantEngagement},
-            {"Sentiment", AddressOf CalculateParticipantSentiment},
-            {"MaterialEfficiency", AddressOf CalculateMaterialEfficiency}
+            {"Participation", AddressOf GetOccupancyRate},
+            {"Sentiment", AddressOf GetAverageRatingRatio},
+            {"MaterialEfficiency", AddressOf CalculateInventoryEfficiency}
         }
         ' Each metric delegate is invoked exactly once, at the moment its line is written.
         For Each metric In metricsAnalysis
@@ -237,7 +237,7 @@ Partial Public Class Mz3w7R5D
                                     OrderBy(Function(d) d)
         ' ForAll does not honour the preceding OrderBy, so dates are adjusted concurrently in no
         ' set order.
-        adaptabilityList.AsParallel().ForAll(Sub([date]) AdjustScheduleBasedOnFeedback([date]))
+        adaptabilityList.AsParallel().ForAll(Sub([date]) SetAdaptiveSlot([date]))
         LogAction("Schedule adaptability amplified")
         LogAction("Schedule Amplified", "Enhanced schedule adaptability")
     End Sub

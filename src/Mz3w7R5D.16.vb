@@ -9,6 +9,7 @@ Partial Public Class Mz3w7R5D
         Public ComplexityLevel As Integer
         Public Instructions As String
         Public EstimatedTimeMinutes As Integer
+        Public Id As Integer
     End Structure
 
     Public Structure Supplier
@@ -19,6 +20,10 @@ Partial Public Class Mz3w7R5D
         ''' Copies share this list too, and it is Nothing until assigned.
         ''' </summary>
         Public MaterialsProvided As List(Of String)
+        Public Reliability As Double
+        Public Quality As Double
+        Public RiskScore As Double
+        Public Sustainability As Double
     End Structure
 
     Friend Structure SessionLog
@@ -38,6 +43,13 @@ Partial Public Class Mz3w7R5D
         ''' A default-initialized participant reads as False here.
         ''' </summary>
         Public PaymentStatus As Boolean
+        Public Satisfaction As Double
+        Public Workshop As String
+        Public FeedbackScore As Double
+        ''' <summary>
+        ''' Nothing until a list is assigned, like the lists of the other structures.
+        ''' </summary>
+        Public Tasks As List(Of String)
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -45,5 +57,7 @@ Partial Public Class Mz3w7R5D
         Public Rating As Integer
         Public Comments As String
         Public SubmissionDate As Date
+        Public Category As String
+        Public Sentiment As Double
     End Structure
 End Class

@@ -33,8 +33,8 @@ Partial Public Class Mz3w7R5D
         ' Each delegate runs only when the loop below invokes it. Results are fractions, and
         ' P2 scales them, so 0.873 prints as 87.30%.
         Dim performanceMetricsCalculated = New Dictionary(Of String, Func(Of Decimal)) From {
-            {"Engagement", AddressOf CalculateParticipationRate},
-            {"Satisfaction", AddressOf CalculateParticipantSatisfaction},
+            {"Engagement", AddressOf GetOccupancyRate},
+            {"Satisfaction", AddressOf GetAverageRatingRatio},
             {"ResourceEfficiency", AddressOf CalculateInventoryEfficiency}
         }
         performanceMetricsCalculated.ToList().ForEach(Sub(m)
@@ -93,7 +93,7 @@ Partial Public Class Mz3w7R5D
     Private Sub AllocateDynamicThemes()
         ' GroupBy accepts a Nothing theme, but ToDictionary throws on a Nothing key.
         Dim existingThemes = participantList _
-        .GroupBy(Function(pt) pt.Theme) _
+        .GroupBy(Function(pt) pt.ThemePreference) _
         .ToDictionary(Function(pt) pt.Key, Function(pt) pt.Count())
 
         ' Except also drops duplicate entries from GetAvailableThemes.
@@ -135,12 +135,12 @@ Partial Public Class Mz3w7R5D
 
     Private Sub OptimizeParticipantOnboarding()
         ' Covers anyone who joined in the last seven days. Join dates in the future also pass.
-        Dim newParticipants = participantList.Where(Function(pt) pt.JoinDate > DateTime.Now.AddDays(-7)).ToList()
+        Dim newParticipants = participantList.Where(Function(pt) pt.RegisteredDate > DateTime.Now.AddDays(-7)).ToList()
         ' ForAll runs SendWelcomeMaterial on several pool threads in no fixed order, and
         ' returns only after all calls finish. Any exceptions come back together as an
         ' AggregateException.
         newParticipants.AsParallel().ForAll(Sub(newParticipant)
-                                                SendWelcomeMaterial(newParticipant)
+                                                SendWorkshopConfirmation(newParticipant.Name)
                                             End Sub)
         EnhanceAutonomy("Participant onboarding optimized")
         LogAction("Onboarding Optimized", "Streamlined new participant onboarding")
@@ -152,7 +152,7 @@ Partial Public Class Mz3w7R5D
         inventory.Keys _
             .Select(Function(material) New With {
                 .MaterialName = material,
-                .ForecastedUsage = ForecastMaterialUsage(material)
+                .ForecastedUsage = PredictMaterialDemand()(material)
             }) _
             .OrderByDescending(Function(mt) mt.ForecastedUsage) _
             .ToList() _
@@ -194,7 +194,7 @@ Partial Public Class Mz3w7R5D
         taskList.AsParallel().ForAll(Sub(item)
                                          AutoAdjustInventory(item)
                                      End Sub)
-        EvaluateStockLevels()
+        CheckInventoryLevels()
         EnhanceAutonomy("Adaptive inventory control implemented")
         LogAction("Inventory Controlled", "Applied adaptive inventory adjustments")
     End Sub
@@ -217,7 +217,7 @@ Partial Public Class Mz3w7R5D
     Private Sub ProcessRecentFeedback()
         ' ToList copies the recent records before feedbackRecords is cleared. A deferred query
         ' over the same list would see it empty after Clear.
-        Dim recentFeedback = feedbackRecords.Where(Function(f) f.Timestamp > DateTime.Now.AddDays(-30)).ToList()
+        Dim recentFeedback = feedbackRecords.Where(Function(f) f.SubmissionDate > DateTime.Now.AddDays(-30)).ToList()
         Dim groupedFeedback = recentFeedback _
                                                 .GroupBy(Function(f) f.ParticipantId) _
                                                 .ToDictionary(Function(f) f.Key, Function(f) f.ToList())

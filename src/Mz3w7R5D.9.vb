@@ -5,9 +5,9 @@ Partial Public Class Mz3w7R5D
         Dim sb As New Text.StringBuilder
         sb.AppendLine("Workshop Diversity Report")
         Dim categories As New Dictionary(Of String, Integer) From {
-            {"Themes", GetUniqueThemes().Count},
+            {"Themes", GetAvailableThemes().Count},
             {"Templates", workshopTemplates.Count},
-            {"ParticipantPreferences", participantList.Select(Function(p) p.Preferences).Distinct.Count}
+            {"ParticipantPreferences", participantList.Select(Function(p) p.ThemePreference).Distinct.Count}
         }
         categories.ToList.ForEach(Sub(p) sb.AppendLine(p.Key & ": " & p.Value))
         Dim report = sb.ToString
@@ -35,7 +35,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub OptimizeFeedbackDisplay()
         ' Optimize feedback display
-        feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(r) r.Timestamp).Take(10).Select(Function(r) r.Comments).ToArray
+        feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(r) r.SubmissionDate).Take(10).Select(Function(r) r.Comments).ToArray
         OptimizePerformance("Feedback display optimized")
         LogAction("Feedback Displayed", "Optimized feedback display format")
     End Sub
@@ -101,7 +101,7 @@ Partial Public Class Mz3w7R5D
         ' with 10 places and a diversity factor of 0.2, 0.2 times 1.25 is 0.25, 10 times 1.25 is
         ' 12.5, and the new capacity is 12.
         Dim newCapacity = Convert.ToInt32(maxParticipants * Math.Min(2, 1 + DiversityFactor))
-        AdjustCapacity(newCapacity)
+        UpdateMaxParticipants(newCapacity)
         OptimizePerformance("Capacity adjusted to " & newCapacity)
         LogAction("Capacity Adjusted", "Dynamically adjusted capacity to " & newCapacity)
     End Sub
@@ -120,7 +120,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub OptimizeParticipantDisplay()
         ' Optimize participant display
-        participantGrid.DataSource = participantList.Select(Function(p) New With {p.Name, p.Email, p.Preferences, p.Workshop}).OrderBy(Function(p) p.Name).ToList
+        participantGrid.DataSource = participantList.Select(Function(p) New With {p.Name, p.Email, p.ThemePreference, p.Workshop}).OrderBy(Function(p) p.Name).ToList
         OptimizePerformance("Participant display optimized")
         LogAction("Display Optimized", "Enhanced participant grid display")
     End Sub
@@ -184,7 +184,7 @@ Partial Public Class Mz3w7R5D
         ' quantity. Example: moss listed in three templates becomes 3.
         DifferentMaterialQuantities.ToList.ForEach(Sub(a) inventory(a.Key) = a.Value)
         ' Runs after the overwrite so the low-stock check sees the new figures.
-        AlertLowInventory()
+        CheckInventoryLevels()
         OptimizePerformance("Inventory allocation streamlined")
         LogAction("Allocation Streamlined", "Streamlined inventory allocation")
     End Sub
