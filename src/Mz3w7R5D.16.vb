@@ -12,6 +12,7 @@ Partial Public Class Mz3w7R5D
         Public Themes As List(Of String)
         Public MaxParticipants As Integer
         Public Participants As Integer
+        Public Id As Integer
     End Structure
 
     Public Structure Supplier
@@ -28,6 +29,10 @@ Partial Public Class Mz3w7R5D
         Public Function SuppliedMaterialCount() As Integer
             Return MaterialsProvided.Count
         End Function
+        Public Reliability As Double
+        Public Quality As Double
+        Public RiskScore As Double
+        Public Sustainability As Double
     End Structure
 
     Friend Structure SessionLog
@@ -69,6 +74,13 @@ Partial Public Class Mz3w7R5D
         Public Function GetSatisfaction() As Double
             Return If(HasFeedback, Feedback.Average(Function(f) f.Rating), 0)
         End Function
+        Public Satisfaction As Double
+        Public Workshop As String
+        Public FeedbackScore As Double
+        ''' <summary>
+        ''' Nothing until a list is assigned, like the lists of the other structures.
+        ''' </summary>
+        Public Tasks As List(Of String)
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -78,5 +90,7 @@ Partial Public Class Mz3w7R5D
         Public SubmissionDate As Date
         Public Weight As Double
         Public WorkshopId As String
+        Public Category As String
+        Public Sentiment As Double
     End Structure
 End Class
