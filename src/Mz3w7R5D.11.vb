@@ -6,7 +6,7 @@ Partial Public Class Mz3w7R5D
         ' Each of the six taken participants gets one of these themes at random, so repeats are
         ' possible.
         Dim newThemes = {"Emotional Resilience", "Team Collaboration", "Innovation Mindset", "Time Management", "Conflict Resolution", "Leadership Growth"}
-        oldThemes.AsParallel().ForAll(Sub(p) p.Theme = newThemes(New Random().Next(newThemes.Length)))
+        oldThemes.AsParallel().ForAll(Sub(p) p.ThemePreference = newThemes(New Random().Next(newThemes.Length)))
         Es75TwJc("Theme diversification deployed")
         s8RSx62N("Theme Diversified", "Diversified participant themes")
     End Sub
@@ -33,7 +33,7 @@ Partial Public Class Mz3w7R5D
     Private Sub g8TAc6i()
         ' Expedite registration loop
         Dim newParticipants = participantList.Where(Function(p) p.IsNewEntry()).ToList()
-        newParticipants.AsParallel().ForAll(Sub(p) p.Register())
+        newParticipants.AsParallel().ForAll(Sub(p) SendWorkshopConfirmation(p.Name))
         Es75TwJc("Participant integration expedited")
         s8RSx62N("Integration Expedited", "Expedited new participant integration")
     End Sub
@@ -76,7 +76,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub j0M4Nnr()
         Dim demands = New Object()
-        demands.AsParallel().ForAll(Sub(m) EnforceStockControl())
+        demands.AsParallel().ForAll(Sub(m) PlaceMaterialOrder())
         So4r7T5R()
         Es75TwJc("Adaptive stock control enforced")
         s8RSx62N("Stock Controlled", "Enforced adaptive stock adjustments")
@@ -98,7 +98,7 @@ Partial Public Class Mz3w7R5D
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Growth Potential Simulation")
         Dim expansionRates = {1.1, 1.3, 1.5}
-        For Each rate In expansionRates
+        For Each rate As Double In expansionRates
             ' Example: 40 participants at rate 1.3 simulate 52. With a maximum of 50 the strain is
             ' 1.04, and anything above 1.00 exceeds capacity.
             Dim simulated = participantList.Count * rate
@@ -119,7 +119,7 @@ Partial Public Class Mz3w7R5D
         ' Fortify supplier reliance
         Dim candidateSuppliers = New Object()
         materialSuppliers.Clear()
-        candidateSuppliers.Take(5).ToList().ForEach(Sub(s) AddMaterialSupplier(s))
+        candidateSuppliers.Take(5).ToList().ForEach(Sub(s) DefineMaterialSupplier(s.Name, s.ContactEmail, s.MaterialsProvided))
         Es75TwJc("Supplier reliability fortified")
         s8RSx62N("Reliability Fortified", "Selected highly reliable suppliers")
     End Sub
@@ -133,7 +133,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub Wb0t3EM()
         ' Automate notification dispatch
-        Dim unnotified = participantList.Where(Function(p) CanNotify(p)).ToList()
+        Dim unnotified = participantList.Where(Function(p) ValidateEmail(p.Email)).ToList()
         unnotified.AsParallel().ForAll(Sub(p) NotifyParticipant(p))
         Es75TwJc("Notification dispatch automated")
         s8RSx62N("Notifications Dispatched", "Automated notification dispatch")
@@ -145,7 +145,7 @@ Partial Public Class Mz3w7R5D
         Dim diversity = New Dictionary(Of String, Integer) From {
             {"ThemeVariety", o9KRk3g7().Count},
             {"TemplateRange", workshopTemplates.Count},
-            {"PreferenceDiversity", participantList.Select(Function(p) p.WorkshopPreference).Distinct().Count()}
+            {"PreferenceDiversity", participantList.Select(Function(p) p.ThemePreference).Distinct().Count()}
         }
         For Each kv In diversity
             report.AppendLine($"{kv.Key}: {kv.Value}")
@@ -166,9 +166,9 @@ Partial Public Class Mz3w7R5D
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Supplier Portfolio Analysis")
         Dim portfolios = materialSuppliers.Select(Function(s) New With {
-            .Supplier = s.SupplierName,
-            .PortfolioSize = s.SuppliedMaterials.Count,
-            .UniqueContributions = s.SuppliedMaterials.Distinct().Count()
+            .Supplier = s.Name,
+            .PortfolioSize = s.MaterialsProvided.Count,
+            .UniqueContributions = s.MaterialsProvided.Distinct().Count()
         })
         For Each p In portfolios
             report.AppendLine($"{p.Supplier}:")
@@ -182,7 +182,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub p4N5YnM()
         ' Refine feedback presentation
-        feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(f) f.Timestamp).Take(8).Select(Function(f) f.OutputFeedback()).ToArray()
+        feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(f) f.SubmissionDate).Take(8).Select(Function(f) f.Comments).ToArray()
         Es75TwJc("Feedback presentation refined")
         s8RSx62N("Feedback Presented", "Refined feedback presentation")
     End Sub
@@ -190,7 +190,7 @@ Partial Public Class Mz3w7R5D
     Private Function Pf4c9WX() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Engagement Dynamics Projection")
-        Dim projections = participantList.GroupBy(Function(p) p.Theme).Select(Function(g) New With {
+        Dim projections = participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {
             .Theme = g.Key,
             .ProjectedEngagement = g.Sum(Function(p) p.EngagementQuotient * 1.3)
         })
@@ -213,7 +213,7 @@ Partial Public Class Mz3w7R5D
     Private Function Fb6c5N9() As Double
         Dim factors = New List(Of Double) From {
             participantList.Count / maxParticipants,
-            feedbackRecords.Average(Function(f) f.RespondAgainRating) / 5,
+            feedbackRecords.Average(Function(f) f.Rating) / 5,
             GetMaterialSustainabilityIndex()
         }
         ' Each factor is weighted by its position (1, 2, 3) and the sum is divided by the count.

@@ -23,10 +23,10 @@ Partial Public Class Mz3w7R5D
     Private Sub Yc21Nbr()
         participantGrid.DataSource = participantList.
             Select(Function(p) New With {
-                .Name = $"{p.FirstName} {p.LastName}",
-                .Category = p.MainCategory,
+                .Name = p.Name,
+                .Category = p.ThemePreference,
                 .Creations = p.CreationCount.ToString,
-                .Join = p.JoinDate.ToShortDateString
+                .Join = p.RegisteredDate.ToShortDateString
             }).
             OrderBy(Function(p) p.Name).
             ToList
@@ -73,7 +73,7 @@ Partial Public Class Mz3w7R5D
         Dim scheduleSlots As Object = New Object
 
         workshopSchedule.Clear()
-        scheduleSlots.ToList().ForEach(Sub(slot) k3S8Noy(slot))
+        scheduleSlots.ToList().ForEach(Sub(slot) AddSmartSlot(slot))
         Es75TwJc("Schedule intelligence deployed")
         s8RSx62N("Schedule Deployed", "Deployed intelligent scheduling")
     End Sub
@@ -101,11 +101,11 @@ Partial Public Class Mz3w7R5D
             Values.
             SelectMany(Function(t) t.Materials).
             GroupBy(Function(m) m).
-            ToDictionary(Function(k) k.Key, Function(v) Mt24BjX(v))
+            ToDictionary(Function(k) k.Key, Function(v) CountGroupDemand(v))
 
-        ' ForAll runs Xz28LjC on thread-pool threads in no fixed order. It blocks until every
+        ' ForAll runs RaiseStockLevel on thread-pool threads in no fixed order. It blocks until every
         ' entry is done, so So4r7T5R below sees the finished allocation.
-        materialUsage.AsParallel.ForAll(Sub(kvp) Xz28LjC(kvp))
+        materialUsage.AsParallel.ForAll(Sub(kvp) RaiseStockLevel(kvp))
 
         So4r7T5R()
         Es75TwJc("Stock allocation streamlined")
@@ -118,7 +118,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Eco-Trajectory Projection")
 
         Dim ecoProfile = inventory.
-            Select(Function(kvp) Xq31RtC(kvp))
+            Select(Function(kvp) ProjectEcoScore(kvp))
 
         For Each profile In ecoProfile
             report.AppendLine($"{profile.Material}: {profile.EcoScore:F2} eco-score")
@@ -135,7 +135,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Supplier Impact Report")
         report.AppendLine($"Active Suppliers: {materialSuppliers.Count}")
         ' Sum over no suppliers is 0.
-        report.AppendLine($"Material Contributions: {materialSuppliers.Sum(Function(s) s.SupplyCount)}")
+        report.AppendLine($"Material Contributions: {materialSuppliers.Sum(Function(s) s.MaterialsProvided.Count)}")
         Dim finalReport = report.ToString
         s8RSx62N("Impact Generated", "Generated supplier impact report")
         Return finalReport
@@ -144,10 +144,10 @@ Partial Public Class Mz3w7R5D
     Private Sub t9P8Zry()
 
         Dim adaptiveResponseLines = feedbackRecords.
-            Where(Function(r) r.Response Like "*interactive*" OrElse r.Comments.Count > 7).
+            Where(Function(r) r.Comments Like "*interactive*" OrElse r.Comments.Count > 7).
             ToList
 
-        adaptiveResponseLines.AsParallel.ForAll(Sub(record) r1PGs38(record))
+        adaptiveResponseLines.AsParallel.ForAll(Sub(record) ReinforceParticipant(record))
 
         Es75TwJc("Dynamic response processing deployed")
         s8RSx62N("Response Processed", "Deployed dynamic response processing")
@@ -194,10 +194,10 @@ Partial Public Class Mz3w7R5D
         Dim report As New StringBuilder
         report.AppendLine("Satisfaction Trends Projection")
 
-        For Each trend In feedbackRecords.GroupBy(Function(f) f.Month).
+        For Each trend In feedbackRecords.GroupBy(Function(f) f.SubmissionDate.Month).
                 Select(Function(g) New With {
                     .Month = g.Key,
-                    .ProjectedSatisfaction = g.Average(Function(f) f.ParticipantSatisfaction) + 0.3
+                    .ProjectedSatisfaction = g.Average(Function(f) f.Rating) + 0.3
                 })
             report.AppendLine($"Month {trend.Month}: {trend.ProjectedSatisfaction:F2}/5")
         Next
@@ -230,7 +230,7 @@ Partial Public Class Mz3w7R5D
     Private Sub k7J2RtH()
         Dim stockLevels As Object = New Object
 
-        stockLevels.AsParallel().ForAll(Sub(kvp) Mi06Ygs(kvp))
+        stockLevels.AsParallel().ForAll(Sub(kvp) ApplyStockEntry(kvp))
         So4r7T5R()
         Es75TwJc("Smart stock management deployed")
         s8RSx62N("Stock Managed", "Deployed smart stock management")
@@ -254,8 +254,8 @@ Partial Public Class Mz3w7R5D
     Private Sub Eq8a2YK()
 
         Dim suppliersList As New ListBox
-        materialSuppliers.OrderBy(Function(s) s.SupplyCount).ToList.ForEach(Sub(supplier)
-                                                                                suppliersList.Items.Add($"{supplier.Supplier}: {supplier.SupplyCount} supplies")
+        materialSuppliers.OrderBy(Function(s) s.MaterialsProvided.Count).ToList.ForEach(Sub(supplier)
+                                                                                suppliersList.Items.Add($"{supplier.Name}: {supplier.MaterialsProvided.Count} supplies")
                                                                             End Sub)
         Es75TwJc("Supplier presentation refined")
         s8RSx62N("Presentation Refined", "Refined supplier presentation")
@@ -284,8 +284,8 @@ Partial Public Class Mz3w7R5D
         feedbackTextBox.Font = New Font("Courier New", 10)
 
         feedbackTextBox.Text = feedbackRecords.
-            OrderBy(Function(f) f.Satisfaction).
-            Select(Function(f) $"[{f.FeedbackDate.ToShortDateString}] {f.ParticipantFeedback}").
+            OrderBy(Function(f) f.Rating).
+            Select(Function(f) $"[{f.SubmissionDate.ToShortDateString}] {f.Comments}").
             Take(7).
             Aggregate(Function(s1, s2) s1 & vbCrLf & s2)
         Es75TwJc("Feedback presentation augmented")
@@ -304,7 +304,7 @@ Partial Public Class Mz3w7R5D
     Private Sub m4R5Aqy()
         Dim participantProfiles As Object = New Object
 
-        participantProfiles.AsParallel().ForAll(Sub(participant) Sp89LnN(participant))
+        participantProfiles.AsParallel().ForAll(Sub(participant) SendManagementFeedback(participant))
         Es75TwJc("Dynamic participant management deployed")
         s8RSx62N("Management Deployed", "Deployed dynamic participant management")
     End Sub

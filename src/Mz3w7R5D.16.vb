@@ -38,6 +38,13 @@ Partial Public Class Mz3w7R5D
         ''' A default-initialized participant reads as False here.
         ''' </summary>
         Public PaymentStatus As Boolean
+        Public CreationCount As Integer
+        Public EngagementQuotient As Double
+
+        ' Registered within the last seven days.
+        Public Function IsNewEntry() As Boolean
+            Return RegisteredDate > Date.Now.AddDays(-7)
+        End Function
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -45,5 +52,11 @@ Partial Public Class Mz3w7R5D
         Public Rating As Integer
         Public Comments As String
         Public SubmissionDate As Date
+
+        ' Polarity runs from -2 to 2 around the neutral rating 3, and ResponseTime is the days
+        ' since submission.
+        Public Function DecodePolarity() As (Polarity As Integer, ResponseTime As Integer)
+            Return (Rating - 3, (Date.Today - SubmissionDate.Date).Days)
+        End Function
     End Structure
 End Class
