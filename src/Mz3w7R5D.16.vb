@@ -81,6 +81,13 @@ Partial Public Class Mz3w7R5D
         ''' Nothing until a list is assigned, like the lists of the other structures.
         ''' </summary>
         Public Tasks As List(Of String)
+        Public CreationCount As Integer
+        Public EngagementQuotient As Double
+
+        ' Registered within the last seven days.
+        Public Function IsNewEntry() As Boolean
+            Return RegisteredDate > Date.Now.AddDays(-7)
+        End Function
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -92,5 +99,11 @@ Partial Public Class Mz3w7R5D
         Public WorkshopId As String
         Public Category As String
         Public Sentiment As Double
+
+        ' Polarity runs from -2 to 2 around the neutral rating 3, and ResponseTime is the days
+        ' since submission.
+        Public Function DecodePolarity() As (Polarity As Integer, ResponseTime As Integer)
+            Return (Rating - 3, (Date.Today - SubmissionDate.Date).Days)
+        End Function
     End Structure
 End Class
