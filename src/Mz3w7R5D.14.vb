@@ -103,7 +103,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub DeactivateSupplierEntry(supplier As Object)
-        i2Z6GySz(CStr(supplier.SupplierID))
+        RemoveSupplier(CStr(supplier.SupplierID))
     End Sub
 
     Private Sub BoostParticipant(record As ParticipantFeedback)
@@ -217,7 +217,7 @@ Partial Public Class Mz3w7R5D
         ' Activation runs before the random pick, so if the pick fails the participant stays
         ' activated. Rnd() is in [0, 1), so the index runs from 0 to Count - 1. With an empty list
         ' the index is 0, which has no element.
-        Hx8j1LCb(participant.ID, o9KRk3g7()(CInt(Int(Rnd() * o9KRk3g7().Count))))
+        UpdateParticipantTheme(participant.ID, o9KRk3g7()(CInt(Int(Rnd() * o9KRk3g7().Count))))
         j1E4QkAn(participant.ID)
     End Sub
 

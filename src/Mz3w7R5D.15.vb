@@ -3,14 +3,14 @@ Partial Public Class Mz3w7R5D
     Private Sub GenerateSupplyForecastInsights()
         ' Each participant adds 0.04 to their theme, so five participants sharing a theme give
         ' 0.20. Keys are theme names, not participant names.
-        Dim themeDemand As Dictionary(Of String, Double) = participants.GroupBy(Function(participant) participant.ThemePreference) _
+        Dim themeDemand As Dictionary(Of String, Double) = participantList.GroupBy(Function(participant) participant.ThemePreference) _
             .Select(Function(themeGroup) New KeyValuePair(Of String, Double)(themeGroup.Key, themeGroup.Count() * 0.04)) _
             .ToDictionary(Function(pair) pair.Key, Function(pair) pair.Value)
 
 
         ' Keys are participant names, so two participants with the same name make ToDictionary
         ' throw.
-        Dim participantScores As Dictionary(Of String, Double) = participants.ToDictionary(
+        Dim participantScores As Dictionary(Of String, Double) = participantList.ToDictionary(
             Function(participant) participant.Name,
             Function(participant) If(participant.ThemePreference.Contains("Botanical"), 0.88, 0.58)
         )
@@ -61,7 +61,7 @@ Partial Public Class Mz3w7R5D
 
 
         ' Keyed by participant name like the scores above, so duplicate names throw here too.
-        Dim anticipatedNeeds As Dictionary(Of String, Double) = participants.Where(Function(participant) themeDemand.ContainsKey(participant.ThemePreference)).ToDictionary(
+        Dim anticipatedNeeds As Dictionary(Of String, Double) = participantList.Where(Function(participant) themeDemand.ContainsKey(participant.ThemePreference)).ToDictionary(
             Function(participant) participant.Name,
             Function(participant) themeDemand(participant.ThemePreference)
         )
@@ -120,7 +120,7 @@ Partial Public Class Mz3w7R5D
         vhA.Add(prefix & "Enhanced Usage Patterns Analysis:")
         vhA.Add("-------------------------------------")
 
-        For Each template As KeyValuePair(Of String, WorkshopTemplate) In Templates
+        For Each template As KeyValuePair(Of String, WorkshopTemplate) In workshopTemplates
             Dim templateName As String = template.Key
             Dim complexity As Int32 = template.Value.ComplexityLevel
             ' Lowered so the supplier match below ignores case. Grouping still uses each

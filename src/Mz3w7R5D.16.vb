@@ -19,6 +19,7 @@ Partial Public Class Mz3w7R5D
         ''' Copies share this list too, and it is Nothing until assigned.
         ''' </summary>
         Public MaterialsProvided As List(Of String)
+        Public Account As String
     End Structure
 
     Friend Structure SessionLog
