@@ -33,6 +33,7 @@ Partial Public Class Mz3w7R5D
         Public Quality As Double
         Public RiskScore As Double
         Public Sustainability As Double
+        Public Account As String
     End Structure
 
     Friend Structure SessionLog
