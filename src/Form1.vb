@@ -32,7 +32,7 @@ Partial Public Class Form1
             ' Matching is an ordinal, case-sensitive substring test, so a name also matches
             ' inside longer words or names. Two matching comments scored 4 and 5 give (4 + 5)
             ' * 10 = 90 points.
-            Dim score = feedbackRecords.Where(Function(f) f.Comment.Contains(tm.Name)).Sum(Function(f) f.Score) * 10
+            Dim score = feedbackRecords.Where(Function(f) f.Comments.Contains(tm.Name)).Sum(Function(f) f.Rating) * 10
             report.AppendLine($"{tm.Name}: {score} points")
         Next
         Dim reportContent = report.ToString()
@@ -90,7 +90,7 @@ Partial Public Class Form1
         report.AppendLine("Feedback Trend Analysis")
         ' The key is the full DateTime, time included, so records from the same day with
         ' different times become separate rows.
-        Dim trends = feedbackRecords.GroupBy(Function(f) f.Date).Select(Function(g) New With {.Date = g.Key, .AverageRating = g.Average(Function(r) r.Score)})
+        Dim trends = feedbackRecords.GroupBy(Function(f) f.SubmissionDate).Select(Function(g) New With {.Date = g.Key, .AverageRating = g.Average(Function(r) r.Rating)})
         For Each trend In trends.OrderBy(Function(t) t.Date)
             report.AppendLine($"{trend.Date:MM/dd/yyyy}: {trend.AverageRating:F2}/5")
         Next
@@ -180,7 +180,7 @@ Partial Public Class Form1
         ' Records are grouped by comment text, so each distinct comment counts as one
         ' participant. The result is an average of averages: comment A scored 4 and 5 (4.5)
         ' and comment B scored 3 give 3.75, not the plain mean of 4.0.
-        Dim avgSatisfaction = feedbackRecords.GroupBy(Function(f) f.Comment).Select(Function(g) g.Average(Function(f) f.Score))
+        Dim avgSatisfaction = feedbackRecords.GroupBy(Function(f) f.Comments).Select(Function(g) g.Average(Function(f) f.Rating))
         ' An empty feedback list prints 0.00 instead of throwing from Average.
         report.AppendLine($"Average Satisfaction: {If(avgSatisfaction.Any(), avgSatisfaction.Average(), 0):F2}/5")
         ' Only a per-comment average strictly above 4 counts, so an average of exactly 4.0 is
@@ -195,7 +195,7 @@ Partial Public Class Form1
     ' 15. Dynamic Feedback Collection and Display
     Private Sub ShowDynamicFeedback()
         ' Use LINQ to aggregate and format feedback records
-        feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Score > 3).OrderByDescending(Function(f) f.Score).Select(Function(f) $"{f.Comment} (Score: {f.Score})").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
+        feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Rating > 3).OrderByDescending(Function(f) f.Rating).Select(Function(f) $"{f.Comments} (Score: {f.Rating})").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
         NotifyStatus("Dynamic feedback implemented")
         LogAction("Feedback Dynamic", "Applied dynamic feedback display")
     End Sub
@@ -207,7 +207,7 @@ Partial Public Class Form1
         report.AppendLine($"Unique Templates: {workshopTemplates.Count}")
         report.AppendLine($"Theme Variety: {UniqueThemesCount().Count}")
         ' Comments differing only in case or spacing count as distinct.
-        report.AppendLine($"Feedback Diversity: {feedbackRecords.Select(Function(f) f.Comment).Distinct().Count()}")
+        report.AppendLine($"Feedback Diversity: {feedbackRecords.Select(Function(f) f.Comments).Distinct().Count()}")
         Dim reportContent = report.ToString()
         LogAction("Innovation Reported", "Generated workshop innovation report")
         Return reportContent
@@ -290,7 +290,7 @@ Partial Public Class Form1
     ' Prioritizes feedback by sorting and taking the top 10 entries.
     Private Sub PrioritizeFeedback()
         ' Use LINQ to sort and take the top 10 feedback entries
-        Dim prioritizedFeedback = feedbackRecords.OrderByDescending(Function(f) f.Score).Take(10).ToList()
+        Dim prioritizedFeedback = feedbackRecords.OrderByDescending(Function(f) f.Rating).Take(10).ToList()
         ' The top ten were materialized into a list first, so clearing the field does not
         ' empty them. Every record outside the top ten is dropped for good. Equal scores keep
         ' their original order because OrderByDescending is stable.
@@ -334,11 +334,100 @@ Partial Public Class Form1
         ' This local shadows the field of the same name, which is why the field is reached
         ' through Me on the next line. Each call appends a fresh record for every participant
         ' scoring 4 or more, so repeated calls add repeats.
-        Dim feedbackRecords = participantList.Where(Function(tm) tm.EngagementScore >= 4).Select(Function(tm) New FeedbackRecord With {.Date = DateTime.Now, .Comment = $"Fantastic energy level! Score: {tm.EngagementScore}", .Score = CInt(tm.EngagementScore)}).ToList()
+        Dim feedbackRecords = participantList.Where(Function(tm) tm.EngagementScore >= 4).Select(Function(tm) New FeedbackRecord With {.SubmissionDate = DateTime.Now, .Comments = $"Fantastic energy level! Score: {tm.EngagementScore}", .Rating = CInt(tm.EngagementScore)}).ToList()
         feedbackRecords.ForEach(Sub(f) Me.feedbackRecords.Add(f))
         NotifyStatus("Smart feedback implemented")
         LogAction("Smart Feedback", "Generated smart feedback for participants")
 
     End Sub
+
+    Private Sub LogAction(ByVal activity As String, ByVal details As String)
+        logDisplay.AppendText($"[{DateTime.Now:MM/dd/yyyy HH:mm}] {activity}: {details}{vbCrLf}")
+    End Sub
+
+    ' Form1 has no status label, so the latest notice shows in the window's title bar.
+    Private Sub NotifyStatus(ByVal message As String)
+        Text = message
+    End Sub
+
+    Private Sub DisplayInventory()
+        inventoryListBox.Items.Clear()
+        For Each item In inventory
+            inventoryListBox.Items.Add($"{item.Key}: {item.Value}")
+        Next
+    End Sub
+
+    Private Function GetInventory() As Dictionary(Of String, Integer)
+        Return inventory
+    End Function
+
+    ' The workshop runs the template picked in the selector. A date already taken keeps its workshop.
+    Private Sub ScheduleWorkshop(ByVal workshopDate As DateTime)
+        If Not workshopSchedule.ContainsKey(workshopDate) Then
+            workshopSchedule.Add(workshopDate, templateSelector.Text)
+            LogAction("Workshop Scheduled", $"New workshop scheduled for {workshopDate:MM/dd/yyyy}")
+        End If
+    End Sub
+
+    ' Orders 50 units, the main window's order size, of each material the supplier lists that is
+    ' below the threshold. A material an earlier supplier restocked is no longer below it.
+    Private Sub SourceMaterials(ByVal supplier As MaterialSupplier)
+        For Each material In supplier.MaterialsProvided.Where(Function(m) inventory.ContainsKey(m) AndAlso inventory(m) < inventoryThreshold)
+            inventory(material) += 50
+            LogAction("Material Order", $"Ordered 50 units of {material} from {supplier.Name}")
+        Next
+    End Sub
+
+    ' Sets aside one set of the scheduled template's materials per participant. It runs on a pool
+    ' thread beside the other dates while the UI thread waits, so it touches no control and holds the
+    ' inventory lock.
+    Private Sub AdvanceWorkshopPlan(ByVal workshopDate As DateTime)
+        Dim template As WorkshopTemplate = Nothing
+        If workshopTemplates.TryGetValue(workshopSchedule(workshopDate), template) AndAlso template.Materials IsNot Nothing Then
+            SyncLock inventory
+                For Each material In template.Materials.Where(Function(m) inventory.ContainsKey(m))
+                    inventory(material) = Math.Max(0, inventory(material) - participantList.Count)
+                Next
+            End SyncLock
+        End If
+    End Sub
+
+    ' The main window's weighting: the fill rate once, feedback per participant twice and scheduled
+    ' workshops per ten three times.
+    Private Function CalculateWorkshopPopularity() As Double
+        Dim score = participantList.Count / maxParticipants + 2 * feedbackRecords.Count / Math.Max(1, participantList.Count) + 3 * workshopSchedule.Count / 10.0
+        Return Math.Round(score, 2)
+    End Function
+
+    ' A percentage: the mean of the fill rate, the average stock against the threshold and the
+    ' average rating out of 5. Average throws when inventory or feedbackRecords is empty.
+    Private Function GenerateWorkshopEfficiencyReport() As Double
+        Dim metrics = {participantList.Count / maxParticipants, inventory.Values.Average() / inventoryThreshold, feedbackRecords.Average(Function(f) f.Rating) / 5}
+        Return Math.Round(metrics.Average() * 100, 2)
+    End Function
+
+    ' The lines are joined with vbCrLf on every platform, so the text after the last carriage
+    ' return, all that the health report shows, is the overall line.
+    Private Function AssessWorkshopRisks() As String
+        Dim risks As New Dictionary(Of String, Double) From {
+            {"Low Inventory", If(inventory.Values.Any(Function(v) v < inventoryThreshold), 0.8, 0.1)},
+            {"Overcapacity", If(participantList.Count > maxParticipants * 0.9, 0.7, 0.2)},
+            {"Low Feedback", If(feedbackRecords.Count < participantList.Count, 0.6, 0.1)}
+        }
+        Dim lines As New List(Of String) From {"Workshop Risk Assessment"}
+        lines.AddRange(risks.Select(Function(r) $"{r.Key}: {r.Value:P0} risk"))
+        lines.Add($"Overall Risk: {risks.Values.Average():P0}")
+        Return String.Join(vbCrLf, lines)
+    End Function
+
+    ' Ready when every material is above the threshold, the level the inventory display calls High.
+    Private Function IsInventoryReadyForScaling() As Boolean
+        Return inventory.Values.All(Function(v) v > inventoryThreshold)
+    End Function
+
+    ' The themes of the scheduled workshops, each once. The caller counts them.
+    Private Function UniqueThemesCount() As List(Of String)
+        Return workshopSchedule.Values.Distinct().ToList()
+    End Function
 
 End Class

@@ -9,6 +9,8 @@ Partial Public Class Mz3w7R5D
         Public ComplexityLevel As Integer
         Public Instructions As String
         Public EstimatedTimeMinutes As Integer
+        Public Temperature As String
+        Public PreferredTime As TimeSpan
     End Structure
 
     Public Structure Supplier
@@ -38,6 +40,9 @@ Partial Public Class Mz3w7R5D
         ''' A default-initialized participant reads as False here.
         ''' </summary>
         Public PaymentStatus As Boolean
+        Public FeedbackPoints As Integer
+        Public FavoriteTheme As String
+        Public EngagementScore As Double
     End Structure
 
     Friend Structure ParticipantFeedback
