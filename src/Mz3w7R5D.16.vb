@@ -13,6 +13,8 @@ Partial Public Class Mz3w7R5D
         Public MaxParticipants As Integer
         Public Participants As Integer
         Public Id As Integer
+        Public Temperature As String
+        Public PreferredTime As TimeSpan
     End Structure
 
     Public Structure Supplier
@@ -89,6 +91,9 @@ Partial Public Class Mz3w7R5D
         Public Function IsNewEntry() As Boolean
             Return RegisteredDate > Date.Now.AddDays(-7)
         End Function
+        Public FeedbackPoints As Integer
+        Public FavoriteTheme As String
+        Public EngagementScore As Double
     End Structure
 
     Friend Structure ParticipantFeedback
