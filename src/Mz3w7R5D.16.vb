@@ -9,6 +9,22 @@ Partial Public Class Mz3w7R5D
         Public ComplexityLevel As Integer
         Public Instructions As String
         Public EstimatedTimeMinutes As Integer
+        Public IsCustomTemplate As Boolean
+        ''' <summary>
+        ''' Cost of each material per participant. Nothing until assigned.
+        ''' </summary>
+        Public MaterialCosts As Dictionary(Of String, Decimal)
+        Public ReadOnly Property MaterialNeeds As List(Of String)
+            Get
+                Return Materials
+            End Get
+        End Property
+        ''' <summary>
+        ''' What one participant's materials cost; 0 while no costs are recorded.
+        ''' </summary>
+        Public Function CalculateBaseCost() As Decimal
+            Return If(MaterialCosts Is Nothing, 0D, MaterialCosts.Values.Sum())
+        End Function
     End Structure
 
     Public Structure Supplier
@@ -19,6 +35,13 @@ Partial Public Class Mz3w7R5D
         ''' Copies share this list too, and it is Nothing until assigned.
         ''' </summary>
         Public MaterialsProvided As List(Of String)
+        Public Rating As Double
+        Public LastDelivery As Date
+        Public ReadOnly Property MaterialInfo As List(Of String)
+            Get
+                Return MaterialsProvided
+            End Get
+        End Property
     End Structure
 
     Friend Structure SessionLog
@@ -38,6 +61,7 @@ Partial Public Class Mz3w7R5D
         ''' A default-initialized participant reads as False here.
         ''' </summary>
         Public PaymentStatus As Boolean
+        Public Experience As Integer
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -45,5 +69,8 @@ Partial Public Class Mz3w7R5D
         Public Rating As Integer
         Public Comments As String
         Public SubmissionDate As Date
+        Public ID As Integer
+        Public Description As String
+        Public Priority As Integer
     End Structure
 End Class

@@ -12,7 +12,7 @@ Partial Public Class WorkshopManager
     Private Sub ApplySmartInventoryManagement()
         ' Parallel update of inventory items
         inventory.Select(Function(item) New KeyValuePair(Of String, Integer)(item.Key, item.Value + 1)) _
-              .AsParallel().ForAll(Sub(item)
+              .ToList().AsParallel().ForAll(Sub(item)
                                        inventory(item.Key) = item.Value
                                    End Sub)
 
@@ -116,12 +116,14 @@ Partial Public Class WorkshopManager
     ''' </summary>
     Private Sub ApplyDynamicParticipantManagement()
         ' Update participants in parallel
-        participantList.AsParallel().ForAll(Sub(participant)
+        Enumerable.Range(0, participantList.Count).AsParallel().ForAll(Sub(i)
+                                                Dim participant As Participant = participantList(i)
                                                 ' Calculate new experience based on current experience
                                                 Dim newExperience As Decimal = participant.Experience * 1.1D
 
                                                 ' Update participant experience
                                                 participant.Experience = newExperience
+                                                participantList(i) = participant
                                             End Sub)
 
         ' ForAll blocks until every participant is processed, so the status and log only follow

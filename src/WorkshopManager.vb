@@ -15,14 +15,14 @@ Partial Public Class WorkshopManager
     Private Function GenerateParticipantJourneyMap() As String
         Dim journeyMap As New System.Text.StringBuilder()
         journeyMap.AppendLine("Participant Journey Map")
-        For Each participant In participantList
+        For Each participant As Participant In participantList
             journeyMap.AppendLine($"{participant.Name}:")
             ' In a custom format "/" is the current culture's date separator, so the output is not
             ' always slash-separated.
             journeyMap.AppendLine($" - Registered: {participant.RegisteredDate:MM/dd/yyyy}")
             journeyMap.AppendLine($" - Theme: {participant.ThemePreference}")
             journeyMap.AppendLine($" - Paid: {participant.PaymentStatus}")
-            journeyMap.AppendLine($" - Feedback: {feedbackRecords.Any(Function(f) f.ParticipantID = participant.ParticipantID)}")
+            journeyMap.AppendLine($" - Feedback: {feedbackRecords.Any(Function(f) f.ParticipantID = participant.ID)}")
         Next
         Dim report As String = journeyMap.ToString()
         LogActivity("Journey Mapped", "Generated participant journey map")
@@ -74,7 +74,7 @@ Partial Public Class WorkshopManager
         usageTrends.AppendLine("Material Usage Trend Analysis")
         Dim materials As Dictionary(Of String, Integer) = inventory.Keys.ToDictionary(
         Function(material) material,
-        Function(material) sessionLogs.Count(Function(log) log.Details.Contains(material)))
+        Function(material) sessionLogs.AsEnumerable().Count(Function(log) log.Details.Contains(material)))
         ' The sort is stable, so materials with equal counts keep the dictionary's enumeration
         ' order.
         For Each material In materials.OrderByDescending(Function(entry) entry.Value)
@@ -181,8 +181,8 @@ Partial Public Class WorkshopManager
         participantList.ForEach(Sub(participant)
                                     ' Assigning through the indexer overwrites a duplicate
                                     ' ParticipantID instead of throwing, as Add would.
-                                    participantActivity(participant.ParticipantID) = New List(Of String)()
-                                    RegisterActivity(participant.ParticipantID, "Logged In")
+                                    participantActivity(participant.ID) = New List(Of String)()
+                                    RegisterActivity(participant.ID, "Logged In")
                                 End Sub)
         UpdateWorkshopStatus($"Participant tracking enhanced")
         LogActivity("Tracking Enhanced", "Improved participant activity tracking")
@@ -212,7 +212,7 @@ Partial Public Class WorkshopManager
         ' Sort materialSuppliers collection based on their ratings in descending order
         Dim sortedSuppliers = materialSuppliers _
             .Select(Function(supplier) New With {Key supplier, Key supplier.Rating}) _
-            .OrderByDescending(Function(entry) entry.Rating)
+            .OrderByDescending(Function(entry) entry.Rating).ToList()
 
         ' Clear the current list
         materialSuppliers.Clear()
@@ -252,9 +252,9 @@ Partial Public Class WorkshopManager
     Private Function GenerateParticipantFeedbackMap() As String
         Dim feedbackMap As New System.Text.StringBuilder()
         feedbackMap.AppendLine("Participant Feedback Map")
-        For Each participant In participantList
+        For Each participant As Participant In participantList
             ' Only the first matching record is shown, even if a participant has several.
-            Dim feedback = feedbackRecords.FirstOrDefault(Function(f) f.ParticipantID = participant.ParticipantID)
+            Dim feedback = feedbackRecords.FirstOrDefault(Function(f) f.ParticipantID = participant.ID)
             feedbackMap.AppendLine($"{participant.Name}: {If(feedback.ParticipantID IsNot Nothing, feedback.Rating, "No Feedback")}")
         Next
         Dim report As String = feedbackMap.ToString()
@@ -303,5 +303,84 @@ Partial Public Class WorkshopManager
         UpdateWorkshopStatus($"Smart inventory implemented")
         LogActivity("Smart Inventory", "Adjusted inventory based on demand forecast")
     End Sub
+
+    Private Sub LogActivity(ByVal activity As String, ByVal details As String)
+        sessionLogs.Add(New SessionLog With {
+            .SessionDate = DateTime.Now,
+            .Activity = activity,
+            .Details = details,
+            .UserID = Environment.UserName
+        })
+    End Sub
+
+    ' The manager has no status label, so the status goes to the console like its other notices.
+    Private Sub UpdateWorkshopStatus(ByVal message As String)
+        Console.WriteLine($"Workshop Status: {message}")
+    End Sub
+
+    ' Declared here so the bare name no longer binds to the System.Data.UpdateStatus enum.
+    Private Sub UpdateStatus(ByVal message As String)
+        UpdateWorkshopStatus(message)
+    End Sub
+
+    Private Sub RefreshInventoryDisplay()
+        inventoryListBox.Items.Clear()
+        For Each item In inventory
+            inventoryListBox.Items.Add($"{item.Key}: {item.Value}")
+        Next
+    End Sub
+
+    ' Logged under the participant's ID, so an activity can be traced to who did it.
+    Private Sub RegisterActivity(ByVal participantID As String, ByVal activity As String)
+        sessionLogs.Add(New SessionLog With {
+            .SessionDate = DateTime.Now,
+            .Activity = activity,
+            .Details = $"Participant {participantID}: {activity}",
+            .UserID = participantID
+        })
+    End Sub
+
+    ' Every registered participant is expected to pay the Standard tier.
+    Private Function CalculateExpectedRevenue() As Decimal
+        Return participantList.Count * pricingTiers("Standard")
+    End Function
+
+    ' Each template a participant may build needs its materials once per participant and level of
+    ' complexity, as the main window estimates them.
+    Private Function PredictInventoryNeeds() As Dictionary(Of String, Integer)
+        Dim needs As New Dictionary(Of String, Integer)
+        For Each template In workshopTemplates.Values
+            For Each material In template.MaterialNeeds
+                If Not needs.ContainsKey(material) Then needs(material) = 0
+                needs(material) += participantList.Count * template.ComplexityLevel
+            Next
+        Next
+        Return needs
+    End Function
+
+    ' Puts back the standard templates; a kept template of the same name stays as it is.
+    Private Sub LoadWorkshopTemplates()
+        Dim standardTemplates As New List(Of WorkshopTemplate) From {
+            New WorkshopTemplate With {.TemplateName = "Botanical Bliss", .Materials = New List(Of String) From {"Glass Container", "Succulents", "Moss"}, .ComplexityLevel = 1, .Instructions = "Layer moss, add succulents, seal container", .EstimatedTimeMinutes = 60},
+            New WorkshopTemplate With {.TemplateName = "Desert Oasis", .Materials = New List(Of String) From {"Glass Container", "Pebbles", "Succulents"}, .ComplexityLevel = 2, .Instructions = "Arrange pebbles, plant succulents, add sand", .EstimatedTimeMinutes = 75}
+        }
+        For Each template In standardTemplates
+            If Not workshopTemplates.ContainsKey(template.TemplateName) Then workshopTemplates(template.TemplateName) = template
+        Next
+    End Sub
+
+    ' Tops up every item below the threshold to the threshold. The items are copied first because
+    ' the loop writes to inventory.
+    Private Sub RebalanceInventory()
+        For Each item In inventory.Where(Function(entry) entry.Value < inventoryThreshold).ToList()
+            inventory(item.Key) = inventoryThreshold
+        Next
+        RefreshInventoryDisplay()
+    End Sub
+
+    ' The themes the participants have chosen, each once.
+    Private Function GetWorkshopThemes() As List(Of String)
+        Return participantList.Select(Function(p) p.ThemePreference).Where(Function(theme) Not String.IsNullOrEmpty(theme)).Distinct().ToList()
+    End Function
 
 End Class
