@@ -15,6 +15,22 @@ Partial Public Class Mz3w7R5D
         Public Id As Integer
         Public Temperature As String
         Public PreferredTime As TimeSpan
+        Public IsCustomTemplate As Boolean
+        ''' <summary>
+        ''' Cost of each material per participant. Nothing until assigned.
+        ''' </summary>
+        Public MaterialCosts As Dictionary(Of String, Decimal)
+        Public ReadOnly Property MaterialNeeds As List(Of String)
+            Get
+                Return Materials
+            End Get
+        End Property
+        ''' <summary>
+        ''' What one participant's materials cost; 0 while no costs are recorded.
+        ''' </summary>
+        Public Function CalculateBaseCost() As Decimal
+            Return If(MaterialCosts Is Nothing, 0D, MaterialCosts.Values.Sum())
+        End Function
     End Structure
 
     Public Structure Supplier
@@ -36,6 +52,13 @@ Partial Public Class Mz3w7R5D
         Public RiskScore As Double
         Public Sustainability As Double
         Public Account As String
+        Public Rating As Double
+        Public LastDelivery As Date
+        Public ReadOnly Property MaterialInfo As List(Of String)
+            Get
+                Return MaterialsProvided
+            End Get
+        End Property
     End Structure
 
     Friend Structure SessionLog
@@ -94,6 +117,7 @@ Partial Public Class Mz3w7R5D
         Public FeedbackPoints As Integer
         Public FavoriteTheme As String
         Public EngagementScore As Double
+        Public Experience As Integer
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -111,5 +135,8 @@ Partial Public Class Mz3w7R5D
         Public Function DecodePolarity() As (Polarity As Integer, ResponseTime As Integer)
             Return (Rating - 3, (Date.Today - SubmissionDate.Date).Days)
         End Function
+        Public ID As Integer
+        Public Description As String
+        Public Priority As Integer
     End Structure
 End Class
