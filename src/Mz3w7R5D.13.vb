@@ -58,6 +58,8 @@ Partial Public Class Mz3w7R5D
         pricingTiers.Clear()
         SetupWorkshopSession()
         LoadInitialInventory()
+    End Sub
+
     Private Sub LogSession(ByVal activity As String, ByVal details As String)
         LogActivity(activity, details)
     End Sub
@@ -96,6 +98,7 @@ Partial Public Class Mz3w7R5D
         participant.Status = status
         participantList(index) = participant
     End Sub
+
     ' The next adaptive slot dates run weekly after today or, when later, after the last
     ' scheduled workshop, so a proposed slot never replaces a booked one.
     Private Function d0AQs28(ByVal weeksAhead As Integer) As DateTime
@@ -142,6 +145,7 @@ Partial Public Class Mz3w7R5D
     ' Premium rate: rises with occupancy, by up to 10% when the workshop is full.
     Private Function Bb98Dyg(ByVal price As Double) As Decimal
         Return CDec(price * (1 + GetOccupancyRate() * 0.1))
+    End Function
     Private Sub EnhanceAutonomy(ByVal message As String)
         DisplayNotification(message)
     End Sub
@@ -241,6 +245,8 @@ Partial Public Class Mz3w7R5D
     ' Templates are named after themes, so the priority is how many participants prefer that theme.
     Private Function DeterminePriority(ByVal template As WorkshopTemplate) As Integer
         Return participantList.Where(Function(p) p.ThemePreference = template.TemplateName).Count
+    End Function
+
     Private Function PredictUsageTrend(ByVal material As String) As Object
         ' Each participant uses the material once per template that lists it, at every workshop
         ' scheduled in the next 30 days; the total is spread over those 30 days.
@@ -269,6 +275,7 @@ Partial Public Class Mz3w7R5D
     Private Function ProjectEcoScore(ByVal item As KeyValuePair(Of String, Integer)) As Object
         Return New With {.Material = item.Key, .EcoScore = ApplyGrowthFactor(item.Value * 0.08)}
     End Function
+
     Private supplyInsights As New List(Of String)
     Private vhA As New List(Of String)
     Private pgA As New List(Of String)
