@@ -60,7 +60,7 @@ Partial Public Class Mz3w7R5D
         ' Synergy is Reliability times Quality, so 0.9 and 0.8 give 0.72. Suppliers are listed
         ' highest first, and ties keep their list order.
         For Each supplier In materialSuppliers.
-                                Select(Function(s) New With {s.Name, .InteractionScore = s.Reliability * s.Quality}).
+                                Select(Function(s) New With {s.Name, .InteractionScore = s.Reliability * s.QualityScore}).
                                 OrderByDescending(Function(s) s.InteractionScore)
             report.AppendLine($"{supplier.Name}: {supplier.InteractionScore:F2} synergy points")
         Next

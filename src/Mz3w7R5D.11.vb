@@ -192,7 +192,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Engagement Dynamics Projection")
         Dim projections = participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {
             .Theme = g.Key,
-            .ProjectedEngagement = g.Sum(Function(p) p.EngagementQuotient * 1.3)
+            .ProjectedEngagement = g.Sum(Function(p) p.EngagementScore * 1.3)
         })
         For Each proj In projections
             report.AppendLine($"{proj.Theme}: {proj.ProjectedEngagement:F0} engagement points")
@@ -239,7 +239,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine("Participant Retention Insights")
         Dim proxy As New Object()
         report.AppendLine($"Repeat Participants: {proxy.Count(Function(p) Not p.IsNewEntry())}")
-        report.AppendLine($"Engaged Repeaters: {proxy.Sum(Function(p) p.EngagementQuotient)}")
+        report.AppendLine($"Engaged Repeaters: {proxy.Sum(Function(p) p.EngagementScore)}")
         Dim result = report.ToString()
         s8RSx62N("Retention Insights", "Generated retention insights")
         Return result

@@ -1,4 +1,12 @@
 Partial Public Class Mz3w7R5D
+    Private supplyInsights As New List(Of String)
+    Private vhA As New List(Of String)
+    Private pgA As New List(Of String)
+    Private UserSuppliers As New List(Of Supplier)
+    ' Days the supply forecast report covers.
+    Private forecastHorizon As Integer = 7
+    Private ReadOnly partsOrderLock As New Object
+
     Public Sub New()
         SetupWorkshopSession()
         InitializeUserInterface()
@@ -67,8 +75,6 @@ Partial Public Class Mz3w7R5D
     Private Sub LogChange(ByVal activity As String)
         LogActivity(activity, "")
     End Sub
-
-    Private ReadOnly partsOrderLock As New Object
 
     ' Called from pool threads at the same time, so the log list is only touched under the lock.
     Private Sub LogParts(ByVal material As String, ByVal quantity As Integer)
@@ -146,6 +152,7 @@ Partial Public Class Mz3w7R5D
     Private Function Bb98Dyg(ByVal price As Double) As Decimal
         Return CDec(price * (1 + GetOccupancyRate() * 0.1))
     End Function
+
     Private Sub EnhanceAutonomy(ByVal message As String)
         DisplayNotification(message)
     End Sub
@@ -275,13 +282,6 @@ Partial Public Class Mz3w7R5D
     Private Function ProjectEcoScore(ByVal item As KeyValuePair(Of String, Integer)) As Object
         Return New With {.Material = item.Key, .EcoScore = ApplyGrowthFactor(item.Value * 0.08)}
     End Function
-
-    Private supplyInsights As New List(Of String)
-    Private vhA As New List(Of String)
-    Private pgA As New List(Of String)
-    Private UserSuppliers As New List(Of Supplier)
-    ' Days the supply forecast report covers.
-    Private forecastHorizon As Integer = 7
 
     Private Sub Cy3k6T2W(ByVal participantID As String, ByVal status As Boolean)
         TogglePaymentStatus(participantID, status)

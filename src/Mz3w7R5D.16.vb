@@ -20,11 +20,13 @@ Partial Public Class Mz3w7R5D
         ''' Cost of each material per participant. Nothing until assigned.
         ''' </summary>
         Public MaterialCosts As Dictionary(Of String, Decimal)
+
         Public ReadOnly Property MaterialNeeds As List(Of String)
             Get
                 Return Materials
             End Get
         End Property
+
         ''' <summary>
         ''' What one participant's materials cost; 0 while no costs are recorded.
         ''' </summary>
@@ -43,17 +45,17 @@ Partial Public Class Mz3w7R5D
         Public MaterialsProvided As List(Of String)
         Public Available As Boolean
         Public QualityScore As Double
-
-        Public Function SuppliedMaterialCount() As Integer
-            Return MaterialsProvided.Count
-        End Function
         Public Reliability As Double
-        Public Quality As Double
         Public RiskScore As Double
         Public Sustainability As Double
         Public Account As String
         Public Rating As Double
         Public LastDelivery As Date
+
+        Public Function SuppliedMaterialCount() As Integer
+            Return MaterialsProvided.Count
+        End Function
+
         Public ReadOnly Property MaterialInfo As List(Of String)
             Get
                 Return MaterialsProvided
@@ -83,6 +85,17 @@ Partial Public Class Mz3w7R5D
         ''' This participant's feedback. Copies share the list, and it is Nothing until assigned.
         ''' </summary>
         Public Feedback As List(Of ParticipantFeedback)
+        Public Workshop As String
+        Public FeedbackScore As Double
+        ''' <summary>
+        ''' Nothing until a list is assigned, like the lists of the other structures.
+        ''' </summary>
+        Public Tasks As List(Of String)
+        Public CreationCount As Integer
+        Public FeedbackPoints As Integer
+        Public FavoriteTheme As String
+        Public EngagementScore As Double
+        Public Experience As Integer
 
         Public ReadOnly Property IsPaid As Boolean
             Get
@@ -100,24 +113,11 @@ Partial Public Class Mz3w7R5D
         Public Function GetSatisfaction() As Double
             Return If(HasFeedback, Feedback.Average(Function(f) f.Rating), 0)
         End Function
-        Public Satisfaction As Double
-        Public Workshop As String
-        Public FeedbackScore As Double
-        ''' <summary>
-        ''' Nothing until a list is assigned, like the lists of the other structures.
-        ''' </summary>
-        Public Tasks As List(Of String)
-        Public CreationCount As Integer
-        Public EngagementQuotient As Double
 
         ' Registered within the last seven days.
         Public Function IsNewEntry() As Boolean
             Return RegisteredDate > Date.Now.AddDays(-7)
         End Function
-        Public FeedbackPoints As Integer
-        Public FavoriteTheme As String
-        Public EngagementScore As Double
-        Public Experience As Integer
     End Structure
 
     Friend Structure ParticipantFeedback
@@ -129,14 +129,14 @@ Partial Public Class Mz3w7R5D
         Public WorkshopId As String
         Public Category As String
         Public Sentiment As Double
+        Public ID As Integer
+        Public Description As String
+        Public Priority As Integer
 
         ' Polarity runs from -2 to 2 around the neutral rating 3, and ResponseTime is the days
         ' since submission.
         Public Function DecodePolarity() As (Polarity As Integer, ResponseTime As Integer)
             Return (Rating - 3, (Date.Today - SubmissionDate.Date).Days)
         End Function
-        Public ID As Integer
-        Public Description As String
-        Public Priority As Integer
     End Structure
 End Class

@@ -267,7 +267,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub OptimizeScheduleSatisfaction()
         ' The comparison is strict, so a satisfaction of exactly 3.5 gets no follow-up.
-        Dim satisfiedParticipants = participantList.Where(Function(pt) pt.Satisfaction > 3.5).ToList()
+        Dim satisfiedParticipants = participantList.Where(Function(pt) pt.GetSatisfaction() > 3.5).ToList()
         Dim queueParticipants As New Queue(Of Participant)(satisfiedParticipants)
         While queueParticipants.Count > 0
             Dim p = queueParticipants.Dequeue()

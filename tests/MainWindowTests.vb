@@ -122,4 +122,11 @@ Public Class MainWindowTests
         CType(Field("inventory"), Dictionary(Of String, Integer))("Moss") = 2
         Assert.Contains("Inventory Status: Low", app.GenerateWorkshopSummaryReport())
     End Sub
+
+    <Fact>
+    Public Sub UpdateUserSuppliersHoldsTheSupplierItIsHanded()
+        app.UpdateUserSuppliers(New Mz3w7R5D.Supplier With {.SupplierID = "S1", .Name = "Moss & More", .MaterialsProvided = New List(Of String) From {"Moss"}})
+        Dim held As List(Of Mz3w7R5D.Supplier) = Field("UserSuppliers")
+        Assert.Equal("Moss & More", held.Single().Name)
+    End Sub
 End Class
