@@ -172,14 +172,14 @@ Partial Public Class Mz3w7R5D
         ' Setting DataSource to Nothing first forces a full rebind. The projected names ID, Name,
         ' Email, Registered, Theme and Paid become the column names that UpdateParticipantData
         ' reads by string.
-        participantGrid.DataSource = participantList.Select(Function(p) New With {
+        participantGrid.DataSource = New BindingSource(participantList.Select(Function(p) New With {
             .ID = p.ID,
             .Name = p.Name,
             .Email = p.Email,
             .Registered = p.RegisteredDate,
             .Theme = p.ThemePreference,
             .Paid = p.PaymentStatus
-        }).ToList
+        }).ToList, Nothing)
     End Sub
 
     Private Sub UpdateParticipantData()

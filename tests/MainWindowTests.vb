@@ -104,7 +104,11 @@ Public Class MainWindowTests
         Shown()
         app.RegisterParticipant("Ann", "ann@example.com", "Botanical Bliss")
         app.RegisterParticipant("Ben", "ben@example.com", "Botanical Bliss")
-        CType(Field("participantGrid"), DataGridView).Rows(1).Cells("Name").Value = "Benjamin"
+        Dim grid As DataGridView = Field("participantGrid")
+        grid.CurrentCell = grid.Rows(1).Cells("Name")
+        Assert.True(grid.BeginEdit(True))
+        grid.EditingControl.Text = "Benjamin"
+        grid.EndEdit()
         Assert.Equal("Benjamin", Field("participantList")(1).Name)
         Assert.Contains("Participant data modified in grid", LogText)
     End Sub
