@@ -211,13 +211,13 @@ Partial Public Class Mz3w7R5D
     Private Function EstimateParticipantEngagement(ByVal dayOffset As Integer) As Double
         Dim day = DateTime.Today.AddDays(dayOffset)
         If Not workshopSchedule.Keys.Any(Function(d) d.Date = day) Then Return 0
-        Return participantList.Count / maxParticipants
+        Return GetOccupancyRate()
     End Function
 
     ' Called from parallel loops, so the write to the shared dictionary is locked.
     Private Sub AutoAdjustInventory(ByVal item As KeyValuePair(Of String, Integer))
         SyncLock inventory
-            If item.Value < inventoryThreshold Then inventory(item.Key) = inventoryThreshold
+            If IsBelowThreshold(item) Then inventory(item.Key) = inventoryThreshold
         End SyncLock
     End Sub
 
@@ -271,7 +271,7 @@ Partial Public Class Mz3w7R5D
 
     Private Function CalculateDynamicPrice(ByVal tier As String) As Decimal
         ' The tier's current price rises with the share of places taken, by 15% when full.
-        Return pricingTiers(tier) * CDec(1 + participantList.Count / maxParticipants * 0.15)
+        Return pricingTiers(tier) * CDec(1 + GetOccupancyRate() * 0.15)
     End Function
 
     Private Function GetMaterialSustainabilityIndex() As Double
