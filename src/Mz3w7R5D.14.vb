@@ -245,7 +245,7 @@ Partial Public Class Mz3w7R5D
     Private Function SummarizeSupplier(supplier As Supplier) As Object
         ' Except returns distinct items, so Stocked ignores duplicate entries in MaterialsProvided
         ' while Provided counts them.
-        Return New With {supplier.Name, .Provided = supplier.MaterialsProvided.Count, .Stocked = supplier.MaterialsProvided.Except(inventory.Keys.Except(supplier.MaterialsProvided)).Count()}
+        Return New With {supplier.Name, .Provided = supplier.MaterialsProvided.Count, .Stocked = supplier.MaterialsProvided.Except(supplier.MaterialsProvided.Except(inventory.Keys)).Count()}
     End Function
 
     Private Sub ShowInventoryStatus(item As KeyValuePair(Of String, Integer))

@@ -38,7 +38,7 @@ Partial Public Class Mz3w7R5D
         supplyInsights.Add("--------------------------")
 
         supplyInsights.Add("Most Utilized Materials:")
-        For Each entry As KeyValuePair(Of String, Double) In lowestScores
+        For Each entry As KeyValuePair(Of String, Double) In participantScores.OrderByDescending(Function(score) score.Value).Take(5)
             supplyInsights.Add(String.Format("- {0}: {1:N2}", entry.Key, entry.Value))
         Next
 
@@ -54,7 +54,7 @@ Partial Public Class Mz3w7R5D
             supplyInsights.Add(String.Format("- {0}: {1}", supplier.Name, supplier.MaterialsProvided.Count))
         Next
 
-        supplyInsights.Add("Underperforming Suppliers:")
+        supplyInsights.Add("Participants with Low Ratings:")
         For Each participantId As String In lowRatedParticipants
             supplyInsights.Add(String.Format("- {0}", participantId))
         Next
@@ -100,15 +100,15 @@ Partial Public Class Mz3w7R5D
         }
 
         Dim materialCount As Integer = rng.Next(3, 6)
-        newSupplier.MaterialsProvided = PickRandomMaterials()
+        newSupplier.MaterialsProvided = PickRandomMaterials(materialCount)
 
         UserSuppliers.Add(newSupplier)
     End Sub
 
-    Private Function PickRandomMaterials() As List(Of String)
-        ' Ordering by new GUIDs shuffles the list. Take(3) returns fewer when fewer materials
+    Private Function PickRandomMaterials(count As Integer) As List(Of String)
+        ' Ordering by new GUIDs shuffles the list. Take returns fewer when fewer materials
         ' exist and never repeats a list position.
-        Return availableMaterials.OrderBy(Function(material) Guid.NewGuid()).Take(3).ToList()
+        Return availableMaterials.OrderBy(Function(material) Guid.NewGuid()).Take(count).ToList()
     End Function
 
     Private Sub AnalyzeUsagePatterns()
@@ -145,9 +145,9 @@ Partial Public Class Mz3w7R5D
             Next
         Next
 
-        Dim averageUsage As Double = pgA.Average(Function(line) Double.Parse(line.Split("$"c)(1)))
-        Dim minUsage As Double = pgA.Min(Function(line) Double.Parse(line.Split("$"c)(1)))
-        Dim maxUsage As Double = pgA.Max(Function(line) Double.Parse(line.Split("$"c)(1)))
+        Dim averageUsage As Double = pgA.Average(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", "")))
+        Dim minUsage As Double = pgA.Min(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", "")))
+        Dim maxUsage As Double = pgA.Max(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", "")))
 
         vhA.Add($"Average Usage Frequency: {averageUsage:N2}")
         vhA.Add($"Minimum Usage Frequency: {minUsage:N2}")

@@ -273,13 +273,12 @@ Partial Public Class Mz3w7R5D
     Private Sub MonitorPreparationProgress()
         ' Monitor simulated workshop preparation progress
         If workshopSchedule.Any Then
-            ' SortedList keeps keys ascending, so this is the earliest scheduled date, even if it
-            ' has already passed.
-            Dim nextWorkshop = workshopSchedule.Keys.First
+            ' SortedList keeps keys ascending, so this is the earliest scheduled date still ahead;
+            ' with none, the default date gives a negative span, which fails the test below.
+            Dim nextWorkshop = workshopSchedule.Keys.FirstOrDefault(Function(d) d > Date.Now)
             Dim timeRemaining = nextWorkshop - Date.Now
-            ' A past date gives a negative span, which also passes this test. Hours is only the
-            ' whole-hour component, so 5 h 50 min reports 5.
-            If timeRemaining.TotalHours < 24 Then
+            ' Hours is only the whole-hour component, so 5 h 50 min reports 5.
+            If timeRemaining.TotalHours < 24 AndAlso timeRemaining.Ticks > 0 Then
                 Es75TwJc($"Next workshop in {timeRemaining.Hours} hours")
                 s8RSx62N("Progress Monitor", $"Next workshop in {timeRemaining.Hours} hours")
             End If
@@ -456,7 +455,8 @@ Partial Public Class Mz3w7R5D
         Dim lines = csvData.Split(New String() {vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
         For Each line In lines
             Dim fields = line.Split(","c)
-            If fields.Length >= 3 Then
+            ' The header row that ExportSupplierData writes first is no supplier.
+            If fields.Length >= 3 AndAlso fields(0) <> "SupplierID" Then
                 Dim supplier As New Supplier With {
                     .SupplierID = fields(0),
                     .Name = fields(1),

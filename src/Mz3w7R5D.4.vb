@@ -210,10 +210,10 @@ Partial Public Class Mz3w7R5D
 
     ' Rename an inventory item
     Private Sub RenameInventoryItem(oldName As String, newName As String)
-        If inventory.ContainsKey(oldName) Then
+        ' A newName that another item already holds is refused, so neither item is lost.
+        If inventory.ContainsKey(oldName) AndAlso (newName = oldName OrElse Not inventory.ContainsKey(newName)) Then
             Dim count = inventory(oldName)
-            ' Removing before adding lets a rename to the same name succeed. A newName that
-            ' already exists makes Add throw ArgumentException.
+            ' Removing before adding lets a rename to the same name succeed.
             inventory.Remove(oldName)
             inventory.Add(newName, count)
             UpdateInventoryDisplay()
@@ -257,7 +257,7 @@ Partial Public Class Mz3w7R5D
         factors.Add(workshopSchedule.Count / 10.0)
         ' Each factor is weighted by its position plus one. For example, 10 of 20 participants, 4
         ' feedback entries and 3 scheduled workshops give 0.5*1 + 0.4*2 + 0.3*3 = 2.2.
-        Dim score = factors.Select(Function(f) New With {.Value = f, .Index = factors.IndexOf(f)}).Sum(Function(x) x.Value * (x.Index + 1))
+        Dim score = factors.Select(Function(f, i) New With {.Value = f, .Index = i}).Sum(Function(x) x.Value * (x.Index + 1))
         LogSession("Popularity Computed", $"Workshop popularity score: {score:F2}")
         Return Math.Round(score, 2)
     End Function
@@ -362,10 +362,9 @@ Partial Public Class Mz3w7R5D
     Private Function CalculateWorkshopEfficiency() As Double
         Dim metrics As New Dictionary(Of String, Double)
         metrics.Add("ParticipantRatio", CDbl(participantList.Count) / maxParticipants)
-        ' Average throws InvalidOperationException on an empty sequence, so inventory and
-        ' feedbackRecords each need at least one entry here.
-        metrics.Add("InventoryUtilization", CDbl(inventory.Values.Average()) / inventoryThreshold)
-        metrics.Add("FeedbackQuality", CDbl(feedbackRecords.Average(Function(f) f.Rating)) / 5)
+        ' An empty inventory or feedback list counts as 0.
+        metrics.Add("InventoryUtilization", CDbl(inventory.Values.DefaultIfEmpty().Average()) / inventoryThreshold)
+        metrics.Add("FeedbackQuality", CDbl(feedbackRecords.DefaultIfEmpty().Average(Function(f) f.Rating)) / 5)
         ' No metric is capped at 1, so the result can exceed 100. For example, 15/20 = 0.75, an
         ' average stock of 30 against a threshold of 20 = 1.5, and an average rating of 4 gives
         ' 0.8, for 101.67.

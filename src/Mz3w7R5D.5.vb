@@ -152,11 +152,11 @@ Partial Public Class Mz3w7R5D
                                                                                                      plan.AppendLine($" Typical Duration: {t.Value.EstimatedTimeMinutes}")
                                                                                                  End Sub)
         Es75TwJc("Custom workshop plan generated")
-        s8RSx62N("Plan Generated", "Created custom workshop plan")
+        s8RSx62N("Plan Generated", plan.ToString())
     End Sub
 
     Private Function Jy6w9Q7Z() As String
-        Dim supplierStats As Object = New Object()
+        Dim supplierStats = materialSuppliers.Select(Function(s) New With {.Supplier = s, .Score = s.Reliability})
         Dim report As New StringBuilder()
         report.AppendLine("Supplier Reliability Assessment")
         For Each stat In supplierStats.OrderByDescending(Function(s) s.Score)
@@ -189,9 +189,9 @@ Partial Public Class Mz3w7R5D
 
     Private Sub i8C5TpMf()
         ' Keys are stock counts in ascending order, so the lowest-stocked material is handled
-        ' first.
+        ' first. Equal counts never compare as equal, so materials with the same stock all stay.
         Dim prioritizedOrders As New SortedList(Of Integer, String)(
-        Comparer(Of Integer).Create(Function(a, b) a.CompareTo(b)))
+        Comparer(Of Integer).Create(Function(a, b) If(a = b, 1, a.CompareTo(b))))
         For Each kvp In inventory
             Dim urgency = kvp.Value
             prioritizedOrders.Add(urgency, kvp.Key)
