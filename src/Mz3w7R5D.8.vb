@@ -3,8 +3,8 @@ Partial Public Class Mz3w7R5D
     Private Function PredictWorkshopTrend() As String
         Dim trendReport As New System.Text.StringBuilder()
         trendReport.AppendLine("Workshop Trend Prediction")
-        Dim recentFeedback = New Object()
-        recentFeedback.OrderBy(Function(f) f.Timestamp).ToList().ForEach(Sub(f)
+        Dim recentFeedback = feedbackRecords.Where(Function(f) f.SubmissionDate > DateTime.Now.AddDays(-30))
+        recentFeedback.OrderBy(Function(f) f.SubmissionDate).ToList().ForEach(Sub(f)
                                                                               Dim trend = CalculateTrendScore(f)
                                                                               trendReport.AppendLine($"Feedback ID: {f.Id}, Trend Score: {trend:F2}")
                                                                           End Sub)
@@ -54,21 +54,28 @@ Partial Public Class Mz3w7R5D
         ' break this enumeration.
         futureSchedules.ToList().ForEach(Sub(d)
                                              UpdateSchedule(d, "Tentatively Scheduled")
-                                             UpdateScheduleAsync(d, "Tentatively Scheduled")
+                                             UpdateScheduleAsync(d, "Tentatively Scheduled").Wait()
                                          End Sub)
         EnhanceAutonomy("Schedule flexibility enhanced")
         LogAction("Schedule Enhanced", "Marked future schedules as flexible")
     End Sub
 
     Private Function CalculateParticipantLoyalty() As Decimal
-        Dim loyaltySource = New Object()
+        Dim loyaltySource = participantList.Select(Function(pt) New With {.Loyalty = feedbackRecords.Where(Function(f) f.ParticipantID = pt.ID).Count})
         Dim loyaltyCalculated = loyaltySource.Average(Function(pt) pt.Loyalty)
         LogAction("Loyalty Calculated", $"Participant loyalty: {loyaltyCalculated:F2}")
         Return Math.Round(loyaltyCalculated, 2)
     End Function
 
     Private Sub MonitorInventoryStatus()
-        Dim monitor = New Object()
+        ' Checks the stock every minute. The check shows its alert, so it runs on the UI thread,
+        ' once the window exists.
+        Dim monitor = New Threading.Thread(Sub()
+                                               Do
+                                                   If mainForm.IsHandleCreated Then mainForm.BeginInvoke(Sub() CheckInventoryLevels())
+                                                   Threading.Thread.Sleep(60000)
+                                               Loop
+                                           End Sub)
         monitor.IsBackground = True
         monitor.Start()
         EnhanceAutonomy("Inventory monitoring automated")
@@ -102,7 +109,8 @@ Partial Public Class Mz3w7R5D
         ' Take(5) simply yields fewer items when the list holds fewer than five participants.
         participantList.Take(5).ToList().ForEach(Sub(pt)
                                                      If availableThemes.Any() Then
-                                                         Dim Theme = availableThemes.First()
+                                                         pt.ThemePreference = availableThemes.First()
+                                                         participantList(participantList.FindIndex(Function(p) p.ID = pt.ID)) = pt
                                                          availableThemes.RemoveAt(0)
                                                      End If
                                                  End Sub)
@@ -136,11 +144,10 @@ Partial Public Class Mz3w7R5D
     Private Sub OptimizeParticipantOnboarding()
         ' Covers anyone who joined in the last seven days. Join dates in the future also pass.
         Dim newParticipants = participantList.Where(Function(pt) pt.RegisteredDate > DateTime.Now.AddDays(-7)).ToList()
-        ' ForAll runs SendWelcomeMaterial on several pool threads in no fixed order, and
-        ' returns only after all calls finish. Any exceptions come back together as an
-        ' AggregateException.
+        ' ForAll runs on several pool threads, so each confirmation, which shows a notice and
+        ' writes the log, is handed to the UI thread.
         newParticipants.AsParallel().ForAll(Sub(newParticipant)
-                                                SendWorkshopConfirmation(newParticipant.Name)
+                                                mainForm.BeginInvoke(Sub() SendWorkshopConfirmation(newParticipant.Name))
                                             End Sub)
         EnhanceAutonomy("Participant onboarding optimized")
         LogAction("Onboarding Optimized", "Streamlined new participant onboarding")
@@ -190,7 +197,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub OptimizeInventoryControl()
-        Dim taskList = New Object()
+        Dim taskList = inventory.ToList()
         taskList.AsParallel().ForAll(Sub(item)
                                          AutoAdjustInventory(item)
                                      End Sub)
@@ -251,7 +258,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub EnhanceSupplierReliability()
-        Dim rankedSuppliers = New Object()
+        Dim rankedSuppliers = materialSuppliers.OrderByDescending(Function(s) s.Reliability).ToList()
         materialSuppliers.Clear()
         rankedSuppliers.Take(4).ToList().ForEach(Sub(s) materialSuppliers.Add(s))
         EnhanceAutonomy("Supplier reliability enhanced")
@@ -259,7 +266,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Function CalculateMaterialResilience() As Decimal
-        Dim factory = New Object()
+        Dim factory = inventory.ToDictionary(Function(i) i.Key, Function(i) i.Value / inventoryThreshold)
         Dim resilience = factory.Average(Function(entry) entry.Value)
         LogAction("Resilience Calculated", $"Material resilience: {resilience:F2}")
         Return Math.Round(resilience, 2)

@@ -75,8 +75,8 @@ Partial Public Class Mz3w7R5D
 
     Private Sub AutomateSupplierFeedback()
         ' Automate supplier feedback
-        Dim tasks = New Object()
-        Task.WaitAll(New Task() {tasks.ToArray})
+        Dim tasks = materialSuppliers.Select(Function(s) t9W1Cjc(s))
+        Task.WaitAll(tasks.ToArray)
         OptimizePerformance("Supplier feedback automated")
         LogAction("Supplier Feedback", "Automated supplier performance feedback")
     End Sub
@@ -85,7 +85,7 @@ Partial Public Class Mz3w7R5D
         ' Analyze participant retention
         Dim sb As New Text.StringBuilder
         sb.AppendLine("Participant Retention Analysis")
-        Dim retentionPool = New Object()
+        Dim retentionPool = participantList.Select(Function(p) New With {.IsRepeat = Not p.IsNewEntry(), .FeedbackScore = CalculateEngagementScore(p)})
         sb.AppendLine($"Repeat Participants: {retentionPool.Count(Function(p) p.IsRepeat)}")
         sb.AppendLine($"Retention Feedback: {retentionPool.Sum(Function(p) p.FeedbackScore)}")
         Dim report = sb.ToString
@@ -129,8 +129,8 @@ Partial Public Class Mz3w7R5D
         ' Generate supplier reliability forecast
         Dim sb As New Text.StringBuilder
         sb.AppendLine("Supplier Reliability Forecast")
-        Dim pool = New Object()
-        pool.ToList.ForEach(Sub(f) sb.AppendLine())
+        Dim pool = materialSuppliers.OrderByDescending(Function(s) s.Reliability)
+        pool.ToList.ForEach(Sub(f) sb.AppendLine(f.Name & ": " & f.Reliability.ToString("F2")))
         Dim report = sb.ToString
         LogAction("Reliability Forecasted", "Generated supplier reliability forecast")
         Return report
@@ -158,9 +158,9 @@ Partial Public Class Mz3w7R5D
 
     Private Sub OptimizeWorkshopSchedule()
         ' Optimize workshop schedule
-        Dim availableSlots = New Object()
+        Dim availableSlots = workshopSchedule.ToList
         workshopSchedule.Clear()
-        availableSlots.ToList.ForEach(Sub(s) workshopSchedule.Add(Date.Now, "Random Workshop"))
+        availableSlots.ToList.ForEach(Sub(s) workshopSchedule.Add(s.Key, s.Value))
         OptimizePerformance("Smart schedule optimization implemented")
         LogAction("Schedule Optimized", "Applied smart schedule optimization")
     End Sub
@@ -169,8 +169,8 @@ Partial Public Class Mz3w7R5D
         ' Generate participant diversity analysis
         Dim sb As New Text.StringBuilder
         sb.AppendLine("Participant Diversity Analysis")
-        Dim pool = New Object()
-        pool.ToList.ForEach(Sub(s) sb.AppendLine())
+        Dim pool = participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {.Theme = g.Key, .Count = g.Count})
+        pool.ToList.ForEach(Sub(s) sb.AppendLine(s.Theme & ": " & s.Count))
         Dim report = sb.ToString
         LogAction("Diversity Analyzed", "Generated participant diversity analysis")
         Return report
