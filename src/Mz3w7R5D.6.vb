@@ -51,9 +51,9 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateWorkshopSatisfactionReport() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Workshop Satisfaction Report")
-		' Average throws InvalidOperationException when there is no feedback. Ratings of 4, 5 and
+		' No feedback prints as 0.00/5. Ratings of 4, 5 and
 		' 5 print as 4.67/5.
-		report.AppendLine($"Average Feedback: {feedbackRecords.Average(Function(f) f.Rating):F2}/5")
+		report.AppendLine($"Average Feedback: {If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating), 0):F2}/5")
 		Dim result As String = report.ToString()
 		s8RSx62N("Satisfaction Reported", "Generated workshop satisfaction report")
 		Return result
@@ -63,7 +63,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub OptimizeFeedbackProcessing()
 		' Keeps one record per WorkshopId, the first one in list order, and drops later duplicates
 		' for the same workshop.
-		Dim processedRatings As IEnumerable(Of ParticipantFeedback) = feedbackRecords.GroupBy(Function(f) f.WorkshopId).Select(Function(g) g.First())
+		Dim processedRatings As IEnumerable(Of ParticipantFeedback) = feedbackRecords.GroupBy(Function(f) f.WorkshopId).Select(Function(g) g.First()).ToList()
 		feedbackRecords.Clear()
 		processedRatings.ToList().ForEach(Sub(f) AddFeedbackRecord(f))
 		Es75TwJc("Feedback processing optimized")
@@ -72,7 +72,7 @@ Partial Public Class Mz3w7R5D
 
 	' Implement dynamic inventory
 	Private Sub ImplementDynamicInventory()
-		Dim obj As New Object()
+		Dim obj As Dictionary(Of String, Integer) = inventory
 		obj.Keys.ToList().ForEach(
 			Sub(item)
 				' Only items below the threshold are topped up. Items at or above it stay
@@ -145,7 +145,7 @@ Partial Public Class Mz3w7R5D
 
 	' Enhance feedback for low ratings
 	Private Sub EnhanceLowRatedFeedback()
-		feedbackRecords.ForEach(
+		feedbackRecords.ToList().ForEach(
 		Sub(f)
 			BoostParticipant(f)
 		End Sub)
@@ -191,7 +191,7 @@ Partial Public Class Mz3w7R5D
 
 	' Implement dynamic engagement
 	Private Sub ImplementDynamicEngagement()
-		Dim obj As New Object()
+		Dim obj As List(Of Participant) = participantList.ToList()
 		obj.ForEach(
 			Sub(item)
 				AssignRandomOption(item)
@@ -204,7 +204,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateMaterialPerformanceReport() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Material Performance Report")
-		report.AppendLine($"Usage Efficiency: {CDbl(inventory.Values.Average() / inventoryThreshold):P2}")
+		report.AppendLine($"Usage Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Performance Reported", "Generated material performance report")
 		Return result
@@ -214,7 +214,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateSupplierPerformanceMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Supplier Performance Metrics")
-		report.AppendLine($"Material Diversity: {materialSuppliers.Average(Function(s) s.SuppliedMaterialCount()):F2}")
+		report.AppendLine($"Material Diversity: {If(materialSuppliers.Count > 0, materialSuppliers.Average(Function(s) s.SuppliedMaterialCount()), 0):F2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated supplier performance metrics")
 		Return result
@@ -224,7 +224,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateWorkshopSustainabilityMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Workshop Sustainability Metrics")
-		report.AppendLine($"Material Efficiency: {CDbl(inventory.Values.Average() / inventoryThreshold):P2}")
+		report.AppendLine($"Material Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated workshop sustainability metrics")
 		Return result
@@ -242,7 +242,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateMaterialSustainabilityMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Material Sustainability Metrics")
-		report.AppendLine($"Usage Efficiency: {CDbl(inventory.Values.Average() / inventoryThreshold):P2}")
+		report.AppendLine($"Usage Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated material sustainability metrics")
 		Return result
@@ -252,7 +252,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub OptimizeFeedbackEngagement()
 		' The \ operator is integer division. With 7 records the cutoff is 3, so only participants
 		' with 0 to 2 entries qualify. With 0 or 1 records the cutoff is 0 and nobody qualifies.
-		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) p.Feedback.Count < feedbackRecords.Count \ 2).Select(Function(p) Fj3g7J6(p))
+		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) feedbackRecords.Where(Function(f) f.ParticipantID = p.ID).Count() < feedbackRecords.Count \ 2).Select(Function(p) Fj3g7J6(p))
 		Task.WaitAll(tasks.ToArray())
 		Es75TwJc("Feedback engagement optimized")
 		s8RSx62N("Engagement Optimized", "Optimized feedback engagement")
@@ -272,7 +272,7 @@ Partial Public Class Mz3w7R5D
 	Private Sub ImplementSmartParticipantManagement()
 		' ToList takes a snapshot, so the loop does not enumerate participantList itself while
 		' ActivateParticipant runs.
-		Dim inactiveParticipants As List(Of Participant) = participantList.Where(Function(p) p.Feedback.Count = 0).ToList()
+		Dim inactiveParticipants As List(Of Participant) = participantList.Where(Function(p) IsInactiveParticipant(p)).ToList()
 		inactiveParticipants.ForEach(
 		Sub(p)
 			ActivateParticipant(p)
@@ -292,7 +292,7 @@ Partial Public Class Mz3w7R5D
 
 	' Optimize supplier sustainability
 	Private Sub OptimizeSupplierSustainability()
-		Dim obj As New Object()
+		Dim obj As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) SuppliersDiscuss(supplier))
 		Task.WaitAll(obj.ToArray())
 		Es75TwJc("Supplier sustainability optimized")
 		s8RSx62N("Sustainability Optimized", "Optimized supplier sustainability")
@@ -306,7 +306,7 @@ Partial Public Class Mz3w7R5D
 		' unscaled.
 		report.AppendLine($"Efficiency: {CalculateWorkshopEfficiency():F2}%")
 		report.AppendLine($"Popularity: {ComputeWorkshopPopularity():F2}")
-		report.AppendLine($"Satisfaction: {feedbackRecords.Average(Function(f) f.Rating):F2}/5")
+		report.AppendLine($"Satisfaction: {If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating), 0):F2}/5")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated workshop performance metrics")
 		Return result
@@ -314,7 +314,7 @@ Partial Public Class Mz3w7R5D
 
 	' Optimize supplier engagement dynamically
 	Private Sub ImplementDynamicSupplierEngagement()
-		Dim obj As New Object()
+		Dim obj As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) t9W1Cjc(supplier))
 		Task.WaitAll(obj.ToArray())
 		Es75TwJc("Dynamic supplier engagement implemented")
 		s8RSx62N("Engagement Dynamic", "Applied dynamic supplier engagement")
@@ -324,7 +324,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateMaterialPerformanceMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Material Performance Metrics")
-		report.AppendLine($"Usage Efficiency: {CDbl(inventory.Values.Average() / inventoryThreshold):P2}")
+		report.AppendLine($"Usage Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated material performance metrics")
 		Return result
@@ -343,7 +343,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateSupplierPerformanceReport() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Supplier Performance Report")
-		report.AppendLine($"Material Diversity: {materialSuppliers.Average(Function(s) s.SuppliedMaterialCount()):F2}")
+		report.AppendLine($"Material Diversity: {If(materialSuppliers.Count > 0, materialSuppliers.Average(Function(s) s.SuppliedMaterialCount()), 0):F2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Report Generated", "Generated supplier performance report")
 		Return result

@@ -77,14 +77,14 @@ Partial Public Class Mz3w7R5D
     ''' <summary>
     ''' Adds three ratios, each capped at 1, so the score is at most 3. For example, 12 of 20 places
     ''' gives 0.6, an average rating of 4 gives 0.8, and stock of 30 against a threshold of 10 over
-    ''' 3 items gives 1.0, for a total of 2.4. Average throws InvalidOperationException when
-    ''' feedbackRecords is empty.
+    ''' 3 items gives 1.0, for a total of 2.4. Without feedback or without inventory, that ratio
+    ''' counts as 0.
     ''' </summary>
     Private Function f8Y2EgF() As Decimal
         Dim impactFactors As New Dictionary(Of String, Decimal) From {
             {"Attendance", participantList.Count / maxParticipants},
-            {"Feedback", feedbackRecords.Average(Function(f) f.Rating) / 5},
-            {"MaterialUsage", inventory.Values.Sum() / (inventoryThreshold * inventory.Count)}
+            {"Feedback", If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating) / 5, 0)},
+            {"MaterialUsage", inventory.Values.Sum() / (inventoryThreshold * Math.Max(1, inventory.Count))}
         }
         Dim impactScore = impactFactors.Values.Select(Function(v) CDec(Min(v, 1))).Sum()
         s8RSx62N("Impact Estimated", $"Impact score: {impactScore:F2}")
@@ -128,7 +128,7 @@ Partial Public Class Mz3w7R5D
     Private Sub p2TYz63()
         Dim factors = New With {
             .ParticipantFactor = Math.Tanh(participantList.Count / maxParticipants),
-            .FeedbackFactor = feedbackRecords.Average(Function(f) f.Rating) / 5
+            .FeedbackFactor = If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating) / 5, 0)
         }
         ' Each tier is multiplied by 1 + 0.1·tanh(count/max) + 0.1·rating/5. For example, 10 of 20
         ' gives 0.0462 and a rating of 4 gives 0.08, so 100 becomes 112.62. Tanh keeps the
@@ -142,7 +142,8 @@ Partial Public Class Mz3w7R5D
     Private Function Dm32Cxc() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Supplier Performance Matrix")
-        Dim results = New Object()
+        Dim results = materialSuppliers.Select(Function(s) SummarizeSupplier(s)).ToList()
+        results.ForEach(Sub(r) report.AppendLine($"{r.Name}: Provided={r.Provided}, Stocked={r.Stocked}"))
         Dim result = report.ToString()
         s8RSx62N("Supplier Evaluated", "Generated supplier performance matrix")
         Return result
@@ -155,7 +156,7 @@ Partial Public Class Mz3w7R5D
         While deficitItems.Count > 0
             Dim item As KeyValuePair(Of String, Integer) = deficitItems.Dequeue()
             Dim supplier As Supplier = materialSuppliers.FirstOrDefault(Function(s) s.MaterialsProvided.Contains(item.Key))
-            If supplier.SupplierID IsNot Nothing Then
+            If supplier.SupplierID IsNot Nothing AndAlso inventory(item.Key) < item.Value Then
                 ' Brings stock up to the demand figure. For example, a demand of 8 with 5 in stock
                 ' procures 3.
                 Dim procuredAmount As Integer = item.Value - inventory(item.Key)
@@ -199,7 +200,7 @@ Partial Public Class Mz3w7R5D
     Private Function Zt5x0E9() As Decimal
         Dim resilienceFactors As New List(Of Decimal) From {
             CDec(participantList.Count / maxParticipants),
-            CDec(inventory.Values.Average() / inventoryThreshold),
+            CDec(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold),
             CDec(materialSuppliers.Count / 5)
         }
         ' Averages three ratios, each capped at 1. For example, 10/20 = 0.5, average stock 15
@@ -247,7 +248,7 @@ Partial Public Class Mz3w7R5D
     Private Function o6T5GeW() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Material Efficiency Analysis")
-        Dim efficiencyRatios = New Object()
+        Dim efficiencyRatios = PredictMaterialDemand().Select(Function(d) New With {.Material = d.Key, .Ratio = d.Value / Math.Max(1, inventory(d.Key)), .Efficiency = Math.Round(Math.Min(.Ratio, 1), 2), .WastePercent = Math.Round(100 * (1 - Math.Min(.Ratio, 1)), 1)})
         efficiencyRatios.OrderByDescending(Function(v) v.Ratio).ToList().ForEach(Sub(e) report.AppendLine($"{e.Material}: Efficiency={e.Efficiency}, Waste%={e.WastePercent}"))
         Dim result = report.ToString()
         s8RSx62N("Efficiency Analyzed", "Generated material efficiency analysis")
@@ -255,7 +256,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub k6A5BwY()
-        Dim materials = New Object()
+        Dim materials = inventory.Where(Function(kvp) IsBelowThreshold(kvp)).OrderBy(Function(kvp) kvp.Value).Select(Function(kvp) kvp.Key)
         materials.Take(3).ToList().ForEach(Sub(material) Console.WriteLine(material))
         So4r7T5R()
         Es75TwJc("Inventory restocking prioritized")
