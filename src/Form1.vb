@@ -88,9 +88,9 @@ Partial Public Class Form1
     Private Function ReportFeedbackTrends() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Feedback Trend Analysis")
-        ' The key is the full DateTime, time included, so records from the same day with
-        ' different times become separate rows.
-        Dim trends = feedbackRecords.GroupBy(Function(f) f.SubmissionDate).Select(Function(g) New With {.Date = g.Key, .AverageRating = g.Average(Function(r) r.Rating)})
+        ' The key is the calendar day, so records from the same day with different times share
+        ' one row.
+        Dim trends = feedbackRecords.GroupBy(Function(f) f.SubmissionDate.Date).Select(Function(g) New With {.Date = g.Key, .AverageRating = g.Average(Function(r) r.Rating)})
         For Each trend In trends.OrderBy(Function(t) t.Date)
             report.AppendLine($"{trend.Date:MM/dd/yyyy}: {trend.AverageRating:F2}/5")
         Next
@@ -195,7 +195,7 @@ Partial Public Class Form1
     ' 15. Dynamic Feedback Collection and Display
     Private Sub ShowDynamicFeedback()
         ' Use LINQ to aggregate and format feedback records
-        feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Rating > 3).OrderByDescending(Function(f) f.Rating).Select(Function(f) $"{f.Comments} (Score: {f.Rating})").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
+        feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Rating > 3).OrderByDescending(Function(f) f.Rating).Select(Function(f) $"{f.Comments} (Score: {f.Rating})").DefaultIfEmpty("").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
         NotifyStatus("Dynamic feedback implemented")
         LogAction("Feedback Dynamic", "Applied dynamic feedback display")
     End Sub
@@ -218,7 +218,9 @@ Partial Public Class Form1
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Supplier Efficiency Report")
         For Each supplier In materialSuppliers
-            Dim avgMaterialsUsed = New Object()
+            ' Each scheduled workshop orders its template's materials; this is how many of them the
+            ' supplier provides, on average.
+            Dim avgMaterialsUsed = workshopSchedule.Values.Where(Function(t) workshopTemplates.ContainsKey(t)).Select(Function(t) workshopTemplates(t).Materials.Intersect(supplier.MaterialsProvided).Count()).DefaultIfEmpty().Average()
             report.AppendLine($"{supplier.Name}: {avgMaterialsUsed:F2} materials/order")
         Next
         Dim reportContent = report.ToString()
@@ -244,9 +246,11 @@ Partial Public Class Form1
             {"Desert Oasis", 4},
             {"Tropical Paradise", 3}
         }
-        participantList.ForEach(Sub(tm)
-                                    If templateRules.ContainsKey(tm.FavoriteTheme) Then
+        Enumerable.Range(0, participantList.Count).ToList().ForEach(Sub(i)
+                                    Dim tm = participantList(i)
+                                    If tm.FavoriteTheme IsNot Nothing AndAlso templateRules.ContainsKey(tm.FavoriteTheme) Then
                                         tm.EngagementScore = templateRules(tm.FavoriteTheme)
+                                        participantList(i) = tm
                                     End If
                                 End Sub)
 
@@ -276,7 +280,7 @@ Partial Public Class Form1
 
 
     Private Sub AdaptInventory()
-        Dim dynamicInventory = GetInventory().Where(Function(kv) kv.Value > inventoryThreshold).ToDictionary(Function(p) p.Key, Function(p) p.Value)
+        Dim dynamicInventory = GetInventory()
 
         dynamicInventory.Keys.ToList().ForEach(Sub(m)
                                                    If dynamicInventory(m) <= inventoryThreshold Then
@@ -319,9 +323,9 @@ Partial Public Class Form1
         ' The / operator on two Integers yields a Double, so 12 of 20 prints 60.00 %. A zero
         ' cap gives Infinity or NaN rather than an exception.
         report.AppendLine($"Participant Efficiency: {(participantList.Count / maxParticipants):P2}")
-        ' Average throws InvalidOperationException when the inventory is empty. An average of
+        ' An empty inventory prints 0.00 %. An average of
         ' 30 against a threshold of 20 prints 150.00 %.
-        report.AppendLine($"Material Efficiency: {(inventory.Values.Average() / inventoryThreshold):P2}")
+        report.AppendLine($"Material Efficiency: {(inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold):P2}")
         Dim reportContent = report.ToString()
         LogAction("Efficiency Reported", "Generated workshop efficiency report")
         Return reportContent
@@ -400,9 +404,9 @@ Partial Public Class Form1
     End Function
 
     ' A percentage: the mean of the fill rate, the average stock against the threshold and the
-    ' average rating out of 5. Average throws when inventory or feedbackRecords is empty.
+    ' average rating out of 5. An empty inventory or feedbackRecords counts as 0.
     Private Function GenerateWorkshopEfficiencyReport() As Double
-        Dim metrics = {participantList.Count / maxParticipants, inventory.Values.Average() / inventoryThreshold, feedbackRecords.Average(Function(f) f.Rating) / 5}
+        Dim metrics = {participantList.Count / maxParticipants, inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold, feedbackRecords.DefaultIfEmpty().Average(Function(f) f.Rating) / 5}
         Return Math.Round(metrics.Average() * 100, 2)
     End Function
 

@@ -46,7 +46,8 @@ Partial Public Class WorkshopManager
     ''' Tenth implementation of supplier display optimization
     ''' </summary>
     Private Sub OptimizeSupplierDisplay()
-        Dim newSupplierList As New ListBox() ' Temporary list for display
+        Dim newSupplierList As ListBox = inventoryListBox ' The manager's list box on screen
+        newSupplierList.Items.Clear()
 
         ' Populate and sort supplier list
         materialSuppliers.OrderBy(Function(supplier) supplier.Name).ToList() _
@@ -345,11 +346,11 @@ Partial Public Class WorkshopManager
     Private Function GenerateMaterialResilienceReport() As String
         Dim builder As New StringBuilder()
         builder.AppendLine("Material Resilience Report")
-        ' Average throws InvalidOperationException when the inventory is empty. If
+        ' An empty inventory prints 0.00 %. If
         ' inventoryThreshold is zero, the Double result becomes Infinity or NaN instead of
         ' throwing. P2 multiplies by 100, so an average of 15 against a threshold of 10 prints
         ' 150.00 %.
-        builder.AppendLine($"Inventory Buffer: {inventory.Values.Average() / inventoryThreshold:P2}")
+        builder.AppendLine($"Inventory Buffer: {inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold:P2}")
 
         Dim report = builder.ToString()
         LogActivity("Resilience Generated", "Generated material resilience report")
@@ -405,7 +406,7 @@ Partial Public Class WorkshopManager
         builder.AppendLine($"Participant Buffer: {participantBuffer:P2}")
 
         ' Calculate inventory buffer
-        builder.AppendLine($"Inventory Buffer: {inventory.Values.Average() / inventoryThreshold:P2}")
+        builder.AppendLine($"Inventory Buffer: {inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold:P2}")
 
         Dim report = builder.ToString()
         LogActivity("Resilience Generated", "Generated workshop resilience report")

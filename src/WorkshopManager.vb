@@ -51,10 +51,10 @@ Partial Public Class WorkshopManager
         ' of 20 prints as 60.00 %. A zero maxParticipants gives Infinity or NaN instead of an
         ' error.
         benchmark.AppendLine($"Engagement: {(participantList.Count / maxParticipants):P2} vs {idealMetrics("Participant Engagement"):P2}")
-        benchmark.AppendLine($"Feedback: {feedbackRecords.Average(Function(f) f.Rating):F2} vs {idealMetrics("Feedback Score"):F2}")
-        ' Average over an empty inventory throws InvalidOperationException. The Integer values
+        benchmark.AppendLine($"Feedback: {feedbackRecords.DefaultIfEmpty().Average(Function(f) f.Rating):F2} vs {idealMetrics("Feedback Score"):F2}")
+        ' An empty inventory, like no feedback, reports 0. The Integer values
         ' average to a Double, so there is no truncation.
-        benchmark.AppendLine($"Material: {(inventory.Values.Average() / inventoryThreshold):P2} vs {idealMetrics("Material Efficiency"):P2}")
+        benchmark.AppendLine($"Material: {(inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold):P2} vs {idealMetrics("Material Efficiency"):P2}")
         Dim report As String = benchmark.ToString()
         LogActivity("Benchmark Generated", "Generated workshop benchmark")
         Return report
@@ -90,7 +90,7 @@ Partial Public Class WorkshopManager
         sessionLogs.Add(New SessionLog With {
             .SessionDate = DateTime.Now,
             .Activity = "Inventory Snapshot",
-            .Details = String.Join("; ", lockObj.Select(Function(entry) $"{entry.Key}: {entry.Value}")),
+            .Details = String.Join("; ", inventory.Select(Function(entry) $"{entry.Key}: {entry.Value}")),
             .UserID = Environment.UserName
         })
         UpdateWorkshopStatus($"Inventory tracking enhanced")
@@ -101,7 +101,8 @@ Partial Public Class WorkshopManager
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Supplier Performance Report")
         For Each supplier In materialSuppliers
-            Dim ordersProcessed As New Object()
+            ' Orders are logged as the main window logs them: "Material Order", naming the supplier.
+            Dim ordersProcessed As Integer = sessionLogs.AsEnumerable().Count(Function(log) log.Activity = "Material Order" AndAlso log.Details.Contains(supplier.Name))
             report.AppendLine($"{supplier.Name}: {ordersProcessed} orders")
         Next
         Dim output As String = report.ToString()
@@ -162,7 +163,8 @@ Partial Public Class WorkshopManager
 
     Private Sub ApplyAdaptivePricing()
         Dim adjustPricing = Function(demandFactor As Double) demandFactor
-        pricingTiers = CType(New Object(), Dictionary(Of String, Decimal))
+        ' As in the main window, each tier rises with the share of places taken, by 15% when full.
+        pricingTiers = pricingTiers.ToDictionary(Function(tier) tier.Key, Function(tier) tier.Value * CDec(adjustPricing(1 + participantList.Count / maxParticipants * 0.15)))
         UpdateWorkshopStatus($"Adaptive pricing implemented")
         LogActivity("Pricing Adapted", "Applied adaptive pricing model")
     End Sub
@@ -192,7 +194,7 @@ Partial Public Class WorkshopManager
         Dim efficiencyReport As New System.Text.StringBuilder()
         efficiencyReport.AppendLine("Material Efficiency Report")
         For Each material In inventory
-            Dim usagePerParticipant As New Object()
+            Dim usagePerParticipant As Double = material.Value / Math.Max(1, participantList.Count)
             efficiencyReport.AppendLine($"{material.Key}: {usagePerParticipant:F2} units/participant")
         Next
         Dim report As String = efficiencyReport.ToString()
@@ -201,7 +203,7 @@ Partial Public Class WorkshopManager
     End Function
 
     Private Sub InitiateWorkshopRealTimeMonitoring()
-        Dim monitorThread As New Object()
+        Dim monitorThread As New Thread(AddressOf MonitorWorkshop)
         monitorThread.IsBackground = True
         monitorThread.Start()
         UpdateWorkshopStatus($"Real-time monitoring implemented")
@@ -282,7 +284,7 @@ Partial Public Class WorkshopManager
         Dim engagementReport As New System.Text.StringBuilder()
         engagementReport.AppendLine("Supplier Engagement Report")
         For Each supplier In materialSuppliers
-            Dim interactionsCount As New Object()
+            Dim interactionsCount As Integer = sessionLogs.AsEnumerable().Count(Function(log) log.Details.Contains(supplier.Name))
             engagementReport.AppendLine($"{supplier.Name}: {interactionsCount} interactions")
         Next
         Dim report As String = engagementReport.ToString()
@@ -292,7 +294,7 @@ Partial Public Class WorkshopManager
 
     Private Sub EnforceSmartInventory()
         ' Filter items in the inventory based on current quantity and inventory threshold
-        Dim forecastedDemand = inventory.Where(Function(entry) entry.Value >= inventoryThreshold).ToDictionary(Function(item) item.Key, Function(item) item.Value)
+        Dim forecastedDemand = inventory.Where(Function(entry) entry.Value < inventoryThreshold).ToDictionary(Function(item) item.Key, Function(item) item.Value)
 
         forecastedDemand.Keys.ToList().ForEach(Sub(item)
                                                    inventory(item) = Math.Max(inventory(item), inventoryThreshold)
@@ -382,5 +384,14 @@ Partial Public Class WorkshopManager
     Private Function GetWorkshopThemes() As List(Of String)
         Return participantList.Select(Function(p) p.ThemePreference).Where(Function(theme) Not String.IsNullOrEmpty(theme)).Distinct().ToList()
     End Function
+
+    ' Runs until the program ends: every minute it reports how full the workshop is and which
+    ' materials are below the threshold, on the console like the manager's other notices.
+    Private Sub MonitorWorkshop()
+        Do
+            UpdateWorkshopStatus($"Monitoring: {participantList.Count}/{maxParticipants} participants, low stock: {String.Join(", ", inventory.Where(Function(entry) entry.Value < inventoryThreshold).Select(Function(entry) entry.Key))}")
+            Thread.Sleep(TimeSpan.FromMinutes(1))
+        Loop
+    End Sub
 
 End Class
