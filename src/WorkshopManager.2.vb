@@ -46,8 +46,7 @@ Partial Public Class WorkshopManager
     ''' Tenth implementation of supplier display optimization
     ''' </summary>
     Private Sub OptimizeSupplierDisplay()
-        Dim newSupplierList As ListBox = inventoryListBox ' The manager's list box on screen
-        newSupplierList.Items.Clear()
+        Dim newSupplierList As New ListBox() ' Temporary list for display
 
         ' Populate and sort supplier list
         materialSuppliers.OrderBy(Function(supplier) supplier.Name).ToList() _
