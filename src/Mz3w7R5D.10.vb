@@ -32,7 +32,7 @@ Partial Public Class Mz3w7R5D
     Private Function GenerateWorkshopNarrative() As String
         Dim narrative As New Text.StringBuilder
         narrative.AppendLine("Workshop Narrative Snapshot")
-        For Each theme In New Object()
+        For Each theme In participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {.Theme = g.Key, .Count = g.Count(), .Engagement = feedbackRecords.Where(Function(f) g.Any(Function(p) p.ID = f.ParticipantID)).Count})
             narrative.AppendLine($"{theme.Theme}:")
             narrative.AppendLine($"  - {theme.Count} participants")
             narrative.AppendLine($"  - {theme.Engagement} feedback entries")
@@ -44,10 +44,10 @@ Partial Public Class Mz3w7R5D
     ' Adjust pricing dynamically based on workshop metrics
     Private Sub CalibratePricing()
         Dim dynamicFactor = (participantList.Count / maxParticipants)
-        ' Average throws InvalidOperationException when no feedback has a score of 4 or higher.
-        ' Dividing by 5.0 turns an average of 4.5 into 0.9.
+        ' With no feedback scored 4 or higher the factor is 0. Dividing by 5.0 turns an average of
+        ' 4.5 into 0.9.
         Dim feedbackFactor = feedbackRecords.
-                                Where(Function(fb) fb.Rating >= 4).
+                                Where(Function(fb) fb.Rating >= 4).DefaultIfEmpty().
                                 Average(Function(fb) fb.Rating) / 5.0
         LogAction("Pricing dynamism calibrated")
         LogAction("Pricing Calibrated", "Adjusted pricing with dynamic calibration")
@@ -70,7 +70,7 @@ Partial Public Class Mz3w7R5D
 
     ' Handle material replenishment based on usage patterns
     Private Sub SynchronizeMaterialReplenishment()
-        Dim replenishmentTasks = New Object()
+        Dim replenishmentTasks = inventory.Where(Function(i) IsBelowThreshold(i)).ToList().Select(Function(i) Task.Run(Sub() ReplenishMaterial(i.Key)))
         Task.WhenAll(replenishmentTasks).Wait()
         BalanceInventory()
         LogAction("Material replenishment synchronized")
@@ -114,7 +114,7 @@ Partial Public Class Mz3w7R5D
     Private Sub NurtureParticipantEngagement()
         ' Only participants with pending tasks qualify, and at most the first 10 in list order are
         ' taken.
-        Dim nurtureTasks = participantList.Where(Function(m) m.Tasks.Count > 0).Take(10)
+        Dim nurtureTasks = participantList.Where(Function(m) m.Tasks IsNot Nothing AndAlso m.Tasks.Count > 0).Take(10)
         ' Reminders run concurrently in no fixed order, so SendEngagementReminder must tolerate
         ' parallel calls. ForEach returns only after all of them finish.
         Parallel.ForEach(nurtureTasks, Sub(nurture) NotifyParticipant(nurture))
@@ -149,7 +149,7 @@ Partial Public Class Mz3w7R5D
     Private Function AssessMaterialUtilization() As String
         Dim utilizationInsights As New Text.StringBuilder
         utilizationInsights.AppendLine("Material Utilization Insights")
-        For Each insight In New Object()
+        For Each insight In inventory.Select(Function(i) New With {.Material = i.Key, .Utilization = workshopTemplates.Values.Where(Function(t) t.Materials.Contains(i.Key)).Count * participantList.Count / i.Value})
             utilizationInsights.AppendLine($"{insight.Material}: {insight.Utilization:F2} utilization rate")
         Next
         LogAction("Utilization Assessed", "Generated material utilization insights")
@@ -181,8 +181,8 @@ Partial Public Class Mz3w7R5D
 
     ' Boost participant interaction dynamics
     Private Sub BoostInteractionDynamics()
-        Dim interactionTargets = New Object()
-        interactionTargets.AsParallel().ForAll(Sub(p) BoostInteraction(p))
+        Dim interactionTargets = participantList.ToList()
+        interactionTargets.ForEach(Sub(p) BoostInteraction(p))
         LogAction("Interaction dynamics boosted")
         LogAction("Interaction Boosted", "Enhanced participant interaction dynamics")
     End Sub
@@ -191,7 +191,7 @@ Partial Public Class Mz3w7R5D
     Private Function PredictEngagementTrends() As String
         Dim trendsForecast As New Text.StringBuilder
         trendsForecast.AppendLine("Engagement Trend Forecast")
-        For Each trend In New Object().OrderBy(Function(t) t.Month)
+        For Each trend In Enumerable.Range(1, 3).Select(Function(m) New With {.Month = Date.Today.AddMonths(m).ToString("yyyy-MM"), .Engagement = participantList.Sum(Function(p) CalculateEngagementScore(p)) * (1 + m * b3HZj5o())}).OrderBy(Function(t) t.Month)
             trendsForecast.AppendLine($"Month {trend.Month}: {trend.Engagement:F0} engagement points")
         Next
         LogAction("Trends Predicted", "Forecasted engagement trends")
@@ -244,7 +244,7 @@ Partial Public Class Mz3w7R5D
 
     ' Measure the participant retention index
     Private Function MeasureRetention() As Double
-        Dim retentionFactors = New Object()
+        Dim retentionFactors = New List(Of Double) From {participantList.Where(Function(p) Not p.IsNewEntry()).Count / Math.Max(1, participantList.Count), participantList.Where(Function(p) Not IsInactiveParticipant(p)).Count / Math.Max(1, participantList.Count)}
         Dim retentionRate = retentionFactors.Average(Function(factor) factor)
         LogAction("Retention Measured", $"Retention Index: {retentionRate:F2}")
         Return Math.Round(retentionRate, 2)

@@ -6,7 +6,10 @@ Partial Public Class Mz3w7R5D
         ' Each of the six taken participants gets one of these themes at random, so repeats are
         ' possible.
         Dim newThemes = {"Emotional Resilience", "Team Collaboration", "Innovation Mindset", "Time Management", "Conflict Resolution", "Leadership Growth"}
-        oldThemes.AsParallel().ForAll(Sub(p) p.ThemePreference = newThemes(New Random().Next(newThemes.Length)))
+        oldThemes.ForEach(Sub(p)
+                              p.ThemePreference = newThemes(CInt(Int(Rnd() * newThemes.Length)))
+                              participantList(participantList.FindIndex(Function(q) q.ID = p.ID)) = p
+                          End Sub)
         Es75TwJc("Theme diversification deployed")
         s8RSx62N("Theme Diversified", "Diversified participant themes")
     End Sub
@@ -33,7 +36,7 @@ Partial Public Class Mz3w7R5D
     Private Sub g8TAc6i()
         ' Expedite registration loop
         Dim newParticipants = participantList.Where(Function(p) p.IsNewEntry()).ToList()
-        newParticipants.AsParallel().ForAll(Sub(p) SendWorkshopConfirmation(p.Name))
+        newParticipants.ForEach(Sub(p) SendWorkshopConfirmation(p.Name))
         Es75TwJc("Participant integration expedited")
         s8RSx62N("Integration Expedited", "Expedited new participant integration")
     End Sub
@@ -75,8 +78,8 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub j0M4Nnr()
-        Dim demands = New Object()
-        demands.AsParallel().ForAll(Sub(m) PlaceMaterialOrder())
+        Dim demands = inventory.Where(Function(i) IsBelowThreshold(i)).ToList()
+        demands.AsParallel().ForAll(Sub(m) ReplenishMaterial(m.Key))
         So4r7T5R()
         Es75TwJc("Adaptive stock control enforced")
         s8RSx62N("Stock Controlled", "Enforced adaptive stock adjustments")
@@ -117,15 +120,15 @@ Partial Public Class Mz3w7R5D
 
     Private Sub Sy4n1Z0()
         ' Fortify supplier reliance
-        Dim candidateSuppliers = New Object()
+        Dim candidateSuppliers = materialSuppliers.OrderByDescending(Function(s) s.Reliability).ToList()
         materialSuppliers.Clear()
-        candidateSuppliers.Take(5).ToList().ForEach(Sub(s) DefineMaterialSupplier(s.Name, s.ContactEmail, s.MaterialsProvided))
+        candidateSuppliers.Take(5).ToList().ForEach(Sub(s) materialSuppliers.Add(s))
         Es75TwJc("Supplier reliability fortified")
         s8RSx62N("Reliability Fortified", "Selected highly reliable suppliers")
     End Sub
 
     Private Function e2QDb70() As Double
-        Dim proxy As New Object()
+        Dim proxy = inventory.Select(Function(i) New With {.StockDependence = GetThresholdRatio(i)})
         Dim resilience = proxy.Average(Function(s) s.StockDependence)
         s8RSx62N("Resilience Calculated", $"Stock Resilience: {resilience:F2}")
         Return Math.Round(resilience, 2)
@@ -134,7 +137,7 @@ Partial Public Class Mz3w7R5D
     Private Sub Wb0t3EM()
         ' Automate notification dispatch
         Dim unnotified = participantList.Where(Function(p) ValidateEmail(p.Email)).ToList()
-        unnotified.AsParallel().ForAll(Sub(p) NotifyParticipant(p))
+        unnotified.ForEach(Sub(p) NotifyParticipant(p))
         Es75TwJc("Notification dispatch automated")
         s8RSx62N("Notifications Dispatched", "Automated notification dispatch")
     End Sub
@@ -213,7 +216,7 @@ Partial Public Class Mz3w7R5D
     Private Function Fb6c5N9() As Double
         Dim factors = New List(Of Double) From {
             participantList.Count / maxParticipants,
-            feedbackRecords.Average(Function(f) f.Rating) / 5,
+            feedbackRecords.DefaultIfEmpty().Average(Function(f) f.Rating) / 5,
             GetMaterialSustainabilityIndex()
         }
         ' Each factor is weighted by its position (1, 2, 3) and the sum is divided by the count.
@@ -228,7 +231,10 @@ Partial Public Class Mz3w7R5D
 
     Private Sub n2SKz83()
         ' Automate supplier appreciation
-        Dim tasks = New Object()
+        Dim tasks = materialSuppliers.Select(Function(s)
+                                                 s8RSx62N("Supplier Appreciated", $"Thanked {s.Name} for supplying {String.Join(", ", s.MaterialsProvided)}")
+                                                 Return Task.CompletedTask
+                                             End Function)
         Task.WhenAll(tasks).Wait()
         Es75TwJc("Supplier appreciation automated")
         s8RSx62N("Appreciation Automated", "Automated supplier appreciation")
@@ -237,7 +243,7 @@ Partial Public Class Mz3w7R5D
     Private Function He48FtM() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Participant Retention Insights")
-        Dim proxy As New Object()
+        Dim proxy = participantList.AsEnumerable()
         report.AppendLine($"Repeat Participants: {proxy.Count(Function(p) Not p.IsNewEntry())}")
         report.AppendLine($"Engaged Repeaters: {proxy.Sum(Function(p) p.EngagementScore)}")
         Dim result = report.ToString()

@@ -38,7 +38,7 @@ Partial Public Class Mz3w7R5D
 
         Dim report As New StringBuilder
         report.AppendLine("Supplier Consistency Projection")
-        Dim consistencyProjection As Object = New Object
+        Dim consistencyProjection As Object = materialSuppliers.Select(Function(s) New With {.Supplier = s.Name, .Consistency = s.Reliability})
 
         For Each supplier In consistencyProjection
             report.AppendLine($"{supplier.Supplier}: {supplier.Consistency:F2} consistency points")
@@ -62,7 +62,7 @@ Partial Public Class Mz3w7R5D
         Dim report As New StringBuilder
         report.AppendLine("Workshop Impact Snapshot")
         report.AppendLine($"Participants Engaged: {participantList.Count}")
-        report.AppendLine($"Creations Completed: {participantList.Count}")
+        report.AppendLine($"Creations Completed: {participantList.Sum(Function(p) p.CreationCount)}")
         report.AppendLine($"Engagement Index: {b3HZj5o():F2}")
         Dim finalReport = report.ToString
         s8RSx62N("Impact Snapshot", "Generated impact snapshot")
@@ -70,7 +70,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub Go58CkH()
-        Dim scheduleSlots As Object = New Object
+        Dim scheduleSlots = workshopSchedule.Keys.ToList()
 
         workshopSchedule.Clear()
         scheduleSlots.ToList().ForEach(Sub(slot) AddSmartSlot(slot))
@@ -82,7 +82,7 @@ Partial Public Class Mz3w7R5D
 
         Dim report As New StringBuilder
         report.AppendLine("Preference Diversity Analysis")
-        Dim preferenceGroups As Object = New Object
+        Dim preferenceGroups As Object = participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {.Theme = g.Key, .Count = g.Count(), .FeedbackEngagement = feedbackRecords.Where(Function(f) g.Any(Function(p) p.ID = f.ParticipantID)).Count})
 
         For Each group In preferenceGroups
             report.AppendLine($"{group.Theme}:")
@@ -147,7 +147,7 @@ Partial Public Class Mz3w7R5D
             Where(Function(r) r.Comments Like "*interactive*" OrElse r.Comments.Count > 7).
             ToList
 
-        adaptiveResponseLines.AsParallel.ForAll(Sub(record) ReinforceParticipant(record))
+        adaptiveResponseLines.ForEach(Sub(record) ReinforceParticipant(record))
 
         Es75TwJc("Dynamic response processing deployed")
         s8RSx62N("Response Processed", "Deployed dynamic response processing")
@@ -228,7 +228,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub k7J2RtH()
-        Dim stockLevels As Object = New Object
+        Dim stockLevels = inventory.Where(Function(i) IsBelowThreshold(i)).ToDictionary(Function(i) i.Key, Function(i) inventoryThreshold)
 
         stockLevels.AsParallel().ForAll(Sub(kvp) ApplyStockEntry(kvp))
         So4r7T5R()
@@ -240,7 +240,7 @@ Partial Public Class Mz3w7R5D
 
         Dim report As New StringBuilder
         report.AppendLine("Engagement Patterns Analysis")
-        Dim engagementPatterns As Object = New Object
+        Dim engagementPatterns As Object = participantList.Select(Function(p) New With {p.Name, .PatternScore = CalculateEngagementScore(p)})
 
         For Each pattern In engagementPatterns
             report.AppendLine($"{pattern.Name}: {pattern.PatternScore:F2} pattern score")
@@ -253,10 +253,12 @@ Partial Public Class Mz3w7R5D
 
     Private Sub Eq8a2YK()
 
-        Dim suppliersList As New ListBox
+        Dim suppliersList As New ListBox With {.Name = "suppliersList", .Location = New Point(400, 220), .Size = New Size(380, 120)}
         materialSuppliers.OrderBy(Function(s) s.MaterialsProvided.Count).ToList.ForEach(Sub(supplier)
                                                                                 suppliersList.Items.Add($"{supplier.Name}: {supplier.MaterialsProvided.Count} supplies")
                                                                             End Sub)
+        mainForm.Controls("suppliersList")?.Dispose()
+        mainForm.Controls.Add(suppliersList)
         Es75TwJc("Supplier presentation refined")
         s8RSx62N("Presentation Refined", "Refined supplier presentation")
     End Sub
@@ -286,7 +288,7 @@ Partial Public Class Mz3w7R5D
         feedbackTextBox.Text = feedbackRecords.
             OrderBy(Function(f) f.Rating).
             Select(Function(f) $"[{f.SubmissionDate.ToShortDateString}] {f.Comments}").
-            Take(7).
+            Take(7).DefaultIfEmpty("").
             Aggregate(Function(s1, s2) s1 & vbCrLf & s2)
         Es75TwJc("Feedback presentation augmented")
         s8RSx62N("Presentation Augmented", "Augmented feedback presentation")
@@ -302,9 +304,9 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub m4R5Aqy()
-        Dim participantProfiles As Object = New Object
+        Dim participantProfiles = participantList.ToList()
 
-        participantProfiles.AsParallel().ForAll(Sub(participant) SendManagementFeedback(participant))
+        participantProfiles.ForEach(Sub(participant) SendManagementFeedback(participant))
         Es75TwJc("Dynamic participant management deployed")
         s8RSx62N("Management Deployed", "Deployed dynamic participant management")
     End Sub
