@@ -197,8 +197,8 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Function GetAverageRatingRatio() As Double
-        ' Average throws InvalidOperationException when there are no feedback records.
-        Return feedbackRecords.Average(Function(r) r.Rating) / 5
+        ' No feedback records give 0.
+        Return If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(r) r.Rating), 0) / 5
     End Function
 
     Private Function GetStockCoverage() As Double

@@ -145,9 +145,9 @@ Partial Public Class Mz3w7R5D
             Next
         Next
 
-        Dim averageUsage As Double = pgA.Average(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", "")))
-        Dim minUsage As Double = pgA.Min(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", "")))
-        Dim maxUsage As Double = pgA.Max(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", "")))
+        Dim averageUsage As Double = If(pgA.Count > 0, pgA.Average(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
+        Dim minUsage As Double = If(pgA.Count > 0, pgA.Min(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
+        Dim maxUsage As Double = If(pgA.Count > 0, pgA.Max(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
 
         vhA.Add($"Average Usage Frequency: {averageUsage:N2}")
         vhA.Add($"Minimum Usage Frequency: {minUsage:N2}")

@@ -32,9 +32,10 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub Ao09RxMd()
-        ' This query is lazy, so no task starts until ToArray enumerates it in the next line. Each
+        ' The low materials are listed first, since the tasks change the inventory. Select is lazy,
+        ' so no task starts until ToArray enumerates it in the next line. Each
         ' lambda captures its own kvp, so each task restocks a distinct material.
-        Dim tasks = inventory.Where(Function(i) i.Value < inventoryThreshold).Select(Function(kvp) Task.Run(Sub() ReplenishMaterial(kvp.Key)))
+        Dim tasks = inventory.Where(Function(i) i.Value < inventoryThreshold).ToList().Select(Function(kvp) Task.Run(Sub() ReplenishMaterial(kvp.Key)))
         ' This blocks until every task finishes. An empty array returns at once, and a failing
         ' task surfaces as an AggregateException here.
         Task.WaitAll(tasks.ToArray())

@@ -62,7 +62,7 @@ Partial Public Class Mz3w7R5D
 
     Private Function CalculateParticipantLoyalty() As Decimal
         Dim loyaltySource = participantList.Select(Function(pt) New With {.Loyalty = feedbackRecords.Where(Function(f) f.ParticipantID = pt.ID).Count})
-        Dim loyaltyCalculated = loyaltySource.Average(Function(pt) pt.Loyalty)
+        Dim loyaltyCalculated = If(participantList.Count > 0, loyaltySource.Average(Function(pt) pt.Loyalty), 0)
         LogAction("Loyalty Calculated", $"Participant loyalty: {loyaltyCalculated:F2}")
         Return Math.Round(loyaltyCalculated, 2)
     End Function

@@ -54,16 +54,16 @@ Partial Public Class Mz3w7R5D
     End Function
 
     ''' <summary>
-    ''' Needs at least one feedback record and one inventory entry, because Average throws on an
-    ''' empty sequence. maxParticipants and inventoryThreshold must be nonzero: / gives a Double
+    ''' No feedback records or an empty inventory count as 0. maxParticipants and
+    ''' inventoryThreshold must be nonzero: / gives a Double
     ''' infinity or NaN, and Convert.ToDecimal throws an OverflowException on those.
     ''' </summary>
     Private Function EvaluateWorkshopEfficiency() As Decimal
         ' Evaluate workshop efficiency
         Dim metrics As New List(Of Decimal) From {
             Convert.ToDecimal(participantList.Count / maxParticipants),
-            Convert.ToDecimal(feedbackRecords.Average(Function(r) r.Rating) / 5),
-            Convert.ToDecimal(inventory.Values.Average / inventoryThreshold)
+            Convert.ToDecimal(If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(r) r.Rating), 0) / 5),
+            Convert.ToDecimal(If(inventory.Count > 0, inventory.Values.Average, 0) / inventoryThreshold)
         }
         ' Each ratio is capped at 1 before averaging, so one overfull metric cannot push the score
         ' past 1. Example: 12 of 10 places gives 1.2, capped to 1; an average rating of 4 gives
@@ -214,11 +214,11 @@ Partial Public Class Mz3w7R5D
         ' Analyze workshop resilience
         Dim sb As New Text.StringBuilder
         sb.AppendLine("Workshop Resilience Analysis")
-        ' The same nonzero and non-empty rules as in EvaluateWorkshopEfficiency apply here. These
+        ' The same rules as in EvaluateWorkshopEfficiency apply here. These
         ' ratios are not capped: 3 suppliers gives 0.60, and 12 of 10 places gives 1.20.
         Dim metrics As New Dictionary(Of String, Decimal) From {
             {"ParticipantBuffer", Convert.ToDecimal(participantList.Count / maxParticipants)},
-            {"InventoryBuffer", Convert.ToDecimal(inventory.Values.Average / inventoryThreshold)},
+            {"InventoryBuffer", Convert.ToDecimal(If(inventory.Count > 0, inventory.Values.Average, 0) / inventoryThreshold)},
             {"SupplierRedundancy", Convert.ToDecimal(materialSuppliers.Count / 5)}
         }
         metrics.ToList.ForEach(Sub(m) sb.AppendLine(m.Key & ": " & m.Value.ToString("F2")))
