@@ -223,7 +223,7 @@ Partial Public Class Mz3w7R5D
         }
         ' Each metric delegate is invoked exactly once, at the moment its line is written.
         For Each metric In metricsAnalysis
-            report.AppendLine($"{metric.Key}: {metric.Value():F2}")
+            report.AppendLine($"{metric.Key}: {metric.Value.Invoke():F2}")
         Next
         LogAction("Metrics Compiled", "Generated performance metrics")
         Return report.ToString
