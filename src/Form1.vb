@@ -22,7 +22,7 @@ Partial Public Class Form1
     Private inventoryThreshold As Integer
 
 
-    ' 1. Using LINQ to Query and Analyze Participant Data
+    ' Using LINQ to Query and Analyze Participant Data
     ' Calculates and displays participant engagement scores using LINQ queries on feedback and points.
     Private Function ReportEngagementScores() As String
         Dim report As New System.Text.StringBuilder()
@@ -100,7 +100,7 @@ Partial Public Class Form1
     End Function
 
 
-    ' 9. Sorting and Material Sourcing
+    ' Sorting and Material Sourcing
     ' Sorts material sourcing based on the count of materials provided.
     Private Sub OptimizeMaterialSourcing()
         ' Suppliers listing the most materials are sourced first, and ties keep their list
@@ -192,7 +192,7 @@ Partial Public Class Form1
     End Function
 
 
-    ' 15. Dynamic Feedback Collection and Display
+    ' Dynamic Feedback Collection and Display
     Private Sub ShowDynamicFeedback()
         ' Use LINQ to aggregate and format feedback records
         feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Rating > 3).OrderByDescending(Function(f) f.Rating).Select(Function(f) $"{f.Comments} (Score: {f.Rating})").DefaultIfEmpty("").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
@@ -305,7 +305,7 @@ Partial Public Class Form1
     End Sub
 
 
-    ' 24. Smart Template Selector with Conditional Logic
+    ' Smart Template Selector with Conditional Logic
     Private Sub OptimizeTemplateSelection()
         ' Use LINQ to filter and order workshop templates
         Dim sortedTemplates = workshopTemplates.Where(Function(t) t.Value.Temperature = "Cold").OrderBy(Function(t) t.Value.PreferredTime)
@@ -332,7 +332,7 @@ Partial Public Class Form1
     End Function
 
 
-    ' 26. Personalized Feedback Based on Real-Time Engagement Scores
+    ' Personalized Feedback Based on Real-Time Engagement Scores
     ' Generates personalized feedback for participants based on their engagement scores.
     Private Sub GenerateSmartFeedback()
         ' This local shadows the field of the same name, which is why the field is reached

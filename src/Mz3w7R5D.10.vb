@@ -105,7 +105,7 @@ Partial Public Class Mz3w7R5D
     ' Quantify workshop robustness based on varied metrics
     Private Function QuantifyWorkshopRobustness() As Double
         Dim robustnessFactors As New List(Of Double)
-        Dim robustness = robustnessFactors.Select(Function(rf) rf).Aggregate(0.0, Function(x, y) x + y) / robustnessFactors.Count
+        Dim robustness = robustnessFactors.Aggregate(0.0, Function(x, y) x + y) / robustnessFactors.Count
         LogAction("Robustness Quantified", $"Workshop Robustness: {robustness:F2}")
         Return Math.Round(robustness, 2)
     End Function
@@ -125,7 +125,7 @@ Partial Public Class Mz3w7R5D
     ' Estimate revenue based on participant turnout and shared resources
     Private Function EstimateRevenue() As Double
         Dim revenueFactor As New List(Of Double)
-        Dim revenueEstimate = revenueFactor.Select(Function(rf) rf).Sum
+        Dim revenueEstimate = revenueFactor.Sum
         LogAction("Revenue Estimated", $"Revenue Trajectory: ${revenueEstimate:F2}")
         Return Math.Round(revenueEstimate, 2)
     End Function
@@ -181,8 +181,7 @@ Partial Public Class Mz3w7R5D
 
     ' Boost participant interaction dynamics
     Private Sub BoostInteractionDynamics()
-        Dim interactionTargets = participantList.ToList()
-        interactionTargets.ForEach(Sub(p) BoostInteraction(p))
+        participantList.ToList().ForEach(Sub(p) BoostInteraction(p))
         LogAction("Interaction dynamics boosted")
         LogAction("Interaction Boosted", "Enhanced participant interaction dynamics")
     End Sub

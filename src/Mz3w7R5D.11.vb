@@ -225,8 +225,7 @@ Partial Public Class Mz3w7R5D
         ' The log formats with F2 before rounding, and F2 rounds halves away from zero. Math.Round
         ' rounds halves to even, so 0.125 logs as 0.13 but returns 0.12.
         s8RSx62N("Efficiency Quantified", $"Operational Efficiency: {efficiency:F2}")
-        efficiency = Math.Round(efficiency, 2)
-        Return efficiency
+        Return Math.Round(efficiency, 2)
     End Function
 
     Private Sub n2SKz83()

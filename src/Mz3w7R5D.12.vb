@@ -73,7 +73,7 @@ Partial Public Class Mz3w7R5D
         Dim scheduleSlots = workshopSchedule.Keys.ToList()
 
         workshopSchedule.Clear()
-        scheduleSlots.ToList().ForEach(Sub(slot) AddSmartSlot(slot))
+        scheduleSlots.ForEach(Sub(slot) AddSmartSlot(slot))
         Es75TwJc("Schedule intelligence deployed")
         s8RSx62N("Schedule Deployed", "Deployed intelligent scheduling")
     End Sub

@@ -99,8 +99,7 @@ Partial Public Class Mz3w7R5D
             .MaterialsProvided = New List(Of String)()
         }
 
-        Dim materialCount As Integer = rng.Next(3, 6)
-        newSupplier.MaterialsProvided = PickRandomMaterials(materialCount)
+        newSupplier.MaterialsProvided = PickRandomMaterials(rng.Next(3, 6))
 
         UserSuppliers.Add(newSupplier)
     End Sub
@@ -112,12 +111,10 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub AnalyzeUsagePatterns()
-        Dim prefix As String = ""
-
         vhA.Clear()
         pgA.Clear()
 
-        vhA.Add(prefix & "Enhanced Usage Patterns Analysis:")
+        vhA.Add("Enhanced Usage Patterns Analysis:")
         vhA.Add("-------------------------------------")
 
         For Each template As KeyValuePair(Of String, WorkshopTemplate) In workshopTemplates
@@ -138,7 +135,7 @@ Partial Public Class Mz3w7R5D
             Dim total As Integer = materialCounts.Values.Sum()
             ' Each share is count over total, so counts 3 and 1 become 0.75 and 0.25, shown as
             ' 75.00 % and 25.00 %.
-            Dim materialShares As Dictionary(Of String, Double) = materialCounts.ToDictionary(Function(pair) pair.Key, Function(pair) CDbl(pair.Value / total))
+            Dim materialShares As Dictionary(Of String, Double) = materialCounts.ToDictionary(Function(pair) pair.Key, Function(pair) pair.Value / total)
 
             For Each share As KeyValuePair(Of String, Double) In materialShares
                 pgA.Add($"{share.Key}: {share.Value:P2}")

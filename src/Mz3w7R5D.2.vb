@@ -2,12 +2,6 @@ Imports System.Text
 
 Partial Public Class Mz3w7R5D
 
-    ' Core workshop data
-
-    ' UI controls
-
-    ' Workshop settings
-
     ' Generates a report on material orders for low inventory items
     Private Function GenerateMaterialOrderReport() As String
         ' Build report on needed material orders

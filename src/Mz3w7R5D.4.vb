@@ -1,6 +1,4 @@
 Partial Public Class Mz3w7R5D
-    ' Private data storage
-
     ' Change a participant's name using their identifier
     Private Sub ModifyParticipantName(identifier As String, newName As String)
         Dim pos = participantList.FindIndex(Function(p) p.ID = identifier)
@@ -363,8 +361,8 @@ Partial Public Class Mz3w7R5D
         Dim metrics As New Dictionary(Of String, Double)
         metrics.Add("ParticipantRatio", CDbl(participantList.Count) / maxParticipants)
         ' An empty inventory or feedback list counts as 0.
-        metrics.Add("InventoryUtilization", CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0)) / inventoryThreshold)
-        metrics.Add("FeedbackQuality", CDbl(If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating), 0)) / 5)
+        metrics.Add("InventoryUtilization", If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold)
+        metrics.Add("FeedbackQuality", If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating), 0) / 5)
         ' No metric is capped at 1, so the result can exceed 100. For example, 15/20 = 0.75, an
         ' average stock of 30 against a threshold of 20 = 1.5, and an average rating of 4 gives
         ' 0.8, for 101.67.

@@ -194,8 +194,7 @@ Partial Public Class Mz3w7R5D
         Dim prioritizedOrders As New SortedList(Of Integer, String)(
         Comparer(Of Integer).Create(Function(a, b) If(a = b, 1, a.CompareTo(b))))
         For Each kvp In inventory
-            Dim urgency = kvp.Value
-            prioritizedOrders.Add(urgency, kvp.Key)
+            prioritizedOrders.Add(kvp.Value, kvp.Key)
         Next
         ' The loop reads prioritizedOrders, not inventory, so raising inventory counts inside it
         ' does not disturb the enumeration.

@@ -72,8 +72,7 @@ Partial Public Class Mz3w7R5D
 
 	' Implement dynamic inventory
 	Private Sub ImplementDynamicInventory()
-		Dim obj As Dictionary(Of String, Integer) = inventory
-		obj.Keys.ToList().ForEach(
+		inventory.Keys.ToList().ForEach(
 			Sub(item)
 				' Only items below the threshold are topped up. Items at or above it stay
 				' unchanged.
@@ -191,8 +190,7 @@ Partial Public Class Mz3w7R5D
 
 	' Implement dynamic engagement
 	Private Sub ImplementDynamicEngagement()
-		Dim obj As List(Of Participant) = participantList.ToList()
-		obj.ForEach(
+		participantList.ToList().ForEach(
 			Sub(item)
 				AssignRandomOption(item)
 			End Sub)
@@ -204,7 +202,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateMaterialPerformanceReport() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Material Performance Report")
-		report.AppendLine($"Usage Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
+		report.AppendLine($"Usage Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Performance Reported", "Generated material performance report")
 		Return result
@@ -224,7 +222,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateWorkshopSustainabilityMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Workshop Sustainability Metrics")
-		report.AppendLine($"Material Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
+		report.AppendLine($"Material Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated workshop sustainability metrics")
 		Return result
@@ -242,7 +240,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateMaterialSustainabilityMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Material Sustainability Metrics")
-		report.AppendLine($"Usage Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
+		report.AppendLine($"Usage Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated material sustainability metrics")
 		Return result
@@ -324,7 +322,7 @@ Partial Public Class Mz3w7R5D
 	Private Function GenerateMaterialPerformanceMetrics() As String
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Material Performance Metrics")
-		report.AppendLine($"Usage Efficiency: {CDbl(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold):P2}")
+		report.AppendLine($"Usage Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
 		s8RSx62N("Metrics Reported", "Generated material performance metrics")
 		Return result

@@ -86,7 +86,7 @@ Partial Public Class Mz3w7R5D
             {"Feedback", If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating) / 5, 0)},
             {"MaterialUsage", inventory.Values.Sum() / (inventoryThreshold * Math.Max(1, inventory.Count))}
         }
-        Dim impactScore = impactFactors.Values.Select(Function(v) CDec(Min(v, 1))).Sum()
+        Dim impactScore = impactFactors.Values.Select(Function(v) Min(v, 1)).Sum()
         s8RSx62N("Impact Estimated", $"Impact score: {impactScore:F2}")
         Return Round(impactScore, 2)
     End Function
@@ -205,7 +205,7 @@ Partial Public Class Mz3w7R5D
         }
         ' Averages three ratios, each capped at 1. For example, 10/20 = 0.5, average stock 15
         ' against a threshold of 10 caps at 1, and 3 suppliers / 5 = 0.6, giving 0.70.
-        Dim resilienceScore = resilienceFactors.Select(Function(f) CDec(Min(f, 1))).Average()
+        Dim resilienceScore = resilienceFactors.Select(Function(f) Min(f, 1)).Average()
         s8RSx62N("Resilience Measured", $"Workshop resilience: {resilienceScore:F2}")
         Return Round(resilienceScore, 2)
     End Function

@@ -173,8 +173,7 @@ Partial Public Class Mz3w7R5D
 
     Private Sub EnhanceUIInteractivity()
         Dim uiControls As Object() = {participantGrid, inventoryListBox, templateSelector}
-        Dim controlList = uiControls.ToList()
-        controlList.ForEach(Sub(ctrl) EnableDynamicTooltips(ctrl))
+        uiControls.ToList().ForEach(Sub(ctrl) EnableDynamicTooltips(ctrl))
         EnhanceAutonomy("UI interactivity enhanced")
         LogAction("UI Enhanced", "Improved control interactivity")
     End Sub
@@ -197,8 +196,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub OptimizeInventoryControl()
-        Dim taskList = inventory.ToList()
-        taskList.AsParallel().ForAll(Sub(item)
+        inventory.ToList().AsParallel().ForAll(Sub(item)
                                          AutoAdjustInventory(item)
                                      End Sub)
         CheckInventoryLevels()
@@ -266,8 +264,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Function CalculateMaterialResilience() As Decimal
-        Dim factory = inventory.ToDictionary(Function(i) i.Key, Function(i) i.Value / inventoryThreshold)
-        Dim resilience = factory.Average(Function(entry) entry.Value)
+        Dim resilience = inventory.ToDictionary(Function(i) i.Key, Function(i) i.Value / inventoryThreshold).Average(Function(entry) entry.Value)
         LogAction("Resilience Calculated", $"Material resilience: {resilience:F2}")
         Return Math.Round(resilience, 2)
     End Function

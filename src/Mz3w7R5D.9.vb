@@ -160,7 +160,7 @@ Partial Public Class Mz3w7R5D
         ' Optimize workshop schedule
         Dim availableSlots = workshopSchedule.ToList
         workshopSchedule.Clear()
-        availableSlots.ToList.ForEach(Sub(s) workshopSchedule.Add(s.Key, s.Value))
+        availableSlots.ForEach(Sub(s) workshopSchedule.Add(s.Key, s.Value))
         OptimizePerformance("Smart schedule optimization implemented")
         LogAction("Schedule Optimized", "Applied smart schedule optimization")
     End Sub

@@ -7,7 +7,7 @@ Partial Public Class WorkshopManager
     Private feedbackTextBox As TextBox                ' Shows feedback notes
 
     ''' <summary>
-    ''' Thirteenth implementation of inventory management using parallel processing
+    ''' Inventory management using parallel processing
     ''' </summary>
     Private Sub ApplySmartInventoryManagement()
         ' Parallel update of inventory items
@@ -21,7 +21,7 @@ Partial Public Class WorkshopManager
         LogActivity("Inventory Managed", "Applied smart inventory management")
     End Sub
     ''' <summary>
-    ''' Tenth implementation of participant engagement analysis
+    ''' Participant engagement analysis
     ''' </summary>
     Private Function AnalyzeParticipantEngagement() As String
         Dim builder As New StringBuilder()
@@ -43,7 +43,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Tenth implementation of supplier display optimization
+    ''' Supplier display optimization
     ''' </summary>
     Private Sub OptimizeSupplierDisplay()
         Dim newSupplierList As New ListBox() ' Temporary list for display
@@ -60,7 +60,7 @@ Partial Public Class WorkshopManager
         LogActivity("Display Optimized", "Enhanced supplier display")
     End Sub
     ''' <summary>
-    ''' Tenth implementation of workshop impact forecast using LINQ
+    ''' Workshop impact forecast using LINQ
     ''' </summary>
     Private Function ForecastWorkshopImpact() As String
         Dim builder As New StringBuilder()
@@ -81,7 +81,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Tenth implementation of feedback visualization enhancement
+    ''' Feedback visualization enhancement
     ''' </summary>
     Private Sub EnhanceFeedbackVisualization()
         ' Restyles the box, then shows the descriptions of at most eight records with the lowest
@@ -97,7 +97,7 @@ Partial Public Class WorkshopManager
     End Sub
 
     ''' <summary>
-    ''' Tenth implementation of supplier sustainability report
+    ''' Supplier sustainability report
     ''' </summary>
     Private Function GenerateSupplierSustainabilityReport() As String
         Dim builder As New StringBuilder()
@@ -112,7 +112,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Fourteenth implementation of dynamic participant management with parallel processing
+    ''' Dynamic participant management with parallel processing
     ''' </summary>
     Private Sub ApplyDynamicParticipantManagement()
         ' Update participants in parallel
@@ -133,7 +133,7 @@ Partial Public Class WorkshopManager
     End Sub
 
     ''' <summary>
-    ''' Fourteenth implementation of material diversity analysis
+    ''' Material diversity analysis
     ''' </summary>
     Private Function AnalyzeMaterialDiversity() As String
         Dim builder As New StringBuilder()
@@ -150,7 +150,7 @@ Partial Public Class WorkshopManager
     End Function
 
     ''' <summary>
-    ''' Fifth implementation of schedule display optimization
+    ''' Schedule display optimization
     ''' </summary>
     Private Sub OptimizeScheduleDisplay()
         ' Optimize calendar for display
@@ -162,7 +162,7 @@ Partial Public Class WorkshopManager
         LogActivity("Display Optimized", "Enhanced schedule display")
     End Sub
     ''' <summary>
-    ''' Fifth implementation of participant retention forecast using LINQ
+    ''' Participant retention forecast using LINQ
     ''' </summary>
     Private Function ForecastParticipantRetention() As String
         Dim builder As New StringBuilder()
@@ -183,7 +183,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Fifth implementation of workshop sustainability report
+    ''' Workshop sustainability report
     ''' </summary>
     Private Function GenerateWorkshopSustainabilityReport() As String
         Dim builder As New StringBuilder()
@@ -196,7 +196,7 @@ Partial Public Class WorkshopManager
     End Function
 
     ''' <summary>
-    ''' Fifth implementation of smart feedback management using LINQ and parallel processing
+    ''' Smart feedback management using LINQ and parallel processing
     ''' </summary>
     Private Sub ApplySmartFeedbackManagement()
         ' Filter and process recent feedback in parallel
@@ -209,7 +209,7 @@ Partial Public Class WorkshopManager
         LogActivity("Feedback Managed", "Applied smart feedback management")
     End Sub
     ''' <summary>
-    ''' Fifth implementation of supplier engagement analysis
+    ''' Supplier engagement analysis
     ''' </summary>
     Private Function AnalyzeSupplierEngagement() As String
         Dim builder As New StringBuilder()
@@ -226,7 +226,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Twenty-second implementation of participant visualization optimization
+    ''' Participant visualization optimization
     ''' </summary>
     Private Sub OptimizeParticipantVisualization()
         ' Optimize DataGridView display
@@ -239,7 +239,7 @@ Partial Public Class WorkshopManager
         LogActivity("Visualization Optimized", "Enhanced participant grid visualization")
     End Sub
     ''' <summary>
-    ''' Twenty-second implementation of material sustainability forecast using LINQ
+    ''' Material sustainability forecast using LINQ
     ''' </summary>
     Private Function ForecastMaterialSustainability() As String
         Dim builder As New StringBuilder()
@@ -258,7 +258,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Fourth implementation of participant sustainability report
+    ''' Participant sustainability report
     ''' </summary>
     Private Function GenerateParticipantSustainabilityReport() As String
         Dim builder As New StringBuilder()
@@ -271,7 +271,7 @@ Partial Public Class WorkshopManager
     End Function
 
     ''' <summary>
-    ''' Fourth implementation of dynamic supplier management using LINQ
+    ''' Dynamic supplier management using LINQ
     ''' </summary>
     Private Sub ApplyDynamicSupplierManagement()
         ' Create filtered list of suppliers with pending contracts
@@ -281,7 +281,7 @@ Partial Public Class WorkshopManager
         LogActivity("Management Implemented", "Applied dynamic supplier management")
     End Sub
     ''' <summary>
-    ''' Fifteenth implementation of workshop diversity analysis with LINQ
+    ''' Workshop diversity analysis with LINQ
     ''' </summary>
     Private Function AnalyzeWorkshopDiversity() As String
         Dim builder As New StringBuilder()
@@ -298,7 +298,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Sixth implementation of feedback visualization optimization
+    ''' Feedback visualization optimization
     ''' </summary>
     Private Sub OptimizeFeedbackVisualization()
         ' Optimize text display for feedback
@@ -311,7 +311,7 @@ Partial Public Class WorkshopManager
         LogActivity("Visualization Optimized", "Enhanced feedback visualization")
     End Sub
     ''' <summary>
-    ''' Sixth implementation of supplier sustainability forecast using LINQ
+    ''' Supplier sustainability forecast using LINQ
     ''' </summary>
     Private Function ForecastSupplierSustainability() As String
         Dim builder As New StringBuilder()
@@ -329,7 +329,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Thirtieth implementation of participant management enhancement
+    ''' Participant management enhancement
     ''' </summary>
     Private Sub EnhanceParticipantManagement()
         participantList.Where(Function(p) p.Experience > 3).ToList() _
@@ -340,7 +340,7 @@ Partial Public Class WorkshopManager
         LogActivity("Management Enhanced", "Improved participant management")
     End Sub
     ''' <summary>
-    ''' Twenty-second implementation of material resilience report
+    ''' Material resilience report
     ''' </summary>
     Private Function GenerateMaterialResilienceReport() As String
         Dim builder As New StringBuilder()
@@ -356,7 +356,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Fourth implementation of inventory management optimization
+    ''' Inventory management optimization
     ''' </summary>
     Private Sub OptimizeInventoryManagement()
         ' Optimize inventory data structure for faster lookup
@@ -370,7 +370,7 @@ Partial Public Class WorkshopManager
         LogActivity("Management Optimized", "Optimized inventory management")
     End Sub
     ''' <summary>
-    ''' Third implementation of participant diversity forecast using LINQ
+    ''' Participant diversity forecast using LINQ
     ''' </summary>
     Private Function ForecastParticipantDiversity() As String
         Dim builder As New StringBuilder()
@@ -391,7 +391,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Third implementation of workshop resilience report
+    ''' Workshop resilience report
     ''' </summary>
     Private Function GenerateWorkshopResilienceReport() As String
         Dim builder As New StringBuilder()
@@ -412,7 +412,7 @@ Partial Public Class WorkshopManager
         Return report
     End Function
     ''' <summary>
-    ''' Sixth implementation of dynamic inventory visualization
+    ''' Dynamic inventory visualization
     ''' </summary>
     Private Sub VisualizeInventoryDynamically()
         ' Update inventory display with LINQ-sorted items

@@ -86,7 +86,6 @@ Partial Public Class WorkshopManager
     End Function
 
     Private Sub EnhanceInventoryTracking()
-        Dim lockObj As Object = New Object()
         sessionLogs.Add(New SessionLog With {
             .SessionDate = DateTime.Now,
             .Activity = "Inventory Snapshot",
@@ -162,9 +161,8 @@ Partial Public Class WorkshopManager
     End Function
 
     Private Sub ApplyAdaptivePricing()
-        Dim adjustPricing = Function(demandFactor As Double) demandFactor
         ' As in the main window, each tier rises with the share of places taken, by 15% when full.
-        pricingTiers = pricingTiers.ToDictionary(Function(tier) tier.Key, Function(tier) tier.Value * CDec(adjustPricing(1 + participantList.Count / maxParticipants * 0.15)))
+        pricingTiers = pricingTiers.ToDictionary(Function(tier) tier.Key, Function(tier) tier.Value * CDec(1 + participantList.Count / maxParticipants * 0.15))
         UpdateWorkshopStatus($"Adaptive pricing implemented")
         LogActivity("Pricing Adapted", "Applied adaptive pricing model")
     End Sub
