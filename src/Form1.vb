@@ -28,15 +28,15 @@ Partial Public Class Form1
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Participant Engagement Scores")
 
-        For Each tm In participantList
+        For Each participant As Participant In participantList
             ' Matching is an ordinal, case-sensitive substring test, so a name also matches
             ' inside longer words or names. Two matching comments scored 4 and 5 give (4 + 5)
             ' * 10 = 90 points.
-            Dim score = feedbackRecords.Where(Function(f) f.Comments.Contains(tm.Name)).Sum(Function(f) f.Rating) * 10
-            report.AppendLine($"{tm.Name}: {score} points")
+            Dim score = feedbackRecords.Where(Function(f) f.Comments.Contains(participant.Name)).Sum(Function(f) f.Rating) * 10
+            report.AppendLine($"{participant.Name}: {score} points")
         Next
         Dim reportContent = report.ToString()
-        LogAction("Engagement Scored", "Generated participant engagement scores")
+        LogActivity("Engagement Scored", "Generated participant engagement scores")
         Return reportContent
     End Function
 
@@ -48,7 +48,7 @@ Partial Public Class Form1
         Dim tasks = workshopSchedule.Keys.Select(Function(dt) Task.Run(Sub() AdvanceWorkshopPlan(dt)))
         Task.WaitAll(tasks.ToArray())
         NotifyStatus("Workshop flow optimized")
-        LogAction("Flow Optimized", "Streamlined workshop execution flow")
+        LogActivity("Flow Optimized", "Streamlined workshop execution flow")
     End Sub
 
 
@@ -59,11 +59,11 @@ Partial Public Class Form1
         report.AppendLine($"Popularity: {CalculateWorkshopPopularity():F2}")
         ' F2 followed by a literal % does not scale the value. The efficiency figure must
         ' already be a percentage, unlike the P2 fields below.
-        report.AppendLine($"Efficiency: {GenerateWorkshopEfficiencyReport():F2}%")
+        report.AppendLine($"Efficiency: {CalculateEfficiencyPercentage():F2}%")
         ' Only the text after the last carriage return of the risk report is shown.
         report.AppendLine($"Risk: {AssessWorkshopRisks().Split(ChrW(13)).Last()}")
         Dim reportContent = report.ToString()
-        LogAction("Health Reported", "Generated workshop health report")
+        LogActivity("Health Reported", "Generated workshop health report")
         Return reportContent
     End Function
 
@@ -72,8 +72,8 @@ Partial Public Class Form1
     Private Sub AdaptUiToLoad()
         ' Integer times 0.5 is a Double, so an odd cap gives a half threshold. With a cap of
         ' 15 the threshold is 7.5: 8 participants is Crowded and 7 is Normal.
-        Dim capacity As String = If(participantList.Count > maxParticipants * 0.5, "Crowded", "Normal")
-        If capacity = "Crowded" Then
+        Dim loadLevel As String = If(participantList.Count > maxParticipants * 0.5, "Crowded", "Normal")
+        If loadLevel = "Crowded" Then
             participantGrid.Font = New Font("Arial", 10)
             logDisplay.Font = New Font("Arial", 10)
         Else
@@ -81,7 +81,7 @@ Partial Public Class Form1
             logDisplay.Font = New Font("Arial", 12)
         End If
         NotifyStatus("Adaptive UI implemented")
-        LogAction("UI Adapted", "Adjusted UI based on participant load")
+        LogActivity("UI Adapted", "Adjusted UI based on participant load")
     End Sub
 
 
@@ -95,7 +95,7 @@ Partial Public Class Form1
             report.AppendLine($"{trend.Date:MM/dd/yyyy}: {trend.AverageRating:F2}/5")
         Next
         Dim reportContent = report.ToString()
-        LogAction("Feedback Trend", "Generated feedback trend analysis")
+        LogActivity("Feedback Trend", "Generated feedback trend analysis")
         Return reportContent
     End Function
 
@@ -109,7 +109,7 @@ Partial Public Class Form1
         sortedSuppliers.ForEach(AddressOf SourceMaterials)
         DisplayInventory()
         NotifyStatus("Material sourcing optimized")
-        LogAction("Sourcing Optimized", "Prioritized material sourcing")
+        LogActivity("Sourcing Optimized", "Prioritized material sourcing")
     End Sub
 
 
@@ -121,7 +121,7 @@ Partial Public Class Form1
         ' A material listed by several suppliers is counted once per supplier.
         report.AppendLine($"Supplier Capacity: {materialSuppliers.Sum(Function(s) s.MaterialsProvided.Count)} materials")
         Dim reportContent = report.ToString()
-        LogAction("Scalability Assessed", "Generated scalability assessment")
+        LogActivity("Scalability Assessed", "Generated scalability assessment")
         Return reportContent
     End Function
 
@@ -132,9 +132,9 @@ Partial Public Class Form1
         ' TryGetValue writes into FavoriteTheme by reference, so a hit already stores the
         ' strategy text before the assignment runs. Only 3, 4 and 5 have entries. Any other
         ' value of 3 or more misses, and the write-back sets FavoriteTheme to Nothing.
-        participantList.Where(Function(tm) tm.FeedbackPoints >= 3).ToList().ForEach(Sub(tm) If feedbackStrategies.TryGetValue(tm.FeedbackPoints, tm.FavoriteTheme) Then tm.FavoriteTheme = feedbackStrategies(tm.FeedbackPoints))
+        participantList.Where(Function(participant) participant.FeedbackPoints >= 3).ToList().ForEach(Sub(participant) If feedbackStrategies.TryGetValue(participant.FeedbackPoints, participant.FavoriteTheme) Then participant.FavoriteTheme = feedbackStrategies(participant.FeedbackPoints))
         NotifyStatus("Feedback automation implemented")
-        LogAction("Feedback Automated", "Applied automated feedback rules")
+        LogActivity("Feedback Automated", "Applied automated feedback rules")
     End Sub
 
 
@@ -149,7 +149,7 @@ Partial Public Class Form1
             report.AppendLine($"{supplier.Name}: {risk:P0} risk")
         Next
         Dim reportContent = report.ToString()
-        LogAction("Supplier Risk", "Generated supplier risk assessment")
+        LogActivity("Supplier Risk", "Generated supplier risk assessment")
         Return reportContent
     End Function
 
@@ -158,10 +158,10 @@ Partial Public Class Form1
         inventoryListBox.Items.Clear()
 
         ' Create a new list of KeyValuePair objects sorted by Value in descending order
-        Dim groupedInventory As List(Of KeyValuePair(Of String, Integer)) = inventory.OrderByDescending(Function(kvp) kvp.Value).ToList()
+        Dim sortedInventory As List(Of KeyValuePair(Of String, Integer)) = inventory.OrderByDescending(Function(kvp) kvp.Value).ToList()
 
         ' Add each item to the inventoryListBox, including a comment on the usage level
-        groupedInventory.ForEach(Sub(kvp)
+        sortedInventory.ForEach(Sub(kvp)
                                      ' Only a count strictly above the threshold is High
                                      ' Usage. A count equal to the threshold shows as Low
                                      ' Usage.
@@ -170,7 +170,7 @@ Partial Public Class Form1
 
         NotifyStatus("Inventory display optimized")
 
-        LogAction("Display Optimized", "Enhanced inventory display format")
+        LogActivity("Display Optimized", "Enhanced inventory display format")
     End Sub
 
 
@@ -187,7 +187,7 @@ Partial Public Class Form1
         ' excluded.
         report.AppendLine($"High Satisfaction: {avgSatisfaction.Count(Function(s) s > 4)} participants")
         Dim reportContent = report.ToString()
-        LogAction("Satisfaction Reported", "Generated participant satisfaction report")
+        LogActivity("Satisfaction Reported", "Generated participant satisfaction report")
         Return reportContent
     End Function
 
@@ -197,7 +197,7 @@ Partial Public Class Form1
         ' Use LINQ to aggregate and format feedback records
         feedbackTextBox.Text = feedbackRecords.Where(Function(f) f.Rating > 3).OrderByDescending(Function(f) f.Rating).Select(Function(f) $"{f.Comments} (Score: {f.Rating})").DefaultIfEmpty("").Aggregate(Function(current, nextFeedback) $"{current}{vbCrLf}{nextFeedback}")
         NotifyStatus("Dynamic feedback implemented")
-        LogAction("Feedback Dynamic", "Applied dynamic feedback display")
+        LogActivity("Feedback Dynamic", "Applied dynamic feedback display")
     End Sub
 
 
@@ -205,11 +205,11 @@ Partial Public Class Form1
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Workshop Innovation Report")
         report.AppendLine($"Unique Templates: {workshopTemplates.Count}")
-        report.AppendLine($"Theme Variety: {UniqueThemesCount().Count}")
+        report.AppendLine($"Theme Variety: {GetScheduledThemes().Count}")
         ' Comments differing only in case or spacing count as distinct.
         report.AppendLine($"Feedback Diversity: {feedbackRecords.Select(Function(f) f.Comments).Distinct().Count()}")
         Dim reportContent = report.ToString()
-        LogAction("Innovation Reported", "Generated workshop innovation report")
+        LogActivity("Innovation Reported", "Generated workshop innovation report")
         Return reportContent
     End Function
 
@@ -224,7 +224,7 @@ Partial Public Class Form1
             report.AppendLine($"{supplier.Name}: {avgMaterialsUsed:F2} materials/order")
         Next
         Dim reportContent = report.ToString()
-        LogAction("Supplier Efficiency", "Generated supplier efficiency report")
+        LogActivity("Supplier Efficiency", "Generated supplier efficiency report")
         Return reportContent
     End Function
     ' Schedules upcoming workshops only on weekdays by filtering workshop dates.
@@ -234,7 +234,7 @@ Partial Public Class Form1
         ' Use ToList to convert dates parameter to a list before calling ForEach
         dates.ToList().ForEach(AddressOf ScheduleWorkshop)
         NotifyStatus("Smart scheduling implemented")
-        LogAction("Scheduling Smart", "Applied smart scheduling algorithm")
+        LogActivity("Scheduling Smart", "Applied smart scheduling algorithm")
     End Sub
 
 
@@ -247,15 +247,15 @@ Partial Public Class Form1
             {"Tropical Paradise", 3}
         }
         Enumerable.Range(0, participantList.Count).ToList().ForEach(Sub(i)
-                                    Dim tm = participantList(i)
-                                    If tm.FavoriteTheme IsNot Nothing AndAlso templateRules.ContainsKey(tm.FavoriteTheme) Then
-                                        tm.EngagementScore = templateRules(tm.FavoriteTheme)
-                                        participantList(i) = tm
+                                    Dim participant = participantList(i)
+                                    If participant.FavoriteTheme IsNot Nothing AndAlso templateRules.ContainsKey(participant.FavoriteTheme) Then
+                                        participant.EngagementScore = templateRules(participant.FavoriteTheme)
+                                        participantList(i) = participant
                                     End If
                                 End Sub)
 
         NotifyStatus("Feedback collection optimized")
-        LogAction("Feedback Optimized", "Enhanced feedback collection process")
+        LogActivity("Feedback Optimized", "Enhanced feedback collection process")
     End Sub
     ' Generates a sustainability report for materials based on inventory thresholds.
     Private Function ReportMaterialSustainability() As String
@@ -272,7 +272,7 @@ Partial Public Class Form1
         Dim reportContent = report.ToString()
 
         ' Log the action of reporting material sustainability
-        LogAction("Sustainability Reported", "Generated material sustainability report")
+        LogActivity("Sustainability Reported", "Generated material sustainability report")
 
         ' Return the generated report
         Return reportContent
@@ -289,7 +289,7 @@ Partial Public Class Form1
                                                End Sub)
         DisplayInventory()
         NotifyStatus("Adaptive inventory implemented")
-        LogAction("Inventory Adapted", "Adjusted inventory adaptively")
+        LogActivity("Inventory Adapted", "Adjusted inventory adaptively")
     End Sub
     ' Prioritizes feedback by sorting and taking the top 10 entries.
     Private Sub PrioritizeFeedback()
@@ -301,7 +301,7 @@ Partial Public Class Form1
         feedbackRecords.Clear()
         prioritizedFeedback.ForEach(Sub(f) feedbackRecords.Add(f))
         NotifyStatus("Feedback prioritization implemented")
-        LogAction("Feedback Prioritized", "Prioritized top feedback entries")
+        LogActivity("Feedback Prioritized", "Prioritized top feedback entries")
     End Sub
 
 
@@ -312,7 +312,7 @@ Partial Public Class Form1
         templateSelector.Items.Clear()
         sortedTemplates.ToList().ForEach(Sub(t) templateSelector.Items.Add(t.Key))
         NotifyStatus("Template selection optimized")
-        LogAction("Template Optimized", "Optimized template selection")
+        LogActivity("Template Optimized", "Optimized template selection")
     End Sub
 
 
@@ -327,7 +327,7 @@ Partial Public Class Form1
         ' 30 against a threshold of 20 prints 150.00 %.
         report.AppendLine($"Material Efficiency: {(inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold):P2}")
         Dim reportContent = report.ToString()
-        LogAction("Efficiency Reported", "Generated workshop efficiency report")
+        LogActivity("Efficiency Reported", "Generated workshop efficiency report")
         Return reportContent
     End Function
 
@@ -335,17 +335,16 @@ Partial Public Class Form1
     ' Personalized Feedback Based on Real-Time Engagement Scores
     ' Generates personalized feedback for participants based on their engagement scores.
     Private Sub GenerateSmartFeedback()
-        ' This local shadows the field of the same name, which is why the field is reached
-        ' through Me on the next line. Each call appends a fresh record for every participant
+        ' Each call appends a fresh record for every participant
         ' scoring 4 or more, so repeated calls add repeats.
-        Dim feedbackRecords = participantList.Where(Function(tm) tm.EngagementScore >= 4).Select(Function(tm) New FeedbackRecord With {.SubmissionDate = DateTime.Now, .Comments = $"Fantastic energy level! Score: {tm.EngagementScore}", .Rating = CInt(tm.EngagementScore)}).ToList()
-        feedbackRecords.ForEach(Sub(f) Me.feedbackRecords.Add(f))
+        Dim smartFeedback = participantList.Where(Function(participant) participant.EngagementScore >= 4).Select(Function(participant) New FeedbackRecord With {.SubmissionDate = DateTime.Now, .Comments = $"Fantastic energy level! Score: {participant.EngagementScore}", .Rating = CInt(participant.EngagementScore)}).ToList()
+        smartFeedback.ForEach(Sub(f) Me.feedbackRecords.Add(f))
         NotifyStatus("Smart feedback implemented")
-        LogAction("Smart Feedback", "Generated smart feedback for participants")
+        LogActivity("Smart Feedback", "Generated smart feedback for participants")
 
     End Sub
 
-    Private Sub LogAction(ByVal activity As String, ByVal details As String)
+    Private Sub LogActivity(ByVal activity As String, ByVal details As String)
         logDisplay.AppendText($"[{DateTime.Now:MM/dd/yyyy HH:mm}] {activity}: {details}{vbCrLf}")
     End Sub
 
@@ -369,7 +368,7 @@ Partial Public Class Form1
     Private Sub ScheduleWorkshop(ByVal workshopDate As DateTime)
         If Not workshopSchedule.ContainsKey(workshopDate) Then
             workshopSchedule.Add(workshopDate, templateSelector.Text)
-            LogAction("Workshop Scheduled", $"New workshop scheduled for {workshopDate:MM/dd/yyyy}")
+            LogActivity("Workshop Scheduled", $"New workshop scheduled for {workshopDate:MM/dd/yyyy}")
         End If
     End Sub
 
@@ -378,7 +377,7 @@ Partial Public Class Form1
     Private Sub SourceMaterials(ByVal supplier As MaterialSupplier)
         For Each material In supplier.MaterialsProvided.Where(Function(m) inventory.ContainsKey(m) AndAlso inventory(m) < inventoryThreshold)
             inventory(material) += 50
-            LogAction("Material Order", $"Ordered 50 units of {material} from {supplier.Name}")
+            LogActivity("Material Order", $"Ordered 50 units of {material} from {supplier.Name}")
         Next
     End Sub
 
@@ -405,7 +404,7 @@ Partial Public Class Form1
 
     ' A percentage: the mean of the fill rate, the average stock against the threshold and the
     ' average rating out of 5. An empty inventory or feedbackRecords counts as 0.
-    Private Function GenerateWorkshopEfficiencyReport() As Double
+    Private Function CalculateEfficiencyPercentage() As Double
         Dim metrics = {participantList.Count / maxParticipants, inventory.Values.DefaultIfEmpty().Average() / inventoryThreshold, feedbackRecords.DefaultIfEmpty().Average(Function(f) f.Rating) / 5}
         Return Math.Round(metrics.Average() * 100, 2)
     End Function
@@ -430,7 +429,7 @@ Partial Public Class Form1
     End Function
 
     ' The themes of the scheduled workshops, each once. The caller counts them.
-    Private Function UniqueThemesCount() As List(Of String)
+    Private Function GetScheduledThemes() As List(Of String)
         Return workshopSchedule.Values.Distinct().ToList()
     End Function
 

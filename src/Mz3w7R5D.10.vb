@@ -17,15 +17,15 @@ Partial Public Class Mz3w7R5D
         Dim engagementIndex = factors.Select(Function(f, i) f * (0.6 / (i + 1))).Aggregate(0.0, Function(x, y) x + y)
         ' The log shows the unrounded value formatted to two places, while the caller receives
         ' Math.Round's banker's rounding.
-        LogAction("Engagement Computed", $"Engagement Index: {engagementIndex:F2}")
+        LogActivity("Engagement Computed", $"Engagement Index: {engagementIndex:F2}")
         Return Math.Round(engagementIndex, 2)
     End Function
 
     ' Manage workshop's dynamic resource allocation
     Private Sub OrchestrateMaterialFlow()
         Dim dynamicAllocation = inventory.Where(Function(i) i.Value > 5).ToDictionary(Function(i) i.Key, Function(i) i.Value)
-        BalanceInventory()
-        LogAction("Material flow orchestrated")
+        PlaceMaterialOrder()
+        LogActivity("Material flow orchestrated")
     End Sub
 
     ' Generate comprehensive workshop narrative
@@ -37,7 +37,7 @@ Partial Public Class Mz3w7R5D
             narrative.AppendLine($"  - {theme.Count} participants")
             narrative.AppendLine($"  - {theme.Engagement} feedback entries")
         Next
-        LogAction("Narrative Crafted", "Generated workshop narrative")
+        LogActivity("Narrative Crafted", "Generated workshop narrative")
         Return narrative.ToString
     End Function
 
@@ -49,8 +49,8 @@ Partial Public Class Mz3w7R5D
         Dim feedbackFactor = feedbackRecords.
                                 Where(Function(fb) fb.Rating >= 4).DefaultIfEmpty().
                                 Average(Function(fb) fb.Rating) / 5.0
-        LogAction("Pricing dynamism calibrated")
-        LogAction("Pricing Calibrated", "Adjusted pricing with dynamic calibration")
+        LogActivity("Pricing dynamism calibrated")
+        LogActivity("Pricing Calibrated", "Adjusted pricing with dynamic calibration")
     End Sub
 
     ' Evaluate and rank supplier synergy
@@ -64,7 +64,7 @@ Partial Public Class Mz3w7R5D
                                 OrderByDescending(Function(s) s.InteractionScore)
             report.AppendLine($"{supplier.Name}: {supplier.InteractionScore:F2} synergy points")
         Next
-        LogAction("Synergy Gauged", "Evaluated supplier synergy")
+        LogActivity("Synergy Gauged", "Evaluated supplier synergy")
         Return report.ToString
     End Function
 
@@ -72,8 +72,8 @@ Partial Public Class Mz3w7R5D
     Private Sub SynchronizeMaterialReplenishment()
         Dim replenishmentTasks = inventory.Where(Function(i) IsBelowThreshold(i)).ToList().Select(Function(i) Task.Run(Sub() ReplenishMaterial(i.Key)))
         Task.WhenAll(replenishmentTasks).Wait()
-        BalanceInventory()
-        LogAction("Material replenishment synchronized")
+        PlaceMaterialOrder()
+        LogActivity("Material replenishment synchronized")
     End Sub
 
     ' Forecast workshop viability under varying conditions
@@ -91,22 +91,22 @@ Partial Public Class Mz3w7R5D
             viabilityForecast.AppendLine($"  - Participants: {participantStress:F0}")
             viabilityForecast.AppendLine($"  - Resource Impact: {resourceImpact:F2}")
         Next
-        LogAction("Viability Projected", "Forecasted workshop viability")
+        LogActivity("Viability Projected", "Forecasted workshop viability")
         Return viabilityForecast.ToString
     End Function
 
     ' Implement advanced participant clustering for targeted engagement
     Private Sub RefineParticipantClustering()
         Dim clusterGroups = New Dictionary(Of String, Predicate(Of Participant))
-        LogAction("Participant clustering refined")
-        LogAction("Clustering Refined", "Applied dynamic participant clustering")
+        LogActivity("Participant clustering refined")
+        LogActivity("Clustering Refined", "Applied dynamic participant clustering")
     End Sub
 
     ' Quantify workshop robustness based on varied metrics
     Private Function QuantifyWorkshopRobustness() As Double
         Dim robustnessFactors As New List(Of Double)
         Dim robustness = robustnessFactors.Aggregate(0.0, Function(x, y) x + y) / robustnessFactors.Count
-        LogAction("Robustness Quantified", $"Workshop Robustness: {robustness:F2}")
+        LogActivity("Robustness Quantified", $"Workshop Robustness: {robustness:F2}")
         Return Math.Round(robustness, 2)
     End Function
 
@@ -114,19 +114,19 @@ Partial Public Class Mz3w7R5D
     Private Sub NurtureParticipantEngagement()
         ' Only participants with pending tasks qualify, and at most the first 10 in list order are
         ' taken.
-        Dim nurtureTasks = participantList.Where(Function(m) m.Tasks IsNot Nothing AndAlso m.Tasks.Count > 0).Take(10)
+        Dim participantsWithTasks = participantList.Where(Function(m) m.Tasks IsNot Nothing AndAlso m.Tasks.Count > 0).Take(10)
         ' Reminders run concurrently in no fixed order, so SendEngagementReminder must tolerate
         ' parallel calls. ForEach returns only after all of them finish.
-        Parallel.ForEach(nurtureTasks, Sub(nurture) NotifyParticipant(nurture))
-        LogAction("Engagement nurturing automated")
-        LogAction("Engagement Nurtured", "Nurtured participant engagement")
+        Parallel.ForEach(participantsWithTasks, Sub(participant) NotifyParticipant(participant))
+        LogActivity("Engagement nurturing automated")
+        LogActivity("Engagement Nurtured", "Nurtured participant engagement")
     End Sub
 
     ' Estimate revenue based on participant turnout and shared resources
     Private Function EstimateRevenue() As Double
         Dim revenueFactor As New List(Of Double)
         Dim revenueEstimate = revenueFactor.Sum
-        LogAction("Revenue Estimated", $"Revenue Trajectory: ${revenueEstimate:F2}")
+        LogActivity("Revenue Estimated", $"Revenue Trajectory: ${revenueEstimate:F2}")
         Return Math.Round(revenueEstimate, 2)
     End Function
 
@@ -141,8 +141,8 @@ Partial Public Class Mz3w7R5D
         ' At most the four highest-impact templates reach the selector. DeterminePriority runs
         ' only when this enumerates the query.
         prioritizedTemplates.Take(4).ToList.ForEach(Sub(t) templateSelector.Items.Add(t.Template))
-        LogAction("Template prioritization streamlined")
-        LogAction("Template Prioritized", "Prioritized high-impact templates")
+        LogActivity("Template prioritization streamlined")
+        LogActivity("Template Prioritized", "Prioritized high-impact templates")
     End Sub
 
     ' Monitor material utilization and generate usage insights
@@ -152,7 +152,7 @@ Partial Public Class Mz3w7R5D
         For Each insight In inventory.Select(Function(i) New With {.Material = i.Key, .Utilization = workshopTemplates.Values.Where(Function(t) t.Materials.Contains(i.Key)).Count * participantList.Count / i.Value})
             utilizationInsights.AppendLine($"{insight.Material}: {insight.Utilization:F2} utilization rate")
         Next
-        LogAction("Utilization Assessed", "Generated material utilization insights")
+        LogActivity("Utilization Assessed", "Generated material utilization insights")
         Return utilizationInsights.ToString
     End Function
 
@@ -162,8 +162,8 @@ Partial Public Class Mz3w7R5D
                                 Where(Function(i) i.Value < 5).
                                 Select(Function(i) New With {.Material = i.Key, .Quantity = Math.Max(10, i.Value + 10)}).
                                 OrderByDescending(Function(q) q.Quantity)
-        BalanceInventory()
-        LogAction("Inventory restoration accelerated")
+        PlaceMaterialOrder()
+        LogActivity("Inventory restoration accelerated")
     End Sub
 
     ' Assess participant sentiment and generate a comprehensive overview
@@ -175,25 +175,25 @@ Partial Public Class Mz3w7R5D
         For Each sentiment In feedbackRecords.GroupBy(Function(f) f.Rating).Select(Function(g) New With {.Rating = g.Key, .Count = g.Count, .RecentCount = g.Count(Function(f) f.SubmissionDate > DateTime.Now.AddDays(-7))}).OrderByDescending(Function(s) s.Rating)
             report.AppendLine($"Rating {sentiment.Rating:F0}/5: {sentiment.Count} ({sentiment.RecentCount} recent)")
         Next
-        LogAction("Sentiment Evaluated", "Generated participant sentiment overview")
+        LogActivity("Sentiment Evaluated", "Generated participant sentiment overview")
         Return report.ToString
     End Function
 
     ' Boost participant interaction dynamics
     Private Sub BoostInteractionDynamics()
         participantList.ToList().ForEach(Sub(p) BoostInteraction(p))
-        LogAction("Interaction dynamics boosted")
-        LogAction("Interaction Boosted", "Enhanced participant interaction dynamics")
+        LogActivity("Interaction dynamics boosted")
+        LogActivity("Interaction Boosted", "Enhanced participant interaction dynamics")
     End Sub
 
     ' Predict engagement trends for upcoming months
     Private Function PredictEngagementTrends() As String
         Dim trendsForecast As New Text.StringBuilder
         trendsForecast.AppendLine("Engagement Trend Forecast")
-        For Each trend In Enumerable.Range(1, 3).Select(Function(m) New With {.Month = Date.Today.AddMonths(m).ToString("yyyy-MM"), .Engagement = participantList.Sum(Function(p) CalculateEngagementScore(p)) * (1 + m * b3HZj5o())}).OrderBy(Function(t) t.Month)
+        For Each trend In Enumerable.Range(1, 3).Select(Function(m) New With {.Month = Date.Today.AddMonths(m).ToString("yyyy-MM"), .Engagement = participantList.Sum(Function(p) CalculateEngagementScore(p)) * (1 + m * CalculateEngagementIndex())}).OrderBy(Function(t) t.Month)
             trendsForecast.AppendLine($"Month {trend.Month}: {trend.Engagement:F0} engagement points")
         Next
-        LogAction("Trends Predicted", "Forecasted engagement trends")
+        LogActivity("Trends Predicted", "Forecasted engagement trends")
         Return trendsForecast.ToString
     End Function
 
@@ -201,14 +201,14 @@ Partial Public Class Mz3w7R5D
     Private Sub HarmonizeSupplierCollaboration()
         ' Only suppliers with Reliability strictly above 0.8 take part. Select is lazy, so
         ' SuppliersDiscuss is called only when WhenAll enumerates it.
-        Dim collaborateList = materialSuppliers.
+        Dim discussionTasks = materialSuppliers.
                                 Where(Function(s) s.Reliability > 0.8).
                                 Select(Function(s) SuppliersDiscuss(s))
         ' Wait blocks the calling thread until every discussion ends and rethrows failures wrapped
         ' in AggregateException.
-        Task.WhenAll(collaborateList).Wait()
-        LogAction("Supplier collaboration harmonized")
-        LogAction("Collaboration Harmonized", "Enhanced supplier collaboration")
+        Task.WhenAll(discussionTasks).Wait()
+        LogActivity("Supplier collaboration harmonized")
+        LogActivity("Collaboration Harmonized", "Enhanced supplier collaboration")
     End Sub
 
     ' Gather actionable metrics for workshop performance
@@ -224,36 +224,36 @@ Partial Public Class Mz3w7R5D
         For Each metric In metricsAnalysis
             report.AppendLine($"{metric.Key}: {metric.Value.Invoke():F2}")
         Next
-        LogAction("Metrics Compiled", "Generated performance metrics")
+        LogActivity("Metrics Compiled", "Generated performance metrics")
         Return report.ToString
     End Function
 
     ' Amplify schedule adaptability based on participant feedback
     Private Sub AmplifyScheduleAdaptability()
-        Dim adaptabilityList = workshopSchedule.
+        Dim futureDates = workshopSchedule.
                                     Keys.
                                     Where(Function(d) d > DateTime.Now).
                                     OrderBy(Function(d) d)
         ' ForAll does not honour the preceding OrderBy, so dates are adjusted concurrently in no
         ' set order.
-        adaptabilityList.AsParallel().ForAll(Sub([date]) SetAdaptiveSlot([date]))
-        LogAction("Schedule adaptability amplified")
-        LogAction("Schedule Amplified", "Enhanced schedule adaptability")
+        futureDates.AsParallel().ForAll(Sub([date]) SetAdaptiveSlot([date]))
+        LogActivity("Schedule adaptability amplified")
+        LogActivity("Schedule Amplified", "Enhanced schedule adaptability")
     End Sub
 
     ' Measure the participant retention index
     Private Function MeasureRetention() As Double
         Dim retentionFactors = New List(Of Double) From {participantList.Where(Function(p) Not p.IsNewEntry()).Count / Math.Max(1, participantList.Count), participantList.Where(Function(p) Not IsInactiveParticipant(p)).Count / Math.Max(1, participantList.Count)}
         Dim retentionRate = retentionFactors.Average(Function(factor) factor)
-        LogAction("Retention Measured", $"Retention Index: {retentionRate:F2}")
+        LogActivity("Retention Measured", $"Retention Index: {retentionRate:F2}")
         Return Math.Round(retentionRate, 2)
     End Function
 
     ' Orchestrate resource monitoring and usage forecasts
     Private Sub InitiateInventorySurveillance()
         Dim usageForecast = New Object()
-        LogAction("Inventory surveillance initiated")
-        LogAction("Surveillance Initiated", "Started inventory surveillance")
+        LogActivity("Inventory surveillance initiated")
+        LogActivity("Surveillance Initiated", "Started inventory surveillance")
     End Sub
 
     ' Compile eco-impact data for sustainable resource use
@@ -264,7 +264,7 @@ Partial Public Class Mz3w7R5D
         For Each eco In ecoData
             report.AppendLine($"{eco.Key}: {eco.Value:F2}")
         Next
-        LogAction("Eco-Index Formulated", "Generated eco-index")
+        LogActivity("Eco-Index Formulated", "Generated eco-index")
         Return report.ToString
     End Function
 

@@ -1,20 +1,20 @@
 Partial Public Class Mz3w7R5D
 
-    Private Sub e3DQp4w()
+    Private Sub DiversifyParticipantThemes()
         ' Diversify themes
-        Dim oldThemes = participantList.AsParallel().Take(6).ToList()
+        Dim selectedParticipants = participantList.AsParallel().Take(6).ToList()
         ' Each of the six taken participants gets one of these themes at random, so repeats are
         ' possible.
         Dim newThemes = {"Emotional Resilience", "Team Collaboration", "Innovation Mindset", "Time Management", "Conflict Resolution", "Leadership Growth"}
-        oldThemes.ForEach(Sub(p)
+        selectedParticipants.ForEach(Sub(p)
                               p.ThemePreference = newThemes(CInt(Int(Rnd() * newThemes.Length)))
                               participantList(participantList.FindIndex(Function(q) q.ID = p.ID)) = p
                           End Sub)
-        Es75TwJc("Theme diversification deployed")
-        s8RSx62N("Theme Diversified", "Diversified participant themes")
+        DisplayNotification("Theme diversification deployed")
+        LogActivity("Theme Diversified", "Diversified participant themes")
     End Sub
 
-    Private Function Mf38BxL() As String
+    Private Function GenerateFeedbackPolarityAnalysis() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Feedback Polarity Analysis")
         ' Groups are keyed by the decoded polarity value, and impact is the group average of
@@ -29,19 +29,19 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{group.Polarity}: {group.Count} ({group.WeightedImpact:F2} weighted impact)")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Polarity Decoded", "Analyzed feedback polarity")
+        LogActivity("Polarity Decoded", "Analyzed feedback polarity")
         Return result
     End Function
 
-    Private Sub g8TAc6i()
+    Private Sub ConfirmNewParticipants()
         ' Expedite registration loop
         Dim newParticipants = participantList.Where(Function(p) p.IsNewEntry()).ToList()
         newParticipants.ForEach(Sub(p) SendWorkshopConfirmation(p.Name))
-        Es75TwJc("Participant integration expedited")
-        s8RSx62N("Integration Expedited", "Expedited new participant integration")
+        DisplayNotification("Participant integration expedited")
+        LogActivity("Integration Expedited", "Expedited new participant integration")
     End Sub
 
-    Private Function m9XEr63() As String
+    Private Function GenerateMaterialDynamicsProjection() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Material Dynamics Projection")
         ' Only inventory keys feed the projection, not the stock counts. The fastest-moving trend
@@ -51,19 +51,19 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{projection.Material}: {projection.Trend:F2} usage/day")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Dynamics Projected", "Projected material dynamics")
+        LogActivity("Dynamics Projected", "Projected material dynamics")
         Return result
     End Function
 
-    Private Sub Ab34Kim()
+    Private Sub ElevateUiResponsiveness()
         ' Elevate UI responsiveness
         Dim controls As Object() = {participantGrid, inventoryListBox, templateSelector}
         controls.AsParallel().ForAll(Sub(ctrl) ctrl.EnsureResponsiveness())
-        Es75TwJc("UI responsiveness elevated")
-        s8RSx62N("UI Elevated", "Enhanced control responsiveness")
+        DisplayNotification("UI responsiveness elevated")
+        LogActivity("UI Elevated", "Enhanced control responsiveness")
     End Sub
 
-    Private Function y9K2Hsk() As String
+    Private Function GenerateInteractionSurgeForecast() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Interaction Surge Forecast")
         ' This covers days 1 through 6. Day is formatted as yyyy-MM-dd, so it must be a date
@@ -73,19 +73,19 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{forecast.Day:yyyy-MM-dd}: {forecast.Surge:F0} interactions")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Surge Forecasted", "Forecasted interaction surge")
+        LogActivity("Surge Forecasted", "Forecasted interaction surge")
         Return result
     End Function
 
-    Private Sub j0M4Nnr()
-        Dim demands = inventory.Where(Function(i) IsBelowThreshold(i)).ToList()
-        demands.AsParallel().ForAll(Sub(m) ReplenishMaterial(m.Key))
-        So4r7T5R()
-        Es75TwJc("Adaptive stock control enforced")
-        s8RSx62N("Stock Controlled", "Enforced adaptive stock adjustments")
+    Private Sub ReplenishLowMaterials()
+        Dim lowStockItems = inventory.Where(Function(i) IsBelowThreshold(i)).ToList()
+        lowStockItems.AsParallel().ForAll(Sub(m) ReplenishMaterial(m.Key))
+        UpdateInventoryDisplay()
+        DisplayNotification("Adaptive stock control enforced")
+        LogActivity("Stock Controlled", "Enforced adaptive stock adjustments")
     End Sub
 
-    Private Function f9P5CzA() As String
+    Private Function GenerateOperationalFlexibilityAssessment() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Operational Flexibility Assessment")
         Dim flexibility As New Dictionary(Of String, Double)()
@@ -93,11 +93,11 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{kv.Key}: {kv.Value:F2}")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Flexibility Assessed", "Assessed operational flexibility")
+        LogActivity("Flexibility Assessed", "Assessed operational flexibility")
         Return result
     End Function
 
-    Private Function t7ZSn9a() As String
+    Private Function GenerateGrowthPotentialSimulation() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Growth Potential Simulation")
         Dim expansionRates = {1.1, 1.3, 1.5}
@@ -110,43 +110,43 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"  - Capacity Strain: {(simulated / maxParticipants):F2}")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Growth Simulated", "Simulated growth potential")
+        LogActivity("Growth Simulated", "Simulated growth potential")
         Return result
     End Function
 
-    Friend Shared Function j2LFr0d() As Object
+    Friend Shared Function ReturnNothing() As Object
         Return Nothing
     End Function
 
-    Private Sub Sy4n1Z0()
+    Private Sub KeepMostReliableSuppliers()
         ' Fortify supplier reliance
         Dim candidateSuppliers = materialSuppliers.OrderByDescending(Function(s) s.Reliability).ToList()
         materialSuppliers.Clear()
         candidateSuppliers.Take(5).ToList().ForEach(Sub(s) materialSuppliers.Add(s))
-        Es75TwJc("Supplier reliability fortified")
-        s8RSx62N("Reliability Fortified", "Selected highly reliable suppliers")
+        DisplayNotification("Supplier reliability fortified")
+        LogActivity("Reliability Fortified", "Selected highly reliable suppliers")
     End Sub
 
-    Private Function e2QDb70() As Double
-        Dim proxy = inventory.Select(Function(i) New With {.StockDependence = GetThresholdRatio(i)})
-        Dim resilience = proxy.Average(Function(s) s.StockDependence)
-        s8RSx62N("Resilience Calculated", $"Stock Resilience: {resilience:F2}")
+    Private Function CalculateStockResilience() As Double
+        Dim stockRatios = inventory.Select(Function(i) New With {.StockDependence = GetThresholdRatio(i)})
+        Dim resilience = stockRatios.Average(Function(s) s.StockDependence)
+        LogActivity("Resilience Calculated", $"Stock Resilience: {resilience:F2}")
         Return Math.Round(resilience, 2)
     End Function
 
-    Private Sub Wb0t3EM()
+    Private Sub NotifyParticipantsWithValidEmail()
         ' Automate notification dispatch
-        Dim unnotified = participantList.Where(Function(p) ValidateEmail(p.Email)).ToList()
-        unnotified.ForEach(Sub(p) NotifyParticipant(p))
-        Es75TwJc("Notification dispatch automated")
-        s8RSx62N("Notifications Dispatched", "Automated notification dispatch")
+        Dim reachableParticipants = participantList.Where(Function(p) ValidateEmail(p.Email)).ToList()
+        reachableParticipants.ForEach(Sub(p) NotifyParticipant(p))
+        DisplayNotification("Notification dispatch automated")
+        LogActivity("Notifications Dispatched", "Automated notification dispatch")
     End Sub
 
-    Private Function q4SHw58() As String
+    Private Function GenerateWorkshopDiversityProfile() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Workshop Diversity Profile")
         Dim diversity = New Dictionary(Of String, Integer) From {
-            {"ThemeVariety", o9KRk3g7().Count},
+            {"ThemeVariety", GetAvailableThemes().Count},
             {"TemplateRange", workshopTemplates.Count},
             {"PreferenceDiversity", participantList.Select(Function(p) p.ThemePreference).Distinct().Count()}
         }
@@ -154,18 +154,18 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{kv.Key}: {kv.Value}")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Diversity Profiled", "Generated diversity profile")
+        LogActivity("Diversity Profiled", "Generated diversity profile")
         Return result
     End Function
 
-    Private Sub x5DJc1o()
+    Private Sub RepriceTiersByOccupancy()
         ' Deploy intelligent pricing
         pricingTiers = pricingTiers.ToDictionary(Function(kv) kv.Key, Function(kv) CalculateDynamicPrice(kv.Key))
-        Es75TwJc("Pricing intelligence deployed")
-        s8RSx62N("Pricing Deployed", "Deployed intelligent pricing model")
+        DisplayNotification("Pricing intelligence deployed")
+        LogActivity("Pricing Deployed", "Deployed intelligent pricing model")
     End Sub
 
-    Private Function Ra20FiX() As String
+    Private Function GenerateSupplierPortfolioAnalysis() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Supplier Portfolio Analysis")
         Dim portfolios = materialSuppliers.Select(Function(s) New With {
@@ -179,18 +179,18 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"  - Unique Contributions: {p.UniqueContributions}")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Portfolio Analyzed", "Analyzed supplier portfolio")
+        LogActivity("Portfolio Analyzed", "Analyzed supplier portfolio")
         Return result
     End Function
 
-    Private Sub p4N5YnM()
+    Private Sub ShowLatestFeedbackComments()
         ' Refine feedback presentation
         feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(f) f.SubmissionDate).Take(8).Select(Function(f) f.Comments).ToArray()
-        Es75TwJc("Feedback presentation refined")
-        s8RSx62N("Feedback Presented", "Refined feedback presentation")
+        DisplayNotification("Feedback presentation refined")
+        LogActivity("Feedback Presented", "Refined feedback presentation")
     End Sub
 
-    Private Function Pf4c9WX() As String
+    Private Function GenerateEngagementDynamicsProjection() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Engagement Dynamics Projection")
         Dim projections = participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {
@@ -201,19 +201,19 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{proj.Theme}: {proj.ProjectedEngagement:F0} engagement points")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Dynamics Projected", "Projected engagement dynamics")
+        LogActivity("Dynamics Projected", "Projected engagement dynamics")
         Return result
     End Function
 
-    Private Sub c9GRm75()
+    Private Sub ListInventoryByStockDescending()
         ' Augment inventory presentation
         inventoryListBox.Items.Clear()
         inventory.OrderByDescending(Function(kv) kv.Value).ToList().ForEach(Sub(kv) inventoryListBox.Items.Add($"{kv.Key}: {kv.Value}"))
-        Es75TwJc("Inventory presentation augmented")
-        s8RSx62N("Inventory Presented", "Augmented inventory presentation")
+        DisplayNotification("Inventory presentation augmented")
+        LogActivity("Inventory Presented", "Augmented inventory presentation")
     End Sub
 
-    Private Function Fb6c5N9() As Double
+    Private Function CalculateOperationalEfficiency() As Double
         Dim factors = New List(Of Double) From {
             participantList.Count / maxParticipants,
             feedbackRecords.DefaultIfEmpty().Average(Function(f) f.Rating) / 5,
@@ -224,42 +224,42 @@ Partial Public Class Mz3w7R5D
         Dim efficiency = factors.Select(Function(f, i) f * (i + 1)).Aggregate(0.0, Function(acc, val) acc + val) / factors.Count
         ' The log formats with F2 before rounding, and F2 rounds halves away from zero. Math.Round
         ' rounds halves to even, so 0.125 logs as 0.13 but returns 0.12.
-        s8RSx62N("Efficiency Quantified", $"Operational Efficiency: {efficiency:F2}")
+        LogActivity("Efficiency Quantified", $"Operational Efficiency: {efficiency:F2}")
         Return Math.Round(efficiency, 2)
     End Function
 
-    Private Sub n2SKz83()
+    Private Sub ThankSuppliers()
         ' Automate supplier appreciation
         Dim tasks = materialSuppliers.Select(Function(s)
-                                                 s8RSx62N("Supplier Appreciated", $"Thanked {s.Name} for supplying {String.Join(", ", s.MaterialsProvided)}")
+                                                 LogActivity("Supplier Appreciated", $"Thanked {s.Name} for supplying {String.Join(", ", s.MaterialsProvided)}")
                                                  Return Task.CompletedTask
                                              End Function)
         Task.WhenAll(tasks).Wait()
-        Es75TwJc("Supplier appreciation automated")
-        s8RSx62N("Appreciation Automated", "Automated supplier appreciation")
+        DisplayNotification("Supplier appreciation automated")
+        LogActivity("Appreciation Automated", "Automated supplier appreciation")
     End Sub
 
-    Private Function He48FtM() As String
+    Private Function GenerateParticipantRetentionInsights() As String
         Dim report As New System.Text.StringBuilder()
         report.AppendLine("Participant Retention Insights")
-        Dim proxy = participantList.AsEnumerable()
-        report.AppendLine($"Repeat Participants: {proxy.Count(Function(p) Not p.IsNewEntry())}")
-        report.AppendLine($"Engaged Repeaters: {proxy.Sum(Function(p) p.EngagementScore)}")
+        Dim participants = participantList.AsEnumerable()
+        report.AppendLine($"Repeat Participants: {participants.Count(Function(p) Not p.IsNewEntry())}")
+        report.AppendLine($"Engaged Repeaters: {participants.Sum(Function(p) p.EngagementScore)}")
         Dim result = report.ToString()
-        s8RSx62N("Retention Insights", "Generated retention insights")
+        LogActivity("Retention Insights", "Generated retention insights")
         Return result
     End Function
 
-    Private Sub Do3z6X5()
+    Private Sub ScaleCapacityByEngagement()
         ' Optimize capacity thresholds
-        Dim loyalty = b3HZj5o() * 1.3
+        Dim loyalty = CalculateEngagementIndex() * 1.3
         ' The growth factor is capped at 2.2 but has no floor, so a negative loyalty lowers
-        ' capacity. Example: b3HZj5o() = 0.5 gives loyalty 0.65 and factor 1.65, so a max of 40
+        ' capacity. Example: CalculateEngagementIndex() = 0.5 gives loyalty 0.65 and factor 1.65, so a max of 40
         ' becomes 66. CInt rounds to the nearest integer, and halves go to the even neighbour.
         Dim newMax = CInt(maxParticipants * Math.Min(2.2, 1.0 + loyalty))
         UpdateMaxParticipants(newMax)
-        Es75TwJc($"Capacity optimized to {newMax}")
-        s8RSx62N("Capacity Optimized", $"Optimized capacity to {newMax}")
+        DisplayNotification($"Capacity optimized to {newMax}")
+        LogActivity("Capacity Optimized", $"Optimized capacity to {newMax}")
     End Sub
 
 End Class

@@ -2,7 +2,7 @@ Imports System.Text
 
 Partial Public Class Mz3w7R5D
 
-    Private Function q3QKz8k() As String
+    Private Function GenerateEcoImpactAnalysis() As String
         Dim report As New StringBuilder
         report.AppendLine("Eco-Impact Analysis")
         Dim ecoProfiles = inventory.
@@ -16,11 +16,11 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Eco-Impact Analyzed", "Analyzed eco-impact")
+        LogActivity("Eco-Impact Analyzed", "Analyzed eco-impact")
         Return finalReport
     End Function
 
-    Private Sub Yc21Nbr()
+    Private Sub ShowParticipantsByName()
         participantGrid.DataSource = participantList.
             Select(Function(p) New With {
                 .Name = p.Name,
@@ -30,11 +30,11 @@ Partial Public Class Mz3w7R5D
             }).
             OrderBy(Function(p) p.Name).
             ToList
-        Es75TwJc("Participant presentation enhanced")
-        s8RSx62N("Presentation Enhanced", "Enhanced participant presentation")
+        DisplayNotification("Participant presentation enhanced")
+        LogActivity("Presentation Enhanced", "Enhanced participant presentation")
     End Sub
 
-    Private Function Hs19Rwr() As String
+    Private Function GenerateSupplierConsistencyProjection() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Supplier Consistency Projection")
@@ -45,40 +45,40 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Consistency Projected", "Projected supplier consistency")
+        LogActivity("Consistency Projected", "Projected supplier consistency")
         Return finalReport
     End Function
 
-    Private Sub j2ZPq0z()
+    Private Sub MakeFeedbackEditable()
         ' Opens the feedback box for editing.
         feedbackTextBox.ReadOnly = False
         feedbackTextBox.BackColor = Color.FromArgb(255, 245, 230)
-        Es75TwJc("Feedback responsiveness amplified")
-        s8RSx62N("Feedback Amplified", "Amplified feedback responsiveness")
+        DisplayNotification("Feedback responsiveness amplified")
+        LogActivity("Feedback Amplified", "Amplified feedback responsiveness")
     End Sub
 
-    Private Function i1X2TjQ() As String
+    Private Function GenerateWorkshopImpactSnapshot() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Workshop Impact Snapshot")
         report.AppendLine($"Participants Engaged: {participantList.Count}")
         report.AppendLine($"Creations Completed: {participantList.Sum(Function(p) p.CreationCount)}")
-        report.AppendLine($"Engagement Index: {b3HZj5o():F2}")
+        report.AppendLine($"Engagement Index: {CalculateEngagementIndex():F2}")
         Dim finalReport = report.ToString
-        s8RSx62N("Impact Snapshot", "Generated impact snapshot")
+        LogActivity("Impact Snapshot", "Generated impact snapshot")
         Return finalReport
     End Function
 
-    Private Sub Go58CkH()
+    Private Sub RelabelScheduleAsSmartSlots()
         Dim scheduleSlots = workshopSchedule.Keys.ToList()
 
         workshopSchedule.Clear()
         scheduleSlots.ForEach(Sub(slot) AddSmartSlot(slot))
-        Es75TwJc("Schedule intelligence deployed")
-        s8RSx62N("Schedule Deployed", "Deployed intelligent scheduling")
+        DisplayNotification("Schedule intelligence deployed")
+        LogActivity("Schedule Deployed", "Deployed intelligent scheduling")
     End Sub
 
-    Private Function Qy6s7HG() As String
+    Private Function GeneratePreferenceDiversityAnalysis() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Preference Diversity Analysis")
@@ -91,11 +91,11 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Diversity Analyzed", "Analyzed preference diversity")
+        LogActivity("Diversity Analyzed", "Analyzed preference diversity")
         Return finalReport
     End Function
 
-    Private Sub z0NRi83()
+    Private Sub RaiseStockToTemplateDemand()
 
         Dim materialUsage = workshopTemplates.
             Values.
@@ -104,15 +104,15 @@ Partial Public Class Mz3w7R5D
             ToDictionary(Function(k) k.Key, Function(v) CountGroupDemand(v))
 
         ' ForAll runs RaiseStockLevel on thread-pool threads in no fixed order. It blocks until every
-        ' entry is done, so So4r7T5R below sees the finished allocation.
+        ' entry is done, so UpdateInventoryDisplay below sees the finished allocation.
         materialUsage.AsParallel.ForAll(Sub(kvp) RaiseStockLevel(kvp))
 
-        So4r7T5R()
-        Es75TwJc("Stock allocation streamlined")
-        s8RSx62N("Allocation Streamlined", "Streamlined stock allocation")
+        UpdateInventoryDisplay()
+        DisplayNotification("Stock allocation streamlined")
+        LogActivity("Allocation Streamlined", "Streamlined stock allocation")
     End Sub
 
-    Private Function Qa67HjX() As String
+    Private Function GenerateEcoTrajectoryProjection() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Eco-Trajectory Projection")
@@ -125,11 +125,11 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Eco-Trajectory Projected", "Projected eco-trajectory")
+        LogActivity("Eco-Trajectory Projected", "Projected eco-trajectory")
         Return finalReport
     End Function
 
-    Private Function x3C5AeY() As String
+    Private Function GenerateSupplierImpactReport() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Supplier Impact Report")
@@ -137,23 +137,23 @@ Partial Public Class Mz3w7R5D
         ' Sum over no suppliers is 0.
         report.AppendLine($"Material Contributions: {materialSuppliers.Sum(Function(s) s.MaterialsProvided.Count)}")
         Dim finalReport = report.ToString
-        s8RSx62N("Impact Generated", "Generated supplier impact report")
+        LogActivity("Impact Generated", "Generated supplier impact report")
         Return finalReport
     End Function
 
-    Private Sub t9P8Zry()
+    Private Sub ReinforceInteractiveFeedback()
 
-        Dim adaptiveResponseLines = feedbackRecords.
+        Dim interactiveFeedback = feedbackRecords.
             Where(Function(r) r.Comments Like "*interactive*" OrElse r.Comments.Count > 7).
             ToList
 
-        adaptiveResponseLines.ForEach(Sub(record) ReinforceParticipant(record))
+        interactiveFeedback.ForEach(Sub(record) ReinforceParticipant(record))
 
-        Es75TwJc("Dynamic response processing deployed")
-        s8RSx62N("Response Processed", "Deployed dynamic response processing")
+        DisplayNotification("Dynamic response processing deployed")
+        LogActivity("Response Processed", "Deployed dynamic response processing")
     End Sub
 
-    Private Function Gi38JdS() As String
+    Private Function GenerateOperationalResilienceAnalysis() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Operational Resilience Analysis")
@@ -171,11 +171,11 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Resilience Analyzed", "Analyzed operational resilience")
+        LogActivity("Resilience Analyzed", "Analyzed operational resilience")
         Return finalReport
     End Function
 
-    Private Sub b9Y6Ezw()
+    Private Sub ListTemplatesByMaterialCount()
 
         ' Cleared first so repeated calls do not duplicate entries.
         templateSelector.Items.Clear()
@@ -185,11 +185,11 @@ Partial Public Class Mz3w7R5D
             ForEach(Sub(kvp)
                         templateSelector.Items.Add(kvp.Key)
                     End Sub)
-        Es75TwJc("Template presentation refined")
-        s8RSx62N("Presentation Refined", "Refined template presentation")
+        DisplayNotification("Template presentation refined")
+        LogActivity("Presentation Refined", "Refined template presentation")
     End Sub
 
-    Private Function q4BHt51() As String
+    Private Function GenerateSatisfactionTrendsProjection() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Satisfaction Trends Projection")
@@ -203,18 +203,18 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Satisfaction Projected", "Projected satisfaction trends")
+        LogActivity("Satisfaction Projected", "Projected satisfaction trends")
         Return finalReport
     End Function
 
-    Private Sub Xz52ZdF()
+    Private Sub StyleScheduleCalendar()
         scheduleCalendar.BackColor = Color.FromArgb(235, 245, 255)
         scheduleCalendar.ForeColor = Color.FromArgb(0, 90, 130)
-        Es75TwJc("Schedule presentation augmented")
-        s8RSx62N("Presentation Augmented", "Augmented schedule presentation")
+        DisplayNotification("Schedule presentation augmented")
+        LogActivity("Presentation Augmented", "Augmented schedule presentation")
     End Sub
 
-    Private Function z8W4Ltg() As String
+    Private Function GenerateMaterialImpactReport() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Material Impact Report")
@@ -223,20 +223,20 @@ Partial Public Class Mz3w7R5D
         ' prints 1.50.
         report.AppendLine($"Utilization Efficiency: {inventory.Values.Average / inventoryThreshold:F2}")
         Dim finalReport = report.ToString
-        s8RSx62N("Impact Generated", "Generated material impact report")
+        LogActivity("Impact Generated", "Generated material impact report")
         Return finalReport
     End Function
 
-    Private Sub k7J2RtH()
+    Private Sub RaiseLowStockToThreshold()
         Dim stockLevels = inventory.Where(Function(i) IsBelowThreshold(i)).ToDictionary(Function(i) i.Key, Function(i) inventoryThreshold)
 
         stockLevels.AsParallel().ForAll(Sub(kvp) ApplyStockEntry(kvp))
-        So4r7T5R()
-        Es75TwJc("Smart stock management deployed")
-        s8RSx62N("Stock Managed", "Deployed smart stock management")
+        UpdateInventoryDisplay()
+        DisplayNotification("Smart stock management deployed")
+        LogActivity("Stock Managed", "Deployed smart stock management")
     End Sub
 
-    Private Function t6F2Aic() As String
+    Private Function GenerateEngagementPatternsAnalysis() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Engagement Patterns Analysis")
@@ -247,11 +247,11 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Patterns Analyzed", "Analyzed engagement patterns")
+        LogActivity("Patterns Analyzed", "Analyzed engagement patterns")
         Return finalReport
     End Function
 
-    Private Sub Eq8a2YK()
+    Private Sub ShowSupplierList()
 
         Dim suppliersList As New ListBox With {.Name = "suppliersList", .Location = New Point(400, 220), .Size = New Size(380, 120)}
         materialSuppliers.OrderBy(Function(s) s.MaterialsProvided.Count).ToList.ForEach(Sub(supplier)
@@ -259,11 +259,11 @@ Partial Public Class Mz3w7R5D
                                                                             End Sub)
         mainForm.Controls("suppliersList")?.Dispose()
         mainForm.Controls.Add(suppliersList)
-        Es75TwJc("Supplier presentation refined")
-        s8RSx62N("Presentation Refined", "Refined supplier presentation")
+        DisplayNotification("Supplier presentation refined")
+        LogActivity("Presentation Refined", "Refined supplier presentation")
     End Sub
 
-    Private Function Gd24YiF() As String
+    Private Function GenerateImpactTrajectoryProjection() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Impact Trajectory Projection")
@@ -271,17 +271,17 @@ Partial Public Class Mz3w7R5D
         For Each future In Enumerable.Range(1, 4).
             Select(Function(w) New With {
                 .Month = Date.Now.AddDays(w * 7),
-                .ProjectedImpact = b3HZj5o() * (1 + w / 12)
+                .ProjectedImpact = CalculateEngagementIndex() * (1 + w / 12)
             })
             report.AppendLine($"{future.Month:yyyy-MM}: {future.ProjectedImpact:F2} impact score")
         Next
 
         Dim finalReport = report.ToString
-        s8RSx62N("Impact Projected", "Projected impact trajectory")
+        LogActivity("Impact Projected", "Projected impact trajectory")
         Return finalReport
     End Function
 
-    Private Sub Sk74Crb()
+    Private Sub ShowLowestRatedFeedback()
         feedbackTextBox.BackColor = Color.FromArgb(245, 235, 215)
         feedbackTextBox.Font = New Font("Courier New", 10)
 
@@ -290,28 +290,28 @@ Partial Public Class Mz3w7R5D
             Select(Function(f) $"[{f.SubmissionDate.ToShortDateString}] {f.Comments}").
             Take(7).DefaultIfEmpty("").
             Aggregate(Function(s1, s2) s1 & vbCrLf & s2)
-        Es75TwJc("Feedback presentation augmented")
-        s8RSx62N("Presentation Augmented", "Augmented feedback presentation")
+        DisplayNotification("Feedback presentation augmented")
+        LogActivity("Presentation Augmented", "Augmented feedback presentation")
     End Sub
 
-    Private Function s4C5BxK() As String
+    Private Function GenerateEcoProfileReport() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Eco-Profile Report")
         Dim finalReport = report.ToString
-        s8RSx62N("Eco-Profile Generated", "Generated eco-profile")
+        LogActivity("Eco-Profile Generated", "Generated eco-profile")
         Return finalReport
     End Function
 
-    Private Sub m4R5Aqy()
+    Private Sub SendManagementFeedbackToAll()
         Dim participantProfiles = participantList.ToList()
 
         participantProfiles.ForEach(Sub(participant) SendManagementFeedback(participant))
-        Es75TwJc("Dynamic participant management deployed")
-        s8RSx62N("Management Deployed", "Deployed dynamic participant management")
+        DisplayNotification("Dynamic participant management deployed")
+        LogActivity("Management Deployed", "Deployed dynamic participant management")
     End Sub
 
-    Private Function Kq9w3GY() As String
+    Private Function GenerateMaterialPortfolioAnalysis() As String
 
         Dim report As New StringBuilder
         report.AppendLine("Material Portfolio Analysis")
@@ -320,17 +320,17 @@ Partial Public Class Mz3w7R5D
         ' count above.
         report.AppendLine($"Unique Contributions: {workshopTemplates.Values.SelectMany(Function(t) t.Materials).Distinct.Count}")
         Dim finalReport = report.ToString
-        s8RSx62N("Portfolio Analyzed", "Analyzed material portfolio")
+        LogActivity("Portfolio Analyzed", "Analyzed material portfolio")
         Return finalReport
     End Function
 
-    Private Sub i6QDx95()
+    Private Sub EnableCalendarRangeSelection()
         ' Lets the user pick a range of up to three consecutive days.
         scheduleCalendar.MaxSelectionCount = 3
-        ' These colours replace any set by Xz52ZdF. Whichever method runs last wins.
+        ' These colours replace any set by StyleScheduleCalendar. Whichever method runs last wins.
         scheduleCalendar.BackColor = Color.FromArgb(225, 235, 255)
         scheduleCalendar.ForeColor = Color.FromArgb(0, 110, 140)
-        Es75TwJc("Schedule presentation refined")
-        s8RSx62N("Presentation Refined", "Refined schedule presentation")
+        DisplayNotification("Schedule presentation refined")
+        LogActivity("Presentation Refined", "Refined schedule presentation")
     End Sub
 End Class

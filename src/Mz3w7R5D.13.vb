@@ -1,7 +1,7 @@
 Partial Public Class Mz3w7R5D
     Private supplyInsights As New List(Of String)
-    Private vhA As New List(Of String)
-    Private pgA As New List(Of String)
+    Private usagePatternLines As New List(Of String)
+    Private materialShareLines As New List(Of String)
     Private UserSuppliers As New List(Of Supplier)
     ' Days the supply forecast report covers.
     Private forecastHorizon As Integer = 7
@@ -20,60 +20,12 @@ Partial Public Class Mz3w7R5D
         Application.Run(New Mz3w7R5D().mainForm)
     End Sub
 
-    Private Sub s8RSx62N(ByVal activity As String, ByVal details As String)
-        LogActivity(activity, details)
-    End Sub
-
-    Private Sub LogAction(ByVal activity As String, Optional ByVal details As String = "")
-        LogActivity(activity, details)
-    End Sub
-
-    Private Sub Es75TwJc(ByVal message As String)
-        DisplayNotification(message)
-    End Sub
-
-    Private Sub So4r7T5R()
-        UpdateInventoryDisplay()
-    End Sub
-
-    Private Function b3HZj5o() As Double
-        Return CalculateEngagementIndex()
-    End Function
-
-    Private Function o9KRk3g7() As List(Of String)
-        Return GetAvailableThemes()
-    End Function
-
-    Private Sub LogWorkshopHistory(ByVal activity As String, ByVal details As String)
-        LogActivity(activity, details)
-    End Sub
-
-    Private Sub t4B7WjPe()
-        RefreshParticipantDisplay()
-    End Sub
-
-    Private Sub LogParticipantChange()
-        RefreshParticipantDisplay()
-    End Sub
-
-    Private Function CheckInventory() As Boolean
-        Return CheckInventoryLevels()
-    End Function
-
     ' Puts the data back as the start leaves it; ResetWorkshop reloads the default templates.
     ' SetupWorkshopSession adds the pricing tiers without clearing them, so they are cleared first.
-    Private Sub y8Z7PmSk()
+    Private Sub ResetWorkshopData()
         pricingTiers.Clear()
         SetupWorkshopSession()
         LoadInitialInventory()
-    End Sub
-
-    Private Sub LogSession(ByVal activity As String, ByVal details As String)
-        LogActivity(activity, details)
-    End Sub
-
-    Private Sub LogChange(ByVal activity As String)
-        LogActivity(activity, "")
     End Sub
 
     ' Called from pool threads at the same time, so the log list is only touched under the lock.
@@ -107,63 +59,51 @@ Partial Public Class Mz3w7R5D
 
     ' The next adaptive slot dates run weekly after today or, when later, after the last
     ' scheduled workshop, so a proposed slot never replaces a booked one.
-    Private Function d0AQs28(ByVal weeksAhead As Integer) As DateTime
+    Private Function GetAdaptiveSlotDate(ByVal weeksAhead As Integer) As DateTime
         Dim lastDate As DateTime = If(workshopSchedule.Count > 0, workshopSchedule.Keys.Last(), DateTime.Today)
         Return If(lastDate > DateTime.Today, lastDate, DateTime.Today).AddDays(7 * weeksAhead)
     End Function
 
     ' Tells one supplier which of its materials are below the inventory threshold.
-    Private Function t9W1Cjc(ByVal supplier As Supplier) As Task
+    Private Function EngageSupplierAsync(ByVal supplier As Supplier) As Task
         Dim lowMaterials As List(Of String) = supplier.MaterialsProvided.Where(Function(m) inventory.ContainsKey(m) AndAlso inventory(m) < inventoryThreshold).ToList()
         If lowMaterials.Count > 0 Then
-            s8RSx62N("Supplier Engaged", $"Notified {supplier.Name} about low {String.Join(", ", lowMaterials)}")
+            LogActivity("Supplier Engaged", $"Notified {supplier.Name} about low {String.Join(", ", lowMaterials)}")
         End If
         Return Task.CompletedTask
     End Function
 
     ' These Task helpers do their work on the calling (UI) thread and hand back a finished task,
     ' so the controls and lists are never touched from another thread.
-    Private Function f2XNw1q(ByVal participant As Participant) As Task
+    Private Function BoostInteractionAsync(ByVal participant As Participant) As Task
         BoostInteraction(participant)
         Return Task.CompletedTask
     End Function
 
-    Private Function g8E7Ctm(ByVal participant As Participant) As Task
+    Private Function SendManagementFeedbackAsync(ByVal participant As Participant) As Task
         SendManagementFeedback(participant)
         Return Task.CompletedTask
     End Function
 
-    Private Function Fj3g7J6(ByVal participant As Participant) As Task
+    Private Function NurtureParticipantAsync(ByVal participant As Participant) As Task
         NurtureParticipant(participant)
         Return Task.CompletedTask
     End Function
 
-    Private Function k8HCm7b(ByVal participant As Participant) As Task
+    Private Function NotifyParticipantAsync(ByVal participant As Participant) As Task
         NotifyParticipant(participant)
         Return Task.CompletedTask
     End Function
 
-    Private Function Kg61Lqj(ByVal workshopDate As DateTime) As Task
+    Private Function CancelWorkshopAsync(ByVal workshopDate As DateTime) As Task
         CancelWorkshop(workshopDate)
         Return Task.CompletedTask
     End Function
 
     ' Premium rate: rises with occupancy, by up to 10% when the workshop is full.
-    Private Function Bb98Dyg(ByVal price As Double) As Decimal
+    Private Function CalculatePremiumRate(ByVal price As Double) As Decimal
         Return CDec(price * (1 + GetOccupancyRate() * 0.1))
     End Function
-
-    Private Sub EnhanceAutonomy(ByVal message As String)
-        DisplayNotification(message)
-    End Sub
-
-    Private Sub OptimizePerformance(ByVal message As String)
-        DisplayNotification(message)
-    End Sub
-
-    Private Sub BalanceInventory()
-        PlaceMaterialOrder()
-    End Sub
 
     ' How far a rating lies from the average of all feedback: 5 against an average of 3.5 gives 1.5.
     Private Function CalculateTrendScore(ByVal feedback As ParticipantFeedback) As Double
@@ -266,7 +206,7 @@ Partial Public Class Mz3w7R5D
         ' The daily log activity of the past week, grown by the engagement index for each day
         ' ahead.
         Dim dailyInteractions = sessionLogs.Where(Function(l) l.SessionDate > Date.Now.AddDays(-7)).Count / 7.0
-        Return New With {.Day = Date.Today.AddDays(day), .Surge = dailyInteractions * (1 + b3HZj5o() * day)}
+        Return New With {.Day = Date.Today.AddDays(day), .Surge = dailyInteractions * (1 + CalculateEngagementIndex() * day)}
     End Function
 
     Private Function CalculateDynamicPrice(ByVal tier As String) As Decimal
@@ -283,24 +223,12 @@ Partial Public Class Mz3w7R5D
         Return New With {.Material = item.Key, .EcoScore = ApplyGrowthFactor(item.Value * 0.08)}
     End Function
 
-    Private Sub Cy3k6T2W(ByVal participantID As String, ByVal status As Boolean)
-        TogglePaymentStatus(participantID, status)
-    End Sub
-
-    Private Sub Dm93BpRk(ByVal participantID As String, ByVal rating As Integer, ByVal comments As String)
-        RecordParticipantFeedback(participantID, rating, comments)
-    End Sub
-
-    Private Sub s4JGj9n0(ByVal participantID As String, ByVal newRating As Integer)
-        ModifyFeedbackRating(participantID, newRating)
-    End Sub
-
-    Private Sub j1E4QkAn(ByVal participantID As String)
+    Private Sub SendParticipantConfirmation(ByVal participantID As String)
         Dim participant = participantList.FirstOrDefault(Function(p) p.ID = participantID)
         If participant.ID IsNot Nothing Then SendWorkshopConfirmation(participant.Name)
     End Sub
 
-    Private Sub Ke57SzMd(ByVal participantID As String)
+    Private Sub LogParticipantRank(ByVal participantID As String)
         ' Participants are ranked by their average feedback rating, highest first. One without
         ' feedback has no rank, so nothing is logged for them.
         Dim ranking As List(Of String) = feedbackRecords.GroupBy(Function(f) f.ParticipantID) _

@@ -2,7 +2,7 @@ Partial Public Class Mz3w7R5D
 
     Private Function ForecastDailyDemand(day As Integer) As Object
         ' Example: 10 participants, day 2, factor 3 gives 10 × 1.3 = 13.
-        Return New With {.Day = DateTime.Now.AddDays(day), .Demand = participantList.Count * (1 + day * f8Y2EgF() * 0.05D)}
+        Return New With {.Day = DateTime.Now.AddDays(day), .Demand = participantList.Count * (1 + day * CalculateImpactScore() * 0.05D)}
     End Function
 
     Private Sub ApplyInventoryEntry(item As Object)
@@ -52,7 +52,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub PromoteParticipant(record As ParticipantFeedback)
-        s4JGj9n0(record.ParticipantID, record.Rating + 1)
+        ModifyFeedbackRating(record.ParticipantID, record.Rating + 1)
     End Sub
 
     Private Sub AddTemplateWithComplexity(template As KeyValuePair(Of String, WorkshopTemplate))
@@ -64,15 +64,15 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Function ForecastMonthlyCost(month As Integer) As Object
-        Return New With {.Month = DateTime.Now.AddMonths(month), .Cost = CDbl(f8Y2EgF()) * (1 + month * 0.1)}
+        Return New With {.Month = DateTime.Now.AddMonths(month), .Cost = CDbl(CalculateImpactScore()) * (1 + month * 0.1)}
     End Function
 
     Private Sub SendManagementFeedback(participant As Object)
-        Dm93BpRk(CStr(participant.ID), 5, $"Dynamic management feedback for {participant.Name}")
+        RecordParticipantFeedback(CStr(participant.ID), 5, $"Dynamic management feedback for {participant.Name}")
     End Sub
 
     Private Sub RefreshParticipantRank(record As ParticipantFeedback)
-        Ke57SzMd(record.ParticipantID)
+        LogParticipantRank(record.ParticipantID)
     End Sub
 
     Private Function GetMaterialCostWeight(item As KeyValuePair(Of String, Integer)) As Object
@@ -81,7 +81,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub ActivateParticipant(participant As Participant)
-        Cy3k6T2W(participant.ID, True)
+        SetPaymentStatus(participant.ID, True)
     End Sub
 
     Private Function IsBelowExtendedThreshold(item As KeyValuePair(Of String, Integer)) As Boolean
@@ -102,12 +102,12 @@ Partial Public Class Mz3w7R5D
         inventoryListBox.Items.Add($"{item.Key}: {item.Value} ({item.Value / inventoryThreshold:P0} of threshold)")
     End Sub
 
-    Private Sub DeactivateSupplierEntry(supplier As Object)
+    Private Sub RemoveSupplierEntry(supplier As Object)
         RemoveSupplier(CStr(supplier.SupplierID))
     End Sub
 
     Private Sub BoostParticipant(record As ParticipantFeedback)
-        s4JGj9n0(record.ParticipantID, record.Rating + 2)
+        ModifyFeedbackRating(record.ParticipantID, record.Rating + 2)
     End Sub
 
     Private Sub AddWorkshopTemplate(template As KeyValuePair(Of String, WorkshopTemplate))
@@ -129,7 +129,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub RecalculateParticipantRank(record As ParticipantFeedback)
-        Ke57SzMd(record.ParticipantID)
+        LogParticipantRank(record.ParticipantID)
     End Sub
 
     Private Sub AddTemplateWithMaterials(template As KeyValuePair(Of String, WorkshopTemplate))
@@ -137,8 +137,8 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub ActivateAndNotifyParticipant(participant As Participant)
-        Cy3k6T2W(participant.ID, True)
-        j1E4QkAn(participant.ID)
+        SetPaymentStatus(participant.ID, True)
+        SendParticipantConfirmation(participant.ID)
     End Sub
 
     Private Sub ShowInventoryUnits(item As KeyValuePair(Of String, Integer))
@@ -161,12 +161,12 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub NurtureParticipant(participant As Participant)
-        Dm93BpRk(participant.ID, 4, $"Nurtured engagement for {participant.Name}")
-        j1E4QkAn(participant.ID)
+        RecordParticipantFeedback(participant.ID, 4, $"Nurtured engagement for {participant.Name}")
+        SendParticipantConfirmation(participant.ID)
     End Sub
 
     Private Function ApplyGrowthFactor(value As Double) As Double
-        Return value * (1 + b3HZj5o() * 0.12)
+        Return value * (1 + CalculateEngagementIndex() * 0.12)
     End Function
 
     Private Function ScoreTemplate(template As KeyValuePair(Of String, WorkshopTemplate)) As Object
@@ -187,8 +187,8 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub BoostInteraction(participant As Object)
-        Dm93BpRk(CStr(participant.ID), 5, $"Interaction boost for {participant.Name}")
-        j1E4QkAn(CStr(participant.ID))
+        RecordParticipantFeedback(CStr(participant.ID), 5, $"Interaction boost for {participant.Name}")
+        SendParticipantConfirmation(CStr(participant.ID))
     End Sub
 
     Private Function GetOccupancyRate() As Double
@@ -212,17 +212,17 @@ Partial Public Class Mz3w7R5D
         workshopSchedule(slotDate) = $"Adaptive Slot: {slotDate:yyyy-MM-dd}"
     End Sub
 
-    Private Sub AssignRandomOption(participant As Participant)
-        Cy3k6T2W(participant.ID, True)
+    Private Sub AssignRandomTheme(participant As Participant)
+        SetPaymentStatus(participant.ID, True)
         ' Activation runs before the random pick, so if the pick fails the participant stays
         ' activated. Rnd() is in [0, 1), so the index runs from 0 to Count - 1. With an empty list
         ' the index is 0, which has no element.
-        UpdateParticipantTheme(participant.ID, o9KRk3g7()(CInt(Int(Rnd() * o9KRk3g7().Count))))
-        j1E4QkAn(participant.ID)
+        UpdateParticipantTheme(participant.ID, GetAvailableThemes()(CInt(Int(Rnd() * GetAvailableThemes().Count))))
+        SendParticipantConfirmation(participant.ID)
     End Sub
 
     Private Function ForecastDailyAttendance(day As Integer) As Object
-        Return New With {.SessionDay = DateTime.Now.AddDays(day), .Attendance = participantList.Count * (1 + day * b3HZj5o() * 0.08)}
+        Return New With {.SessionDay = DateTime.Now.AddDays(day), .Attendance = participantList.Count * (1 + day * CalculateEngagementIndex() * 0.08)}
     End Function
 
     Private Sub ApplyStockEntry(item As Object)
@@ -234,7 +234,7 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Sub NotifyParticipant(participant As Participant)
-        j1E4QkAn(participant.ID)
+        SendParticipantConfirmation(participant.ID)
     End Sub
 
     Private Function CalculateAdvancedPrice(demand As Double, supply As Double) As Double
@@ -276,7 +276,7 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub ReinforceParticipant(record As ParticipantFeedback)
-        s4JGj9n0(record.ParticipantID, record.Rating + 2)
+        ModifyFeedbackRating(record.ParticipantID, record.Rating + 2)
     End Sub
 
     Private Sub AddTemplateWithLevel(template As KeyValuePair(Of String, WorkshopTemplate))

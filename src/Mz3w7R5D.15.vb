@@ -111,11 +111,11 @@ Partial Public Class Mz3w7R5D
     End Function
 
     Private Sub AnalyzeUsagePatterns()
-        vhA.Clear()
-        pgA.Clear()
+        usagePatternLines.Clear()
+        materialShareLines.Clear()
 
-        vhA.Add("Enhanced Usage Patterns Analysis:")
-        vhA.Add("-------------------------------------")
+        usagePatternLines.Add("Enhanced Usage Patterns Analysis:")
+        usagePatternLines.Add("-------------------------------------")
 
         For Each template As KeyValuePair(Of String, WorkshopTemplate) In workshopTemplates
             Dim templateName As String = template.Key
@@ -124,8 +124,8 @@ Partial Public Class Mz3w7R5D
             ' supplier's own spelling, so "Wood" and "wood" count separately.
             Dim materials As List(Of String) = template.Value.Materials.Select(Function(material) material.ToLower()).ToList()
 
-            vhA.Add($"Template: {templateName} (Complexity: {complexity})")
-            vhA.Add($"Materials: {String.Join(", ", materials)}")
+            usagePatternLines.Add($"Template: {templateName} (Complexity: {complexity})")
+            usagePatternLines.Add($"Materials: {String.Join(", ", materials)}")
 
             Dim materialCounts As Dictionary(Of String, Int32) = materialSuppliers.SelectMany(Function(supplier) supplier.MaterialsProvided) _
                                                                           .Where(Function(material) materials.Contains(material.ToLower())) _
@@ -138,17 +138,17 @@ Partial Public Class Mz3w7R5D
             Dim materialShares As Dictionary(Of String, Double) = materialCounts.ToDictionary(Function(pair) pair.Key, Function(pair) pair.Value / total)
 
             For Each share As KeyValuePair(Of String, Double) In materialShares
-                pgA.Add($"{share.Key}: {share.Value:P2}")
+                materialShareLines.Add($"{share.Key}: {share.Value:P2}")
             Next
         Next
 
-        Dim averageUsage As Double = If(pgA.Count > 0, pgA.Average(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
-        Dim minUsage As Double = If(pgA.Count > 0, pgA.Min(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
-        Dim maxUsage As Double = If(pgA.Count > 0, pgA.Max(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
+        Dim averageUsage As Double = If(materialShareLines.Count > 0, materialShareLines.Average(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
+        Dim minUsage As Double = If(materialShareLines.Count > 0, materialShareLines.Min(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
+        Dim maxUsage As Double = If(materialShareLines.Count > 0, materialShareLines.Max(Function(line) Double.Parse(line.Split(":"c)(1).Replace("%", ""))), 0)
 
-        vhA.Add($"Average Usage Frequency: {averageUsage:N2}")
-        vhA.Add($"Minimum Usage Frequency: {minUsage:N2}")
-        vhA.Add($"Maximum Usage Frequency: {maxUsage:N2}")
+        usagePatternLines.Add($"Average Usage Frequency: {averageUsage:N2}")
+        usagePatternLines.Add($"Minimum Usage Frequency: {minUsage:N2}")
+        usagePatternLines.Add($"Maximum Usage Frequency: {maxUsage:N2}")
 
     End Sub
 

@@ -15,7 +15,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim res = report.ToString
-        s8RSx62N("Order Report", "Generated material order report")
+        LogActivity("Order Report", "Generated material order report")
         Return res
     End Function
 
@@ -38,8 +38,8 @@ Partial Public Class Mz3w7R5D
         Next
 
         ' Log backup
-        Es75TwJc("Workshop data backed up")
-        s8RSx62N("Data Backup", "Created workshop data backup")
+        DisplayNotification("Workshop data backed up")
+        LogActivity("Data Backup", "Created workshop data backup")
     End Sub
 
     ' Validates workshop setup based on participants, inventory, and schedule
@@ -50,19 +50,19 @@ Partial Public Class Mz3w7R5D
         ' Each check runs even after an earlier one fails, so every failing condition gets its own
         ' message before the combined result is returned.
         If participantList.Count = 0 Then
-            Es75TwJc("Validation failed: No participants registered")
+            DisplayNotification("Validation failed: No participants registered")
             isValid = False
         End If
         If Not CheckInventoryLevels() Then
-            Es75TwJc("Validation failed: Insufficient inventory")
+            DisplayNotification("Validation failed: Insufficient inventory")
             isValid = False
         End If
         If workshopSchedule.Count = 0 Then
-            Es75TwJc("Validation failed: No workshops scheduled")
+            DisplayNotification("Validation failed: No workshops scheduled")
             isValid = False
         End If
 
-        s8RSx62N("Setup Validation", $"Workshop setup validation: {If(isValid, "Passed", "Failed")}")
+        LogActivity("Setup Validation", $"Workshop setup validation: {If(isValid, "Passed", "Failed")}")
         Return isValid
     End Function
 
@@ -75,8 +75,8 @@ Partial Public Class Mz3w7R5D
             ' an ID is never notified.
             If supplier.SupplierID IsNot Nothing Then
                 ' Simulate sending notification
-                Es75TwJc($"Low inventory notification sent for {item.Key} to {supplier.Name}")
-                s8RSx62N("Low Inventory Notification", $"Notified {supplier.Name} about low {item.Key}")
+                DisplayNotification($"Low inventory notification sent for {item.Key} to {supplier.Name}")
+                LogActivity("Low Inventory Notification", $"Notified {supplier.Name} about low {item.Key}")
             End If
         Next
     End Sub
@@ -98,7 +98,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim res = report.ToString
-        s8RSx62N("Participant Stats", "Generated participant statistics")
+        LogActivity("Participant Stats", "Generated participant statistics")
         Return res
     End Function
 
@@ -110,8 +110,8 @@ Partial Public Class Mz3w7R5D
         ' Tiers scale basePrice. With basePrice 40, Standard is 40, Premium 60 and VIP 80.
         pricingTiers.Add("Premium", basePrice * 1.5D)
         pricingTiers.Add("VIP", basePrice * 2.0D)
-        Es75TwJc("Pricing tiers updated")
-        s8RSx62N("Pricing Update", "Updated pricing tiers")
+        DisplayNotification("Pricing tiers updated")
+        LogActivity("Pricing Update", "Updated pricing tiers")
     End Sub
 
     ' Generates an invoice for a participant based on their tier
@@ -136,8 +136,8 @@ Partial Public Class Mz3w7R5D
         invoice.AppendLine($"Date: {Date.Now:MM/dd/yyyy}")
 
         Dim res = invoice.ToString
-        Es75TwJc($"Invoice generated for {participant.Name}")
-        s8RSx62N("Invoice Generated", $"Created invoice for {participantId}")
+        DisplayNotification($"Invoice generated for {participant.Name}")
+        LogActivity("Invoice Generated", $"Created invoice for {participantId}")
         Return res
     End Function
 
@@ -152,16 +152,16 @@ Partial Public Class Mz3w7R5D
             ' False, which Boolean.Parse reads back.
             records.AppendLine($"{p.ID},{p.Name},{p.Email},{p.RegisteredDate},{p.ThemePreference},{p.PaymentStatus}")
         Next
-        Es75TwJc("Participant data exported")
-        s8RSx62N("Data Export", "Exported participant data to CSV")
+        DisplayNotification("Participant data exported")
+        LogActivity("Data Export", "Exported participant data to CSV")
     End Sub
 
     ' Checks if the workshop is under the maximum participant capacity
     Private Function CheckCapacity() As Boolean
         ' Check if under capacity
         Dim isWithinCapacity = participantList.Count <= maxParticipants
-        Es75TwJc($"Workshop capacity: {participantList.Count}/{maxParticipants}")
-        s8RSx62N("Capacity Check", $"Checked workshop capacity: {If(isWithinCapacity, "Within", "Exceeds")}")
+        DisplayNotification($"Workshop capacity: {participantList.Count}/{maxParticipants}")
+        LogActivity("Capacity Check", $"Checked workshop capacity: {If(isWithinCapacity, "Within", "Exceeds")}")
         Return isWithinCapacity
     End Function
 
@@ -171,10 +171,10 @@ Partial Public Class Mz3w7R5D
         ' exactly.
         If workshopSchedule.ContainsKey(workshopDate) Then
             workshopSchedule.Remove(workshopDate)
-            Es75TwJc($"Workshop on {workshopDate:MM/dd/yyyy} cancelled")
-            s8RSx62N("Workshop Cancelled", $"Cancelled workshop on {workshopDate:MM/dd/yyyy}")
+            DisplayNotification($"Workshop on {workshopDate:MM/dd/yyyy} cancelled")
+            LogActivity("Workshop Cancelled", $"Cancelled workshop on {workshopDate:MM/dd/yyyy}")
         Else
-            Es75TwJc("No workshop found on specified date")
+            DisplayNotification("No workshop found on specified date")
         End If
     End Sub
 
@@ -182,7 +182,7 @@ Partial Public Class Mz3w7R5D
     Private Function GetAvailableThemes() As List(Of String)
         ' Return available themes
         Dim themes As New List(Of String) From {"Botanical Bliss", "Desert Oasis", "Tropical Paradise", "Zen Garden"}
-        s8RSx62N("Themes Retrieved", "Fetched available workshop themes")
+        LogActivity("Themes Retrieved", "Fetched available workshop themes")
         Return themes
     End Function
 
@@ -192,10 +192,10 @@ Partial Public Class Mz3w7R5D
         If GetAvailableThemes().Contains(theme) Then
             workshopTheme = theme
             themeComboBox.SelectedItem = theme
-            Es75TwJc($"Workshop theme updated to {theme}")
-            s8RSx62N("Theme Updated", $"Workshop theme changed to {theme}")
+            DisplayNotification($"Workshop theme updated to {theme}")
+            LogActivity("Theme Updated", $"Workshop theme changed to {theme}")
         Else
-            Es75TwJc("Invalid theme selected")
+            DisplayNotification("Invalid theme selected")
         End If
     End Sub
 
@@ -215,7 +215,7 @@ Partial Public Class Mz3w7R5D
                 totalCost += materialPrices(material)
             End If
         Next
-        s8RSx62N("Material Cost", $"Calculated material cost for {templateName}: ${totalCost}")
+        LogActivity("Material Cost", $"Calculated material cost for {templateName}: ${totalCost}")
         Return totalCost
     End Function
 
@@ -244,9 +244,9 @@ Partial Public Class Mz3w7R5D
                 participantList.Add(participant)
             End If
         Next
-        t4B7WjPe()
-        Es75TwJc("Participant data imported")
-        s8RSx62N("Data Import", "Imported participant data")
+        RefreshParticipantDisplay()
+        DisplayNotification("Participant data imported")
+        LogActivity("Data Import", "Imported participant data")
     End Sub
 
     ' Generates workshop schedule report
@@ -259,7 +259,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim res = report.ToString
-        s8RSx62N("Schedule Report", "Generated workshop schedule report")
+        LogActivity("Schedule Report", "Generated workshop schedule report")
         Return res
     End Function
 
@@ -273,8 +273,8 @@ Partial Public Class Mz3w7R5D
             Dim timeRemaining = nextWorkshop - Date.Now
             ' Hours is only the whole-hour component, so 5 h 50 min reports 5.
             If timeRemaining.TotalHours < 24 AndAlso timeRemaining.Ticks > 0 Then
-                Es75TwJc($"Next workshop in {timeRemaining.Hours} hours")
-                s8RSx62N("Progress Monitor", $"Next workshop in {timeRemaining.Hours} hours")
+                DisplayNotification($"Next workshop in {timeRemaining.Hours} hours")
+                LogActivity("Progress Monitor", $"Next workshop in {timeRemaining.Hours} hours")
             End If
         End If
     End Sub
@@ -285,7 +285,7 @@ Partial Public Class Mz3w7R5D
         ' A supplier without an ID is treated as not found. On failure the result is a message
         ' string instead of an address.
         If supplier.SupplierID IsNot Nothing Then
-            s8RSx62N("Supplier Contact", $"Retrieved contact for supplier {supplier.Name}")
+            LogActivity("Supplier Contact", $"Retrieved contact for supplier {supplier.Name}")
             Return supplier.ContactEmail
         End If
         Return "Supplier not found"
@@ -304,8 +304,8 @@ Partial Public Class Mz3w7R5D
                 .ContactEmail = newEmail,
                 .MaterialsProvided = supplier.MaterialsProvided
             }
-            Es75TwJc($"Updated supplier {supplierId} email to {newEmail}")
-            s8RSx62N("Supplier Update", $"Updated supplier {supplierId} contact details")
+            DisplayNotification($"Updated supplier {supplierId} email to {newEmail}")
+            LogActivity("Supplier Update", $"Updated supplier {supplierId} contact details")
         End If
     End Sub
 
@@ -321,7 +321,7 @@ Partial Public Class Mz3w7R5D
                 materialNeeds(material) += participantList.Count * template.ComplexityLevel
             Next
         Next
-        s8RSx62N("Material Needs", "Estimated material requirements")
+        LogActivity("Material Needs", "Estimated material requirements")
         Return materialNeeds
     End Function
 
@@ -331,10 +331,10 @@ Partial Public Class Mz3w7R5D
         ' Out-of-range input leaves the current duration unchanged.
         If hours > 0 AndAlso hours <= 4 Then
             workshopDurationHours = hours
-            Es75TwJc($"Workshop duration set to {hours} hours")
-            s8RSx62N("Duration Adjusted", $"Workshop duration changed to {hours} hours")
+            DisplayNotification($"Workshop duration set to {hours} hours")
+            LogActivity("Duration Adjusted", $"Workshop duration changed to {hours} hours")
         Else
-            Es75TwJc("Invalid duration specified")
+            DisplayNotification("Invalid duration specified")
         End If
     End Sub
 
@@ -352,8 +352,8 @@ Partial Public Class Mz3w7R5D
         cert.AppendLine("Congratulations on creating your unique terrarium!")
 
         Dim certText = cert.ToString
-        Es75TwJc($"Certificate generated for {participant.Name}")
-        s8RSx62N("Certificate Generated", $"Created certificate for {participantId}")
+        DisplayNotification($"Certificate generated for {participant.Name}")
+        LogActivity("Certificate Generated", $"Created certificate for {participantId}")
         Return certText
     End Function
 
@@ -366,8 +366,8 @@ Partial Public Class Mz3w7R5D
         serializedData.AppendLine($"Theme: {workshopTheme}")
         serializedData.AppendLine($"Participants: {participantList.Count}")
         serializedData.AppendLine($"Schedule Count: {workshopSchedule.Count}")
-        Es75TwJc("Workshop data archived")
-        s8RSx62N("Data Archive", "Archived workshop data")
+        DisplayNotification("Workshop data archived")
+        LogActivity("Data Archive", "Archived workshop data")
     End Sub
 
     ' Generates workshop performance metrics report
@@ -382,19 +382,19 @@ Partial Public Class Mz3w7R5D
         metrics.AppendLine($"Average Material Cost: ${workshopTemplates.Keys.Average(AddressOf CalculateMaterialCost):F2}")
 
         Dim res = metrics.ToString
-        s8RSx62N("Metrics Generated", "Generated workshop metrics")
+        LogActivity("Metrics Generated", "Generated workshop metrics")
         Return res
     End Function
 
     ' Resets workshop data to initial state
     Private Sub ResetWorkshop()
-        y8Z7PmSk()
-        t4B7WjPe()
-        So4r7T5R()
+        ResetWorkshopData()
+        RefreshParticipantDisplay()
+        UpdateInventoryDisplay()
         LoadThemeSpecificTemplates()
         ConfigureWorkshopTemplates()
-        Es75TwJc("Workshop reset to initial state")
-        s8RSx62N("Workshop Reset", "Reset all workshop data")
+        DisplayNotification("Workshop reset to initial state")
+        LogActivity("Workshop Reset", "Reset all workshop data")
     End Sub
 
     ' Searches participants based on criteria
@@ -402,7 +402,7 @@ Partial Public Class Mz3w7R5D
         ' String.Contains is case-sensitive, so "rose" will not match "Rose". A Nothing searchTerm
         ' makes Contains throw ArgumentNullException.
         Dim results = participantList.Where(Function(p) p.Name.Contains(searchTerm) OrElse p.Email.Contains(searchTerm)).ToList
-        s8RSx62N("Participant Search", $"Searched for '{searchTerm}', found {results.Count} results")
+        LogActivity("Participant Search", $"Searched for '{searchTerm}', found {results.Count} results")
         Return results
     End Function
 
@@ -422,9 +422,9 @@ Partial Public Class Mz3w7R5D
                 .ThemePreference = theme,
                 .PaymentStatus = participant.PaymentStatus
             }
-            t4B7WjPe()
-            Es75TwJc($"Updated theme for participant {participantId} to {theme}")
-            s8RSx62N("Theme Preference Update", $"Updated {participantId} theme to {theme}")
+            RefreshParticipantDisplay()
+            DisplayNotification($"Updated theme for participant {participantId} to {theme}")
+            LogActivity("Theme Preference Update", $"Updated {participantId} theme to {theme}")
         End If
     End Sub
 
@@ -439,7 +439,7 @@ Partial Public Class Mz3w7R5D
         feedbackForm.AppendLine("Thank you for your feedback!")
 
         Dim res = feedbackForm.ToString
-        s8RSx62N("Feedback Form", "Generated feedback form")
+        LogActivity("Feedback Form", "Generated feedback form")
         Return res
     End Function
 
@@ -460,8 +460,8 @@ Partial Public Class Mz3w7R5D
                 materialSuppliers.Add(supplier)
             End If
         Next
-        Es75TwJc("Supplier data imported")
-        s8RSx62N("Supplier Import", "Imported supplier data")
+        DisplayNotification("Supplier data imported")
+        LogActivity("Supplier Import", "Imported supplier data")
     End Sub
 
     ' Exports supplier data to a string (simulating CSV)
@@ -475,7 +475,7 @@ Partial Public Class Mz3w7R5D
             records.AppendLine($"{s.SupplierID},{s.Name},{s.ContactEmail},{String.Join(";", s.MaterialsProvided)}")
         Next
         Dim res = records.ToString
-        s8RSx62N("Supplier Export", "Exported supplier data")
+        LogActivity("Supplier Export", "Exported supplier data")
         Return res
     End Function
 
@@ -490,14 +490,14 @@ Partial Public Class Mz3w7R5D
                 report.AppendLine($" - {material}: Used by {participantList.Count} participants")
             Next
         Next
-        Es75TwJc("Material usage report generated")
-        s8RSx62N("Usage Report", "Generated material usage report")
+        DisplayNotification("Material usage report generated")
+        LogActivity("Usage Report", "Generated material usage report")
     End Sub
 
     ' Checks supplier availability
     Private Function IsMaterialAvailable(materialName As String) As Boolean
         Dim available = materialSuppliers.Any(Function(s) s.MaterialsProvided.Contains(materialName))
-        s8RSx62N("Supplier Check", $"Checked availability for {materialName}: {If(available, "Available", "Not Available")}")
+        LogActivity("Supplier Check", $"Checked availability for {materialName}: {If(available, "Available", "Not Available")}")
         Return available
     End Function
 
@@ -506,8 +506,8 @@ Partial Public Class Mz3w7R5D
         ' Zero or negative thresholds are ignored without a message, keeping the previous value.
         If threshold > 0 Then
             inventoryThreshold = threshold
-            Es75TwJc($"Material threshold updated to {threshold}")
-            s8RSx62N("Threshold Update", $"Updated material threshold to {threshold}")
+            DisplayNotification($"Material threshold updated to {threshold}")
+            LogActivity("Threshold Update", $"Updated material threshold to {threshold}")
         End If
     End Sub
 
@@ -524,7 +524,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim res = costReport.ToString
-        s8RSx62N("Cost Breakdown", "Generated workshop cost breakdown")
+        LogActivity("Cost Breakdown", "Generated workshop cost breakdown")
         Return res
     End Function
 
@@ -532,8 +532,8 @@ Partial Public Class Mz3w7R5D
     Private Sub ScheduleMaterialDelivery()
         ' Simulate scheduling material delivery
         Dim deliveryDate = Date.Now.AddDays(supplierLeadTimeDays)
-        Es75TwJc($"Material delivery scheduled for {deliveryDate:MM/dd/yyyy}")
-        s8RSx62N("Delivery Scheduled", $"Scheduled material delivery for {deliveryDate:MM/dd/yyyy}")
+        DisplayNotification($"Material delivery scheduled for {deliveryDate:MM/dd/yyyy}")
+        LogActivity("Delivery Scheduled", $"Scheduled material delivery for {deliveryDate:MM/dd/yyyy}")
     End Sub
 
     ' Generates participant report
@@ -546,7 +546,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim res = report.ToString
-        s8RSx62N("Participant Report", "Generated participant report")
+        LogActivity("Participant Report", "Generated participant report")
         Return res
     End Function
 
@@ -555,8 +555,8 @@ Partial Public Class Mz3w7R5D
         ' Zero or negative values are ignored without a message.
         If threshold > 0 Then
             feedbackThreshold = threshold
-            Es75TwJc($"Feedback threshold updated to {threshold}")
-            s8RSx62N("Feedback Threshold", $"Updated feedback threshold to {threshold}")
+            DisplayNotification($"Feedback threshold updated to {threshold}")
+            LogActivity("Feedback Threshold", $"Updated feedback threshold to {threshold}")
         End If
     End Sub
 
@@ -565,7 +565,7 @@ Partial Public Class Mz3w7R5D
         ' Return complexity level of a template
         If workshopTemplates.ContainsKey(templateName) Then
             Dim complexity = workshopTemplates(templateName).ComplexityLevel
-            s8RSx62N("Template Complexity", $"Retrieved complexity for {templateName}: {complexity}")
+            LogActivity("Template Complexity", $"Retrieved complexity for {templateName}: {complexity}")
             Return complexity
         End If
         ' An unknown template returns 0, which callers cannot tell apart from a template whose

@@ -14,14 +14,14 @@ Partial Public Class Mz3w7R5D
         ' anything is logged.
         workshopTemplates.Add(templateName, t)
         LoadThemeSpecificTemplates()
-        LogAction($"Added new template: {templateName}")
-        LogWorkshopHistory("Template Added", $"Created new template {templateName}")
+        LogActivity($"Added new template: {templateName}")
+        LogActivity("Template Added", $"Created new template {templateName}")
     End Sub
 
     Private Function GenerateTemplateInstructions(templateName As String) As String
         If workshopTemplates.ContainsKey(templateName) Then
             Dim instructions = workshopTemplates(templateName).Instructions
-            LogWorkshopHistory("Instructions Generated", $"Generated instructions for {templateName}")
+            LogActivity("Instructions Generated", $"Generated instructions for {templateName}")
             Return instructions
         End If
         Return "Template not found"
@@ -39,14 +39,14 @@ Partial Public Class Mz3w7R5D
                 .Instructions = newInstructions,
                 .EstimatedTimeMinutes = t.EstimatedTimeMinutes
             }
-            LogAction($"Updated instructions for {templateName}")
-            LogWorkshopHistory("Instructions Updated", $"Updated instructions for {templateName}")
+            LogActivity($"Updated instructions for {templateName}")
+            LogActivity("Instructions Updated", $"Updated instructions for {templateName}")
         End If
     End Sub
 
     Private Function CalculateWorkshopRevenue() As Decimal
         Dim revenue As Decimal = 0
-        LogWorkshopHistory("Revenue Calculation", $"Calculated total revenue: ${revenue}")
+        LogActivity("Revenue Calculation", $"Calculated total revenue: ${revenue}")
         Return revenue
     End Function
 
@@ -58,8 +58,8 @@ Partial Public Class Mz3w7R5D
         report.AppendLine($"Generated: {DateTime.Now:MM/dd/yyyy HH:mm}")
         report.AppendLine($"Total Revenue: ${CalculateWorkshopRevenue():F2}")
         report.AppendLine("Breakdown by Participant:")
-        LogAction("Revenue report generated")
-        LogWorkshopHistory("Revenue Report", "Generated revenue report")
+        LogActivity("Revenue report generated")
+        LogActivity("Revenue Report", "Generated revenue report")
     End Sub
 
     Private Function GetInventoryStatus() As String
@@ -71,7 +71,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Inventory Status", "Generated inventory status")
+        LogActivity("Inventory Status", "Generated inventory status")
         Return result
     End Function
 
@@ -81,8 +81,8 @@ Partial Public Class Mz3w7R5D
         If inventory.ContainsKey(materialName) AndAlso quantity >= 0 Then
             inventory(materialName) = quantity
             UpdateInventoryDisplay()
-            LogAction($"Updated {materialName} inventory to {quantity}")
-            LogWorkshopHistory("Inventory Update", $"Updated {materialName} to {quantity} units")
+            LogActivity($"Updated {materialName} inventory to {quantity}")
+            LogActivity("Inventory Update", $"Updated {materialName} to {quantity} units")
         End If
     End Sub
 
@@ -100,7 +100,7 @@ Partial Public Class Mz3w7R5D
         Next
 
         Dim result As String = form.ToString()
-        LogWorkshopHistory("Order Form", "Generated supplier order form")
+        LogActivity("Order Form", "Generated supplier order form")
         Return result
     End Function
 
@@ -108,19 +108,19 @@ Partial Public Class Mz3w7R5D
         For Each p In participantList
             NotifyParticipant(p)
         Next
-        LogAction($"Notifications sent for workshop on {workshopDate:MM/dd/yyyy}")
-        LogWorkshopHistory("Participant Notification", $"Sent notifications for {workshopDate:MM/dd/yyyy}")
+        LogActivity($"Notifications sent for workshop on {workshopDate:MM/dd/yyyy}")
+        LogActivity("Participant Notification", $"Sent notifications for {workshopDate:MM/dd/yyyy}")
     End Sub
 
     Private Function GetWorkshopProgress() As String
         Dim sb As New Text.StringBuilder()
         sb.AppendLine("Workshop Progress:")
         sb.AppendLine($"Participants: {participantList.Count}/{maxParticipants}")
-        sb.AppendLine($"Inventory: {If(CheckInventory(), "Adequate", "Low")}")
+        sb.AppendLine($"Inventory: {If(CheckInventoryLevels(), "Adequate", "Low")}")
         sb.AppendLine($"Scheduled: {workshopSchedule.Count} workshops")
 
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Progress Report", "Generated workshop progress report")
+        LogActivity("Progress Report", "Generated workshop progress report")
         Return result
     End Function
 
@@ -129,8 +129,8 @@ Partial Public Class Mz3w7R5D
         ' participants, so progress can read 12/10.
         If newMax > 0 Then
             maxParticipants = newMax
-            LogAction($"Maximum participants updated to {newMax}")
-            LogWorkshopHistory("Capacity Update", $"Updated max participants to {newMax}")
+            LogActivity($"Maximum participants updated to {newMax}")
+            LogActivity("Capacity Update", $"Updated max participants to {newMax}")
         End If
     End Sub
 
@@ -144,7 +144,7 @@ Partial Public Class Mz3w7R5D
         flyer.AppendLine($"Price: ${basePrice:F2} (Standard)")
         flyer.AppendLine("Join us to create your own beautiful terrarium!")
         Dim result As String = flyer.ToString()
-        LogWorkshopHistory("Flyer Generated", "Generated workshop flyer")
+        LogActivity("Flyer Generated", "Generated workshop flyer")
         Return result
     End Function
 
@@ -154,8 +154,8 @@ Partial Public Class Mz3w7R5D
         If newPrice > 0 Then
             basePrice = newPrice
             CalculateWorkshopRevenue()
-            LogAction($"Base price updated to ${newPrice:F2}")
-            LogWorkshopHistory("Price Update", $"Updated base price to ${newPrice:F2}")
+            LogActivity($"Base price updated to ${newPrice:F2}")
+            LogActivity("Price Update", $"Updated base price to ${newPrice:F2}")
         End If
     End Sub
 
@@ -164,14 +164,14 @@ Partial Public Class Mz3w7R5D
         summary.AppendLine("Feedback Summary:")
         summary.AppendLine(GenerateFeedbackAnalysis())
         Dim result As String = summary.ToString()
-        LogWorkshopHistory("Feedback Summary", "Generated feedback summary")
+        LogActivity("Feedback Summary", "Generated feedback summary")
         Return result
     End Function
 
     Private Sub ClearFeedbackRecords()
         feedbackRecords.Clear()
-        LogAction("Feedback records cleared")
-        LogWorkshopHistory("Feedback Clear", "Cleared all feedback records")
+        LogActivity("Feedback records cleared")
+        LogActivity("Feedback Clear", "Cleared all feedback records")
     End Sub
 
     Private Function GetInventoryReport() As String
@@ -182,15 +182,15 @@ Partial Public Class Mz3w7R5D
             sb.AppendLine($" - {kvp.Key}: {kvp.Value} units")
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Inventory Report", "Generated material inventory report")
+        LogActivity("Inventory Report", "Generated material inventory report")
         Return result
     End Function
 
     Private Sub UpdateSupplierLeadTime(days As Integer)
         If days > 0 Then
             supplierLeadTimeDays = days
-            LogAction($"Supplier lead time updated to {days} days")
-            LogWorkshopHistory("Lead Time Update", $"Updated supplier lead time to {days} days")
+            LogActivity($"Supplier lead time updated to {days} days")
+            LogActivity("Lead Time Update", $"Updated supplier lead time to {days} days")
         End If
     End Sub
 
@@ -205,7 +205,7 @@ Partial Public Class Mz3w7R5D
                          $"Registered: {p.RegisteredDate}{vbCrLf}" &
                          $"Theme: {p.ThemePreference}{vbCrLf}" &
                          $"Paid: {p.PaymentStatus}"
-            LogWorkshopHistory("Participant Details", $"Retrieved details for {participantID}")
+            LogActivity("Participant Details", $"Retrieved details for {participantID}")
             Return result
         End If
         Return "Participant not found"
@@ -217,9 +217,9 @@ Partial Public Class Mz3w7R5D
         Dim index = participantList.FindIndex(Function(x) x.ID = participantID)
         If index >= 0 Then
             participantList.RemoveAt(index)
-            LogParticipantChange()
-            LogAction($"Removed participant {participantID}")
-            LogWorkshopHistory("Participant Removed", $"Removed participant {participantID}")
+            RefreshParticipantDisplay()
+            LogActivity($"Removed participant {participantID}")
+            LogActivity("Participant Removed", $"Removed participant {participantID}")
         End If
     End Sub
 
@@ -228,10 +228,10 @@ Partial Public Class Mz3w7R5D
         checklist.AppendLine("Workshop Checklist")
         checklist.AppendLine($"Theme: {workshopTheme}")
         checklist.AppendLine($"Participants: {If(participantList.Count > 0, "Registered", "None")}")
-        checklist.AppendLine($"Inventory: {If(CheckInventory(), "Adequate", "Order Needed")}")
+        checklist.AppendLine($"Inventory: {If(CheckInventoryLevels(), "Adequate", "Order Needed")}")
         checklist.AppendLine($"Schedule: {If(workshopSchedule.Any(), "Set", "Not Scheduled")}")
         Dim result As String = checklist.ToString()
-        LogWorkshopHistory("Checklist Generated", "Generated workshop checklist")
+        LogActivity("Checklist Generated", "Generated workshop checklist")
         Return result
     End Function
 
@@ -240,8 +240,8 @@ Partial Public Class Mz3w7R5D
         ' whole percents only: 0.0725 shows as 7%.
         If newRate >= 0 AndAlso newRate <= 1 Then
             discountRate = newRate
-            LogAction($"Discount rate updated to {newRate:P0}")
-            LogWorkshopHistory("Discount Update", $"Updated discount rate to {newRate:P0}")
+            LogActivity($"Discount rate updated to {newRate:P0}")
+            LogActivity("Discount Update", $"Updated discount rate to {newRate:P0}")
         End If
     End Sub
 
@@ -250,7 +250,7 @@ Partial Public Class Mz3w7R5D
         ' Not found is told apart by a SupplierID of Nothing; the caller gets a fresh empty list
         ' then, not Nothing.
         If supplier.SupplierID IsNot Nothing Then
-            LogWorkshopHistory("Supplier Materials", $"Retrieved materials for supplier {supplierID}")
+            LogActivity("Supplier Materials", $"Retrieved materials for supplier {supplierID}")
             Return supplier.MaterialsProvided
         End If
         Return New List(Of String)
@@ -260,8 +260,8 @@ Partial Public Class Mz3w7R5D
         ' Same 0..1 fraction rule and whole-percent logging as the discount rate.
         If newRate >= 0 AndAlso newRate <= 1 Then
             taxRate = newRate
-            LogAction($"Tax rate updated to {newRate:P0}")
-            LogWorkshopHistory("Tax Update", $"Updated tax rate to {newRate:P0}")
+            LogActivity($"Tax rate updated to {newRate:P0}")
+            LogActivity("Tax Update", $"Updated tax rate to {newRate:P0}")
         End If
     End Sub
 
@@ -273,7 +273,7 @@ Partial Public Class Mz3w7R5D
             sb.AppendLine($" - {p.Name}: Present")
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Attendance Generated", "Generated participant attendance")
+        LogActivity("Attendance Generated", "Generated participant attendance")
         Return result
     End Function
 
@@ -283,8 +283,8 @@ Partial Public Class Mz3w7R5D
         ' reset state.
         LoadInitialInventory()
         UpdateInventoryDisplay()
-        LogAction("Inventory cleared and reset")
-        LogWorkshopHistory("Inventory Clear", "Cleared and reset inventory")
+        LogActivity("Inventory cleared and reset")
+        LogActivity("Inventory Clear", "Cleared and reset inventory")
     End Sub
 
     Private Function GetWorkshopStatus() As String
@@ -293,12 +293,12 @@ Partial Public Class Mz3w7R5D
         status.AppendLine($"ID: {workshopID}")
         status.AppendLine($"Theme: {workshopTheme}")
         status.AppendLine($"Participants: {participantList.Count}")
-        status.AppendLine($"Inventory: {If(CheckInventory(), "Good", "Low")}")
+        status.AppendLine($"Inventory: {If(CheckInventoryLevels(), "Good", "Low")}")
         ' Any is checked first so an empty schedule prints None. The date shown is the earliest
         ' entry, even if it has passed.
         status.AppendLine($"Next Workshop: {If(workshopSchedule.Any(), workshopSchedule.Keys.First().ToString("MM/dd/yyyy"), "None")}")
         Dim result As String = status.ToString()
-        LogWorkshopHistory("Status Generated", "Generated workshop status")
+        LogActivity("Status Generated", "Generated workshop status")
         Return result
     End Function
 
@@ -316,8 +316,8 @@ Partial Public Class Mz3w7R5D
                 .Instructions = t.Instructions,
                 .EstimatedTimeMinutes = t.EstimatedTimeMinutes
             }
-            LogAction($"Updated complexity for {templateName} to {newComplexity}")
-            LogWorkshopHistory("Complexity Update", $"Updated {templateName} complexity to {newComplexity}")
+            LogActivity($"Updated complexity for {templateName} to {newComplexity}")
+            LogActivity("Complexity Update", $"Updated {templateName} complexity to {newComplexity}")
         End If
     End Sub
 
@@ -330,11 +330,11 @@ Partial Public Class Mz3w7R5D
             sb.AppendLine($" - {kvp.Key}: Current {kvp.Value}, Order 50")
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Reorder List", "Generated material reorder list")
+        LogActivity("Reorder List", "Generated material reorder list")
         Return result
     End Function
 
-    Private Sub TogglePaymentStatus(participantID As String, status As Boolean)
+    Private Sub SetPaymentStatus(participantID As String, status As Boolean)
         Dim index = participantList.FindIndex(Function(x) x.ID = participantID)
         If index >= 0 Then
             ' The record is rebuilt with every field copied and only PaymentStatus changed. A
@@ -347,9 +347,9 @@ Partial Public Class Mz3w7R5D
                 .ThemePreference = participantList(index).ThemePreference,
                 .PaymentStatus = status
             }
-            LogParticipantChange()
-            LogAction($"Updated payment status for {participantID} to {status}")
-            LogWorkshopHistory("Payment Status", $"Updated {participantID} payment status to {status}")
+            RefreshParticipantDisplay()
+            LogActivity($"Updated payment status for {participantID} to {status}")
+            LogActivity("Payment Status", $"Updated {participantID} payment status to {status}")
         End If
     End Sub
 
@@ -361,7 +361,7 @@ Partial Public Class Mz3w7R5D
                          $"Rating: {f.Rating}/5{vbCrLf}" &
                          $"Comments: {f.Comments}{vbCrLf}" &
                          $"Date: {f.SubmissionDate}"
-            LogWorkshopHistory("Feedback Details", $"Retrieved feedback for {participantID}")
+            LogActivity("Feedback Details", $"Retrieved feedback for {participantID}")
             Return result
         End If
         Return "Feedback not found"
@@ -369,8 +369,8 @@ Partial Public Class Mz3w7R5D
 
     Private Sub ClearWorkshopSchedule()
         workshopSchedule.Clear()
-        LogAction("Workshop schedule cleared")
-        LogWorkshopHistory("Schedule Clear", "Cleared all scheduled workshops")
+        LogActivity("Workshop schedule cleared")
+        LogActivity("Schedule Clear", "Cleared all scheduled workshops")
     End Sub
 
     Private Function GetSupplierContactList() As String
@@ -381,7 +381,7 @@ Partial Public Class Mz3w7R5D
             sb.AppendLine($" - {s.Name}: {s.ContactEmail}")
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Supplier Contacts", "Generated supplier contact list")
+        LogActivity("Supplier Contacts", "Generated supplier contact list")
         Return result
     End Function
 
@@ -390,8 +390,8 @@ Partial Public Class Mz3w7R5D
             logRetentionDays = days
             ' The purge runs at once with the new window, before this change is logged.
             PurgeOldLogs()
-            LogAction($"Log retention updated to {days} days")
-            LogWorkshopHistory("Retention Update", $"Updated log retention to {days} days")
+            LogActivity($"Log retention updated to {days} days")
+            LogActivity("Retention Update", $"Updated log retention to {days} days")
         End If
     End Sub
 
@@ -405,7 +405,7 @@ Partial Public Class Mz3w7R5D
             Next
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Usage Stats", "Generated material usage statistics")
+        LogActivity("Usage Stats", "Generated material usage statistics")
         Return result
     End Function
 
@@ -420,8 +420,8 @@ Partial Public Class Mz3w7R5D
                 .ContactEmail = materialSuppliers(index).ContactEmail,
                 .MaterialsProvided = newMaterials
             }
-            LogAction($"Updated materials for supplier {supplierID}")
-            LogWorkshopHistory("Supplier Materials", $"Updated materials for {supplierID}")
+            LogActivity($"Updated materials for supplier {supplierID}")
+            LogActivity("Supplier Materials", $"Updated materials for {supplierID}")
         End If
     End Sub
 
@@ -438,7 +438,7 @@ Partial Public Class Mz3w7R5D
         report.AppendLine(GetInventoryStatus())
         report.AppendLine(GetFeedbackSummary())
         Dim result As String = report.ToString()
-        LogWorkshopHistory("Summary Report", "Generated comprehensive workshop summary")
+        LogActivity("Summary Report", "Generated comprehensive workshop summary")
         Return result
     End Function
 
@@ -448,7 +448,7 @@ Partial Public Class Mz3w7R5D
         If ValidateEmail(newEmail) Then
             Dim index = participantList.FindIndex(Function(x) x.ID = participantID)
             If index >= 0 Then
-                ' Same full-copy rebuild as TogglePaymentStatus; only Email changes.
+                ' Same full-copy rebuild as SetPaymentStatus; only Email changes.
                 participantList(index) = New Participant With {
                     .ID = participantList(index).ID,
                     .Name = participantList(index).Name,
@@ -457,12 +457,12 @@ Partial Public Class Mz3w7R5D
                     .ThemePreference = participantList(index).ThemePreference,
                     .PaymentStatus = participantList(index).PaymentStatus
                 }
-                LogParticipantChange()
-                LogAction($"Updated email for {participantID} to {newEmail}")
-                LogWorkshopHistory("Email Update", $"Updated {participantID} email to {newEmail}")
+                RefreshParticipantDisplay()
+                LogActivity($"Updated email for {participantID} to {newEmail}")
+                LogActivity("Email Update", $"Updated {participantID} email to {newEmail}")
             End If
         Else
-            LogAction("Invalid email format")
+            LogActivity("Invalid email format")
         End If
     End Sub
 
@@ -473,7 +473,7 @@ Partial Public Class Mz3w7R5D
     Private Function GetTemplateMaterials(templateName As String) As List(Of String)
         If workshopTemplates.ContainsKey(templateName) Then
             Dim materials = workshopTemplates(templateName).Materials
-            LogWorkshopHistory("Template Materials", $"Retrieved materials for {templateName}")
+            LogActivity("Template Materials", $"Retrieved materials for {templateName}")
             Return materials
         End If
         Return New List(Of String)
@@ -484,8 +484,8 @@ Partial Public Class Mz3w7R5D
         If workshopTemplates.ContainsKey(templateName) Then
             workshopTemplates.Remove(templateName)
             LoadThemeSpecificTemplates()
-            LogAction($"Removed template {templateName}")
-            LogWorkshopHistory("Template Removed", $"Removed template {templateName}")
+            LogActivity($"Removed template {templateName}")
+            LogActivity("Template Removed", $"Removed template {templateName}")
         End If
     End Sub
 
@@ -500,7 +500,7 @@ Partial Public Class Mz3w7R5D
         receipt.AppendLine($"Amount: ${CalculateWorkshopFee(p.Name, "Standard"):F2}")
         receipt.AppendLine($"Date: {DateTime.Now:MM/dd/yyyy}")
         Dim result As String = receipt.ToString()
-        LogWorkshopHistory("Receipt Generated", $"Generated receipt for {participantID}")
+        LogActivity("Receipt Generated", $"Generated receipt for {participantID}")
         Return result
     End Function
 
@@ -513,22 +513,22 @@ Partial Public Class Mz3w7R5D
                 .ContactEmail = materialSuppliers(index).ContactEmail,
                 .MaterialsProvided = materialSuppliers(index).MaterialsProvided
             }
-            LogAction($"Updated supplier name to {newName}")
-            LogWorkshopHistory("Supplier Name", $"Updated supplier {supplierID} name to {newName}")
+            LogActivity($"Updated supplier name to {newName}")
+            LogActivity("Supplier Name", $"Updated supplier {supplierID} name to {newName}")
         End If
     End Sub
 
     Private Function GetAvailableThemesCount() As Integer
         Dim count = GetAvailableThemes().Count
-        LogWorkshopHistory("Themes Count", $"Retrieved count of available themes: {count}")
+        LogActivity("Themes Count", $"Retrieved count of available themes: {count}")
         Return count
     End Function
 
     Private Sub ClearParticipants()
         participantList.Clear()
-        LogParticipantChange()
-        LogAction("Participant list cleared")
-        LogWorkshopHistory("Participant Clear", "Cleared all participants")
+        RefreshParticipantDisplay()
+        LogActivity("Participant list cleared")
+        LogActivity("Participant Clear", "Cleared all participants")
     End Sub
 
     Private Function GenerateInventoryAudit() As String
@@ -539,7 +539,7 @@ Partial Public Class Mz3w7R5D
             sb.AppendLine($" - {kvp.Key}: {kvp.Value} units")
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Inventory Audit", "Generated inventory audit")
+        LogActivity("Inventory Audit", "Generated inventory audit")
         Return result
     End Function
 
@@ -554,14 +554,14 @@ Partial Public Class Mz3w7R5D
                 .Comments = newComments,
                 .SubmissionDate = feedbackRecords(index).SubmissionDate
             }
-            LogAction($"Updated feedback comments for {participantID}")
-            LogWorkshopHistory("Feedback Update", $"Updated comments for {participantID}")
+            LogActivity($"Updated feedback comments for {participantID}")
+            LogActivity("Feedback Update", $"Updated comments for {participantID}")
         End If
     End Sub
 
     Private Function GetSupplierCount() As Integer
         Dim count = materialSuppliers.Count
-        LogWorkshopHistory("Supplier Count", $"Retrieved supplier count: {count}")
+        LogActivity("Supplier Count", $"Retrieved supplier count: {count}")
         Return count
     End Function
 
@@ -582,7 +582,7 @@ Partial Public Class Mz3w7R5D
             sb.AppendLine($" - {kvp.Key:MM/dd/yyyy}: {kvp.Value}")
         Next
         Dim result As String = sb.ToString()
-        LogWorkshopHistory("Timeline Generated", "Generated workshop timeline")
+        LogActivity("Timeline Generated", "Generated workshop timeline")
         Return result
     End Function
 End Class

@@ -7,15 +7,15 @@ Partial Public Class Mz3w7R5D
             ' too, or it resets to its default. Only the first match of the ID is changed.
             participantList(pos) = New Participant With {.ID = participantList(pos).ID, .Name = newName, .Email = participantList(pos).Email, .RegisteredDate = participantList(pos).RegisteredDate, .ThemePreference = participantList(pos).ThemePreference, .PaymentStatus = participantList(pos).PaymentStatus}
             RefreshParticipantDisplay()
-            LogChange($"Updated name for {identifier} to {newName}")
-            LogSession("Name Update", $"Updated {identifier} name to {newName}")
+            LogActivity($"Updated name for {identifier} to {newName}")
+            LogActivity("Name Update", $"Updated {identifier} name to {newName}")
         End If
     End Sub
 
     ' Return the total amount of feedback items
     Private Function GetFeedbackCount() As Integer
         Dim count = feedbackRecords.Count
-        LogSession("Feedback Count", $"Retrieved feedback count: {count}")
+        LogActivity("Feedback Count", $"Retrieved feedback count: {count}")
         Return count
     End Function
 
@@ -26,8 +26,8 @@ Partial Public Class Mz3w7R5D
         ' The list refresh comes after so it shows the restored set.
         ConfigureWorkshopTemplates()
         LoadThemeSpecificTemplates()
-        LogChange("Templates cleared and reset")
-        LogSession("Templates Clear", "Cleared and reset templates")
+        LogActivity("Templates cleared and reset")
+        LogActivity("Templates Clear", "Cleared and reset templates")
     End Sub
 
     ' Create a text report of material suppliers
@@ -41,7 +41,7 @@ Partial Public Class Mz3w7R5D
             reportBuilder.AppendLine($" - {s.Name}: {String.Join(", ", s.MaterialsProvided)}")
         Next
         Dim reportText = reportBuilder.ToString()
-        LogSession("Supplier Report", "Generated material supplier report")
+        LogActivity("Supplier Report", "Generated material supplier report")
         Return reportText
     End Function
 
@@ -52,15 +52,15 @@ Partial Public Class Mz3w7R5D
             ' The caller's list is stored as is, not copied, so later changes to it show up in the
             ' template.
             workshopTemplates(templateName) = New WorkshopTemplate With {.TemplateName = current.TemplateName, .Materials = materials, .ComplexityLevel = current.ComplexityLevel, .Instructions = current.Instructions, .EstimatedTimeMinutes = current.EstimatedTimeMinutes}
-            LogChange($"Updated materials for {templateName}")
-            LogSession("Template Materials", $"Updated materials for {templateName}")
+            LogActivity($"Updated materials for {templateName}")
+            LogActivity("Template Materials", $"Updated materials for {templateName}")
         End If
     End Sub
 
     ' Get the number of current participants
     Private Function GetParticipantCount() As Integer
         Dim count = participantList.Count
-        LogSession("Participant Count", $"Retrieved participant count: {count}")
+        LogActivity("Participant Count", $"Retrieved participant count: {count}")
         Return count
     End Function
 
@@ -70,8 +70,8 @@ Partial Public Class Mz3w7R5D
         ' CalculateWorkshopEfficiency.
         If newThreshold > 0 Then
             inventoryThreshold = newThreshold
-            LogChange($"Inventory threshold updated to {newThreshold}")
-            LogSession("Inventory Threshold", $"Updated inventory threshold to {newThreshold}")
+            LogActivity($"Inventory threshold updated to {newThreshold}")
+            LogActivity("Inventory Threshold", $"Updated inventory threshold to {newThreshold}")
         End If
     End Sub
 
@@ -82,7 +82,7 @@ Partial Public Class Mz3w7R5D
         reportBuilder.AppendLine($"Generated: {DateTime.Now:MM/dd/yyyy HH:mm}")
         reportBuilder.AppendLine(GetFeedbackSummary())
         Dim reportText = reportBuilder.ToString()
-        LogSession("Feedback Report", "Generated workshop feedback report")
+        LogActivity("Feedback Report", "Generated workshop feedback report")
         Return reportText
     End Function
 
@@ -93,15 +93,15 @@ Partial Public Class Mz3w7R5D
             ' Every field is copied into the new Supplier, so a field added to Supplier must be
             ' copied here as well.
             materialSuppliers(pos) = New Supplier With {.SupplierID = materialSuppliers(pos).SupplierID, .Name = materialSuppliers(pos).Name, .ContactEmail = newEmail, .MaterialsProvided = materialSuppliers(pos).MaterialsProvided}
-            LogChange($"Updated contact for supplier {supplierID} to {newEmail}")
-            LogSession("Supplier Contact", $"Updated contact for {supplierID} to {newEmail}")
+            LogActivity($"Updated contact for supplier {supplierID} to {newEmail}")
+            LogActivity("Supplier Contact", $"Updated contact for {supplierID} to {newEmail}")
         End If
     End Sub
 
     ' Get the number of available workshop templates
     Private Function GetTemplateCount() As Integer
         Dim count = workshopTemplates.Count
-        LogSession("Template Count", $"Retrieved template count: {count}")
+        LogActivity("Template Count", $"Retrieved template count: {count}")
         Return count
     End Function
 
@@ -111,8 +111,8 @@ Partial Public Class Mz3w7R5D
         ' Ratings outside 1 to 5 are ignored without notice, as are unknown participant IDs.
         If pos >= 0 AndAlso newRating >= 1 AndAlso newRating <= 5 Then
             feedbackRecords(pos) = New ParticipantFeedback With {.ParticipantID = feedbackRecords(pos).ParticipantID, .Rating = newRating, .Comments = feedbackRecords(pos).Comments, .SubmissionDate = feedbackRecords(pos).SubmissionDate}
-            LogChange($"Updated rating for feedback {participantID} to {newRating}")
-            LogSession("Rating Update", $"Updated rating for {participantID} to {newRating}")
+            LogActivity($"Updated rating for feedback {participantID} to {newRating}")
+            LogActivity("Rating Update", $"Updated rating for {participantID} to {newRating}")
         End If
     End Sub
 
@@ -126,7 +126,7 @@ Partial Public Class Mz3w7R5D
             reportBuilder.AppendLine($" - {item.Key}: Current {item.Value}, Order 50")
         Next
         Dim reportText = reportBuilder.ToString()
-        LogSession("Reorder Report", "Generated inventory reorder report")
+        LogActivity("Reorder Report", "Generated inventory reorder report")
         Return reportText
     End Function
 
@@ -136,23 +136,23 @@ Partial Public Class Mz3w7R5D
         If pos >= 0 Then
             participantList(pos) = New Participant With {.ID = participantList(pos).ID, .Name = participantList(pos).Name, .Email = participantList(pos).Email, .RegisteredDate = newDate, .ThemePreference = participantList(pos).ThemePreference, .PaymentStatus = participantList(pos).PaymentStatus}
             RefreshParticipantDisplay()
-            LogChange($"Updated registration date for {identifier} to {newDate:MM/dd/yyyy}")
-            LogSession("Registration Update", $"Updated {identifier} registration to {newDate:MM/dd/yyyy}")
+            LogActivity($"Updated registration date for {identifier} to {newDate:MM/dd/yyyy}")
+            LogActivity("Registration Update", $"Updated {identifier} registration to {newDate:MM/dd/yyyy}")
         End If
     End Sub
 
     ' Get the number of scheduled workshops
     Private Function GetScheduleCount() As Integer
         Dim count = workshopSchedule.Count
-        LogSession("Schedule Count", $"Retrieved schedule count: {count}")
+        LogActivity("Schedule Count", $"Retrieved schedule count: {count}")
         Return count
     End Function
 
     ' Remove all material suppliers
     Private Sub ClearSuppliers()
         materialSuppliers.Clear()
-        LogChange("Suppliers cleared")
-        LogSession("Suppliers Clear", "Cleared all suppliers")
+        LogActivity("Suppliers cleared")
+        LogActivity("Suppliers Clear", "Cleared all suppliers")
     End Sub
 
     ' Create a text summary of participants
@@ -162,7 +162,7 @@ Partial Public Class Mz3w7R5D
         summaryBuilder.AppendLine($"Total: {participantList.Count}")
         summaryBuilder.AppendLine(GetParticipantBreakdown())
         Dim summaryText = summaryBuilder.ToString()
-        LogSession("Participant Summary", "Generated participant summary")
+        LogActivity("Participant Summary", "Generated participant summary")
         Return summaryText
     End Function
 
@@ -171,15 +171,15 @@ Partial Public Class Mz3w7R5D
         If workshopTemplates.ContainsKey(templateName) AndAlso minutes > 0 Then
             Dim current = workshopTemplates(templateName)
             workshopTemplates(templateName) = New WorkshopTemplate With {.TemplateName = current.TemplateName, .Materials = current.Materials, .ComplexityLevel = current.ComplexityLevel, .Instructions = current.Instructions, .EstimatedTimeMinutes = minutes}
-            LogChange($"Updated estimated time for {templateName} to {minutes} minutes")
-            LogSession("Time Update", $"Updated {templateName} estimated time to {minutes} minutes")
+            LogActivity($"Updated estimated time for {templateName} to {minutes} minutes")
+            LogActivity("Time Update", $"Updated {templateName} estimated time to {minutes} minutes")
         End If
     End Sub
 
     ' Get the number of inventory items
     Private Function GetInventoryCount() As Integer
         Dim count = inventory.Count
-        LogSession("Inventory Count", $"Retrieved inventory count: {count}")
+        LogActivity("Inventory Count", $"Retrieved inventory count: {count}")
         Return count
     End Function
 
@@ -188,8 +188,8 @@ Partial Public Class Mz3w7R5D
         Dim pos = feedbackRecords.FindIndex(Function(f) f.ParticipantID = participantID)
         If pos >= 0 Then
             feedbackRecords(pos) = New ParticipantFeedback With {.ParticipantID = feedbackRecords(pos).ParticipantID, .Rating = feedbackRecords(pos).Rating, .Comments = feedbackRecords(pos).Comments, .SubmissionDate = newDate}
-            LogChange($"Updated submission date for feedback {participantID} to {newDate:MM/dd/yyyy}")
-            LogSession("Submission Update", $"Updated submission date for {participantID} to {newDate:MM/dd/yyyy}")
+            LogActivity($"Updated submission date for feedback {participantID} to {newDate:MM/dd/yyyy}")
+            LogActivity("Submission Update", $"Updated submission date for {participantID} to {newDate:MM/dd/yyyy}")
         End If
     End Sub
 
@@ -202,7 +202,7 @@ Partial Public Class Mz3w7R5D
             summaryBuilder.AppendLine($" - {s.Name}: {s.MaterialsProvided.Count} materials")
         Next
         Dim summaryText = summaryBuilder.ToString()
-        LogSession("Supplier Summary", "Generated supplier summary")
+        LogActivity("Supplier Summary", "Generated supplier summary")
         Return summaryText
     End Function
 
@@ -215,8 +215,8 @@ Partial Public Class Mz3w7R5D
             inventory.Remove(oldName)
             inventory.Add(newName, count)
             UpdateInventoryDisplay()
-            LogChange($"Renamed inventory item {oldName} to {newName}")
-            LogSession("Inventory Rename", $"Renamed {oldName} to {newName}")
+            LogActivity($"Renamed inventory item {oldName} to {newName}")
+            LogActivity("Inventory Rename", $"Renamed {oldName} to {newName}")
         End If
     End Sub
 
@@ -229,7 +229,7 @@ Partial Public Class Mz3w7R5D
             summaryBuilder.AppendLine($" - {t.Key}: Complexity {t.Value.ComplexityLevel}")
         Next
         Dim summaryText = summaryBuilder.ToString()
-        LogSession("Template Summary", "Generated template summary")
+        LogActivity("Template Summary", "Generated template summary")
         Return summaryText
     End Function
 
@@ -238,8 +238,8 @@ Partial Public Class Mz3w7R5D
         Dim pos = feedbackRecords.FindIndex(Function(f) f.ParticipantID = participantID)
         If pos >= 0 Then
             feedbackRecords.RemoveAt(pos)
-            LogChange($"Removed feedback {participantID}")
-            LogSession("Feedback Removed", $"Removed feedback {participantID}")
+            LogActivity($"Removed feedback {participantID}")
+            LogActivity("Feedback Removed", $"Removed feedback {participantID}")
         End If
     End Sub
 
@@ -256,7 +256,7 @@ Partial Public Class Mz3w7R5D
         ' Each factor is weighted by its position plus one. For example, 10 of 20 participants, 4
         ' feedback entries and 3 scheduled workshops give 0.5*1 + 0.4*2 + 0.3*3 = 2.2.
         Dim score = factors.Select(Function(f, i) New With {.Value = f, .Index = i}).Sum(Function(x) x.Value * (x.Index + 1))
-        LogSession("Popularity Computed", $"Workshop popularity score: {score:F2}")
+        LogActivity("Popularity Computed", $"Workshop popularity score: {score:F2}")
         Return Math.Round(score, 2)
     End Function
 
@@ -269,15 +269,15 @@ Partial Public Class Mz3w7R5D
             ' An entry is kept only when every other entry is at least 2 hours away; the key
             ' comparison skips the entry itself. Both sides of a clash are dropped, so 09:00 and
             ' 10:30 both go while a 13:00 entry stays.
-            Dim hasConflict = workshopSchedule.All(Function(kv) kv.Key = current.Key OrElse Math.Abs((kv.Key - current.Key).TotalHours) >= 2)
-            If hasConflict Then optimized.Add(current.Key, current.Value)
+            Dim isConflictFree = workshopSchedule.All(Function(kv) kv.Key = current.Key OrElse Math.Abs((kv.Key - current.Key).TotalHours) >= 2)
+            If isConflictFree Then optimized.Add(current.Key, current.Value)
         Loop
         ' Clearing waits until the enumerator has finished, because changing a SortedList during
         ' enumeration throws.
         workshopSchedule.Clear()
         optimized.ToList().ForEach(Sub(x) workshopSchedule.Add(x.Key, x.Value))
-        LogChange("Schedule optimized for no conflicts")
-        LogSession("Schedule Optimized", "Removed conflicting workshop dates")
+        LogActivity("Schedule optimized for no conflicts")
+        LogActivity("Schedule Optimized", "Removed conflicting workshop dates")
     End Sub
 
     ' Predict future material demand based on templates
@@ -290,7 +290,7 @@ Partial Public Class Mz3w7R5D
             Dim estimate = CInt(workshopTemplates.Values.Where(Function(t) t.Materials.Contains(material)).Sum(Function(t) t.Materials.Count) * 1.2)
             forecast.Add(material, estimate)
         Next
-        LogSession("Demand Predicted", "Generated material demand forecast")
+        LogActivity("Demand Predicted", "Generated material demand forecast")
         Return forecast
     End Function
 
@@ -298,23 +298,23 @@ Partial Public Class Mz3w7R5D
     Private Sub UpdateDynamicPricing()
         Dim demand = CDbl(participantList.Count) / maxParticipants
         Dim adjustment = 0.15
-        LogChange("Dynamic pricing applied based on demand")
-        LogSession("Pricing Adjusted", "Updated prices with dynamic algorithm")
+        LogActivity("Dynamic pricing applied based on demand")
+        LogActivity("Pricing Adjusted", "Updated prices with dynamic algorithm")
     End Sub
 
     ' Automatically reorder inventory parts when they dip below the threshold
     Private Sub AutomateSupplierOrders()
         ' This uses the same strict "below threshold" test and fixed quantity of 50 as
         ' CreateReorderReport, so the two agree.
-        Dim tasks = inventory.Where(Function(kv) kv.Value < inventoryThreshold)
+        Dim lowStockItems = inventory.Where(Function(kv) kv.Value < inventoryThreshold)
         ' LogParts runs concurrently on pool threads, so it must tolerate parallel calls.
         ' Parallel.ForEach returns only after every item is done, so the save below sees all
         ' orders.
-        Parallel.ForEach(tasks, Sub(task)
-                                    LogParts(task.Key, 50)
+        Parallel.ForEach(lowStockItems, Sub(item)
+                                    LogParts(item.Key, 50)
                                 End Sub)
         UpdateInventoryDisplay()
-        LogChange("Automated supplier orders completed")
+        LogActivity("Automated supplier orders completed")
     End Sub
 
     ' Show workshop popularity by how many are held each month
@@ -332,7 +332,7 @@ Partial Public Class Mz3w7R5D
             builder.AppendLine($"{item.Key}: {New String("*"c, item.Value)} ({item.Value})")
         Next
         Dim heatmap = builder.ToString()
-        LogSession("Heatmap Generated", "Created workshop activity heatmap")
+        LogActivity("Heatmap Generated", "Created workshop activity heatmap")
         Return heatmap
     End Function
 
@@ -342,9 +342,9 @@ Partial Public Class Mz3w7R5D
         ' Integer division drops the remainder. For example, 10 participants over 3 themes gives
         ' 3, so a theme with 6 has 3 moved. The zero check avoids dividing by zero when nobody is
         ' registered.
-        Dim avgTheme = If(themeCounts.Count = 0, 0, participantList.Count \ themeCounts.Count)
-        For Each theme In themeCounts.Where(Function(kv) kv.Value > avgTheme)
-            Dim toMove = participantList.Where(Function(p) p.ThemePreference = theme.Key).Take(theme.Value - avgTheme).ToList()
+        Dim averagePerTheme = If(themeCounts.Count = 0, 0, participantList.Count \ themeCounts.Count)
+        For Each theme In themeCounts.Where(Function(kv) kv.Value > averagePerTheme)
+            Dim toMove = participantList.Where(Function(p) p.ThemePreference = theme.Key).Take(theme.Value - averagePerTheme).ToList()
             For Each participant In toMove
                 ' The target is picked at random from GetAvailableThemes() minus the current
                 ' theme. First() throws when nothing else remains.
@@ -352,8 +352,8 @@ Partial Public Class Mz3w7R5D
                 UpdateParticipantTheme(participant.ID, targetTheme)
             Next
         Next
-        LogChange("Workshop themes balanced")
-        LogSession("Theme Balanced", "Redistributed participants for theme balance")
+        LogActivity("Workshop themes balanced")
+        LogActivity("Theme Balanced", "Redistributed participants for theme balance")
     End Sub
 
     ' Calculate workshop efficiency based on multiple metrics
@@ -367,22 +367,22 @@ Partial Public Class Mz3w7R5D
         ' average stock of 30 against a threshold of 20 = 1.5, and an average rating of 4 gives
         ' 0.8, for 101.67.
         Dim avgMetric = metrics.Values.Average() * 100
-        LogSession("Efficiency Calculated", $"Workshop efficiency: {avgMetric:F2}%")
+        LogActivity("Efficiency Calculated", $"Workshop efficiency: {avgMetric:F2}%")
         Return Math.Round(avgMetric, 2)
     End Function
 
     ' Record automatic feedback for participants who have not submitted any
     Private Sub StreamlineFeedbackCollection()
-        Dim unregistered = participantList.Where(Function(p) Not feedbackRecords.Any(Function(f) f.ParticipantID = p.ID))
-        For Each participant In unregistered
+        Dim participantsWithoutFeedback = participantList.Where(Function(p) Not feedbackRecords.Any(Function(f) f.ParticipantID = p.ID))
+        For Each participant In participantsWithoutFeedback
             ' Rnd() lies in [0, 1), so the floor of it times 5 is 0 to 4, and adding 1 keeps the
             ' rating within the 1 to 5 range.
             Dim autoRating = CInt(Math.Floor(Rnd() * 5)) + 1
             Dim autoComments = $"Auto-generated feedback for {participant.Name}"
             RecordParticipantFeedback(participant.ID, autoRating, autoComments)
         Next
-        LogChange("Streamlined feedback collection completed")
-        LogSession("Feedback Streamlined", "Automated feedback for unregistered participants")
+        LogActivity("Streamlined feedback collection completed")
+        LogActivity("Feedback Streamlined", "Automated feedback for unregistered participants")
     End Sub
 
     ' Predict future workshop attendance from logged workshop activity
@@ -394,7 +394,7 @@ Partial Public Class Mz3w7R5D
         ' For example, a baseline of 8 with popularity 2.2 gives 8 * 1.22 = 9.76, truncated by
         ' CInt to 10, then capped at maxParticipants.
         Dim prediction = CInt(baseline * (1 + ComputeWorkshopPopularity() * 0.1))
-        LogSession("Attendance Forecast", $"Predicted attendance: {prediction}")
+        LogActivity("Attendance Forecast", $"Predicted attendance: {prediction}")
         Return Math.Min(prediction, maxParticipants)
     End Function
 

@@ -2,20 +2,20 @@ Imports System.Text
 
 Partial Public Class Mz3w7R5D
 
-    Private Sub m1HCb4a7()
+    Private Sub RecommendTemplatesByPreference()
         Dim guestCounts = participantList.GroupBy(Function(p) p.ThemePreference).ToDictionary(Function(g) g.Key, Function(g) g.Count())
         ' A template qualifies when any of its themes contains any category name, ignoring case.
         ' Larger capacity is listed first.
         Dim recommendedTemplates = workshopTemplates.
-            Where(Function(t) t.Value.Themes.Any(Function(te) guestCounts.Any(Function(g) te.IndexOf(g.Key, StringComparison.OrdinalIgnoreCase) >= 0))).
+            Where(Function(t) t.Value.Themes.Any(Function(theme) guestCounts.Any(Function(g) theme.IndexOf(g.Key, StringComparison.OrdinalIgnoreCase) >= 0))).
             OrderByDescending(Function(t) t.Value.MaxParticipants)
         templateSelector.Items.Clear()
         recommendedTemplates.ToList().ForEach(Sub(t) templateSelector.Items.Add(t.Key))
-        Es75TwJc("Template recommendations enhanced")
-        s8RSx62N("Template Enhanced", "Updated template recommendations based on preferences")
+        DisplayNotification("Template recommendations enhanced")
+        LogActivity("Template Enhanced", "Updated template recommendations based on preferences")
     End Sub
 
-    Private Function f6L9RbDq() As String
+    Private Function GenerateCostBenefitAnalysis() As String
         Dim analysis As New StringBuilder()
         analysis.AppendLine("Cost-Benefit Analysis")
         Dim revenue As Decimal = CalculateWorkshopRevenue()
@@ -27,11 +27,11 @@ Partial Public Class Mz3w7R5D
         analysis.AppendLine($"Net Profit: ${revenue - cost:F2}")
         analysis.AppendLine($"Efficiency: {CalculateWorkshopEfficiency():F2}%")
         Dim result = analysis.ToString()
-        s8RSx62N("Cost-Benefit", "Generated cost-benefit analysis")
+        LogActivity("Cost-Benefit", "Generated cost-benefit analysis")
         Return result
     End Function
 
-    Private Sub Ao09RxMd()
+    Private Sub AutomateInventoryReplenishment()
         ' The low materials are listed first, since the tasks change the inventory. Select is lazy,
         ' so no task starts until ToArray enumerates it in the next line. Each
         ' lambda captures its own kvp, so each task restocks a distinct material.
@@ -39,11 +39,11 @@ Partial Public Class Mz3w7R5D
         ' This blocks until every task finishes. An empty array returns at once, and a failing
         ' task surfaces as an AggregateException here.
         Task.WaitAll(tasks.ToArray())
-        So4r7T5R()
-        Es75TwJc("Inventory replenishment automated")
+        UpdateInventoryDisplay()
+        DisplayNotification("Inventory replenishment automated")
     End Sub
 
-    Private Function Kt1k3NDe() As String
+    Private Function GenerateRiskAssessment() As String
         ' Each value is a fixed risk level picked by a single condition. With a maximum of 50,
         ' overcapacity means more than 45 participants.
         Dim risks As New Dictionary(Of String, Double) From {
@@ -59,21 +59,21 @@ Partial Public Class Mz3w7R5D
         ' This is an unweighted mean, so 0.1, 0.2 and 0.1 print as 13%.
         details.AppendLine($"Overall Risk: {risks.Values.Average():P0}")
         Dim result = details.ToString()
-        s8RSx62N("Risk Assessed", "Generated risk assessment")
+        LogActivity("Risk Assessed", "Generated risk assessment")
         Return result
     End Function
 
-    Private Sub d4LKy8s9()
+    Private Sub RewardTopParticipants()
         ' The sort is stable, so tied scores keep list order. Take returns fewer than three when
         ' the list is shorter.
         Dim participantRewards = participantList.Select(Function(p) New With {.Participant = p, .Score = CalculateEngagementScore(p)}).OrderByDescending(Function(p) p.Score)
         Dim topParticipants = participantRewards.Take(3).ToList()
         topParticipants.ForEach(Sub(p) SetParticipantStatus(p.Participant.ID, "VIP Notified"))
-        Es75TwJc("Gamification implemented for top participants")
-        s8RSx62N("Gamification", $"Rewarded top {topParticipants.Count} participants")
+        DisplayNotification("Gamification implemented for top participants")
+        LogActivity("Gamification", $"Rewarded top {topParticipants.Count} participants")
     End Sub
 
-    Private Function j8YAc9f3() As String
+    Private Function SimulateWorkshopOutcome() As String
         Dim rnd As New Random()
         Dim simulatedAttendance = PredictFutureAttendance()
         ' Next(3, 6) yields 3 to 5, since the upper bound is exclusive. Average throws on an empty
@@ -85,22 +85,22 @@ Partial Public Class Mz3w7R5D
         simulation.AppendLine($"Expected Feedback: {simulatedFeedback:F2}/5")
         simulation.AppendLine($"Revenue Forecast: ${simulatedAttendance * basePrice:F2}")
         Dim result = simulation.ToString()
-        s8RSx62N("Outcome Simulated", "Generated workshop outcome simulation")
+        LogActivity("Outcome Simulated", "Generated workshop outcome simulation")
         Return result
     End Function
 
-    Private Sub Qe92Ccr1()
+    Private Sub SegmentParticipantsByPayment()
         Dim categorized = participantList.GroupBy(Function(p) p.Status).ToDictionary(Function(g) g.Key, Function(g) g.ToList())
         Dim paidParticipants As List(Of Participant) = Nothing
         ' Only the exact, case-sensitive status "Paid" is promoted.
         If categorized.TryGetValue("Paid", paidParticipants) Then
             paidParticipants.ForEach(Sub(p) p.Status = "VIP Notified")
         End If
-        Es75TwJc("Participants segmented and prioritized")
-        s8RSx62N("Segmentation", "Segmented participants by payment status")
+        DisplayNotification("Participants segmented and prioritized")
+        LogActivity("Segmentation", "Segmented participants by payment status")
     End Sub
 
-    Private Function Ee19Jas0() As String
+    Private Function GeneratePerformanceRatioReport() As String
         Dim metrics As New StringBuilder()
         metrics.AppendLine("Workshop Performance Metrics")
         ' Each value is a lambda, so the ratio is computed only when the loop below invokes it.
@@ -114,11 +114,11 @@ Partial Public Class Mz3w7R5D
             metrics.AppendLine($"{metric.Key}: {metric.Value.Invoke():P2}")
         Next
         Dim result = metrics.ToString()
-        s8RSx62N("Metrics Generated", "Generated performance metrics")
+        LogActivity("Metrics Generated", "Generated performance metrics")
         Return result
     End Function
 
-    Private Sub Wd0o3C5G()
+    Private Sub EnhanceUiAccessibility()
         Dim controls As Object() = {participantGrid, inventoryListBox, themeComboBox, feedbackTextBox, materialOrderButton, templateSelector, logDisplay}
         Dim controlList = controls.ToList()
         controlList.ForEach(Sub(c)
@@ -126,11 +126,11 @@ Partial Public Class Mz3w7R5D
                                 c.AccessibleName = $"{c.GetType().Name} Interface"
                                 c.AccessibleDescription = $"Primary interface element for workshop system"
                             End Sub)
-        Es75TwJc("UI accessibility enhanced")
-        s8RSx62N("UI Enhanced", "Improved UI for better accessibility")
+        DisplayNotification("UI accessibility enhanced")
+        LogActivity("UI Enhanced", "Improved UI for better accessibility")
     End Sub
 
-    Private Function r3X5JqFp() As Dictionary(Of String, Integer)
+    Private Function CalculateMaterialAllocation() As Dictionary(Of String, Integer)
         Dim allocation As New Dictionary(Of String, Integer)
         Dim participantCount = participantList.Count
         For Each mat In inventory.Keys
@@ -138,11 +138,11 @@ Partial Public Class Mz3w7R5D
             ' down. With 25 participants and a threshold of 10 this gives 12.
             allocation.Add(mat, Math.Max(inventoryThreshold, participantCount \ 2))
         Next
-        s8RSx62N("Allocation Optimized", "Optimized material allocation")
+        LogActivity("Allocation Optimized", "Optimized material allocation")
         Return allocation
     End Function
 
-    Private Sub t2S5YcMm()
+    Private Sub GenerateCustomWorkshopPlan()
         Dim plan As New StringBuilder()
         plan.AppendLine("Custom Workshop Plan")
         plan.AppendLine($"Theme: {workshopTheme}")
@@ -152,11 +152,11 @@ Partial Public Class Mz3w7R5D
                                                                                                      plan.AppendLine($" Max Participants: {t.Value.MaxParticipants}")
                                                                                                      plan.AppendLine($" Typical Duration: {t.Value.EstimatedTimeMinutes}")
                                                                                                  End Sub)
-        Es75TwJc("Custom workshop plan generated")
-        s8RSx62N("Plan Generated", plan.ToString())
+        DisplayNotification("Custom workshop plan generated")
+        LogActivity("Plan Generated", plan.ToString())
     End Sub
 
-    Private Function Jy6w9Q7Z() As String
+    Private Function GenerateSupplierReliabilityReport() As String
         Dim supplierStats = materialSuppliers.Select(Function(s) New With {.Supplier = s, .Score = s.Reliability})
         Dim report As New StringBuilder()
         report.AppendLine("Supplier Reliability Assessment")
@@ -164,18 +164,18 @@ Partial Public Class Mz3w7R5D
             report.AppendLine($"{stat.Supplier.Name}: {stat.Score:P2}")
         Next
         Dim result = report.ToString()
-        s8RSx62N("Reliability Assessed", "Generated supplier reliability report")
+        LogActivity("Reliability Assessed", "Generated supplier reliability report")
         Return result
     End Function
 
-    Private Sub k7YGc31R()
+    Private Sub WeightFeedbackByRecency()
         ' Each weight is reassigned from the date alone, so repeated calls never compound.
         feedbackRecords.ForEach(Sub(f) f.Weight = If(f.SubmissionDate <= Date.Today.AddDays(-30), 0.5, 1.0))
-        Es75TwJc("Feedback weighted by recency")
-        s8RSx62N("Feedback Weighted", "Applied weighting to feedback based on recency")
+        DisplayNotification("Feedback weighted by recency")
+        LogActivity("Feedback Weighted", "Applied weighting to feedback based on recency")
     End Sub
 
-    Private Function y6JKi93Z() As String
+    Private Function GenerateEngagementTrendAnalysis() As String
         Dim trends = sessionLogs.GroupBy(Function(l) l.SessionDate.Date).
             Select(Function(g) New With {.Date = g.Key, .ActivityCount = g.Count()}).
             OrderBy(Function(d) d.Date)
@@ -184,11 +184,11 @@ Partial Public Class Mz3w7R5D
         ' The "/" in the format is replaced by the current culture's date separator.
         trends.ToList().ForEach(Sub(t) report.AppendLine($"{t.Date:MM/dd/yyyy}: {t.ActivityCount} activities"))
         Dim result = report.ToString()
-        s8RSx62N("Trend Generated", "Generated engagement trend analysis")
+        LogActivity("Trend Generated", "Generated engagement trend analysis")
         Return result
     End Function
 
-    Private Sub i8C5TpMf()
+    Private Sub PrioritizeMaterialOrders()
         ' Keys are stock counts in ascending order, so the lowest-stocked material is handled
         ' first. Equal counts never compare as equal, so materials with the same stock all stay.
         Dim prioritizedOrders As New SortedList(Of Integer, String)(
@@ -203,12 +203,12 @@ Partial Public Class Mz3w7R5D
             ' or none does.
             If materialSuppliers.FirstOrDefault(Function(s) s.Available).SupplierID IsNot Nothing Then inventory(order.Value) += 50
         Next
-        So4r7T5R()
-        Es75TwJc("Material orders prioritized")
-        s8RSx62N("Orders Prioritized", "Prioritized material orders by urgency")
+        UpdateInventoryDisplay()
+        DisplayNotification("Material orders prioritized")
+        LogActivity("Orders Prioritized", "Prioritized material orders by urgency")
     End Sub
 
-    Private Function o0EKe71J() As String
+    Private Function SimulateInventoryStressTest() As String
         Dim stress = New StringBuilder()
         stress.AppendLine("Inventory Stress Test")
         ' The loop works on a copy, so live inventory is never changed. Ten cycles of 8 take 80 in
@@ -221,17 +221,17 @@ Partial Public Class Mz3w7R5D
             stress.AppendLine($"Cycle {cycle}: {String.Join(", ", original.Select(Function(kvp) $"{kvp.Key}:{kvp.Value}"))}")
         Next
         Dim result = stress.ToString()
-        s8RSx62N("Stress Test", "Simulated inventory stress test")
+        LogActivity("Stress Test", "Simulated inventory stress test")
         Return result
     End Function
 
-    Private Sub Sr86CjTd()
+    Private Sub AdjustCapacityByPopularity()
         ' The factor is 1 + 0.2 times the result of ComputeWorkshopPopularity. A result of 1 turns 50 into 60. CInt
         ' rounds halves to even, and the next line caps the value at twice the current capacity.
         Dim adjustedCapacity As Integer = CInt(maxParticipants * (1 + ComputeWorkshopPopularity() * 0.2))
         UpdateMaxParticipants(Math.Min(adjustedCapacity, maxParticipants * 2))
-        Es75TwJc($"Dynamic capacity adjusted to {maxParticipants}")
-        s8RSx62N("Capacity Adjusted", $"Updated capacity to {maxParticipants}")
+        DisplayNotification($"Dynamic capacity adjusted to {maxParticipants}")
+        LogActivity("Capacity Adjusted", $"Updated capacity to {maxParticipants}")
     End Sub
 
 End Class

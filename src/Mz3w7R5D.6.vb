@@ -10,18 +10,18 @@ Partial Public Class Mz3w7R5D
 		' A material shared by several templates is counted once.
 		report.AppendLine($"Unique Materials: {workshopTemplates.Values.SelectMany(Function(t) t.Materials).Distinct().Count()}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Diversity Reported", "Generated material diversity report")
+		LogActivity("Diversity Reported", "Generated material diversity report")
 		Return result
 	End Function
 
 	' Adapt workshop scheduling
 	Private Sub AdaptWorkshopScheduling()
-		' Range(1, 3) yields 1, 2 and 3, so d0AQs28 runs three times. The query only runs when
+		' Range(1, 3) yields 1, 2 and 3, so GetAdaptiveSlotDate runs three times. The query only runs when
 		' ToList enumerates it.
-		Dim adaptedDates As IEnumerable(Of DateTime) = Enumerable.Range(1, 3).Select(Function(i) d0AQs28(i))
+		Dim adaptedDates As IEnumerable(Of DateTime) = Enumerable.Range(1, 3).Select(Function(i) GetAdaptiveSlotDate(i))
 		adaptedDates.ToList().ForEach(Sub(dt) SetAdaptiveSlot(dt))
-		Es75TwJc("Adaptive scheduling implemented")
-		s8RSx62N("Scheduling Adapted", "Applied adaptive scheduling")
+		DisplayNotification("Adaptive scheduling implemented")
+		LogActivity("Scheduling Adapted", "Applied adaptive scheduling")
 	End Sub
 
 	' Generate participant impact report
@@ -31,7 +31,7 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine($"Total Participants: {participantList.Count}")
 		report.AppendLine($"Feedback Contributors: {feedbackRecords.Count}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Impact Reported", "Generated participant impact report")
+		LogActivity("Impact Reported", "Generated participant impact report")
 		Return result
 	End Function
 
@@ -43,8 +43,8 @@ Partial Public Class Mz3w7R5D
 		' RowTemplate applies to rows added after this point. Rows already in the grid keep their
 		' height.
 		participantGrid.RowTemplate.Height = If(rowMode = "Compact", 20, 30)
-		Es75TwJc("Smart UI implemented")
-		s8RSx62N("UI Smart", "Applied smart UI adjustments")
+		DisplayNotification("Smart UI implemented")
+		LogActivity("UI Smart", "Applied smart UI adjustments")
 	End Sub
 
 	' Generate workshop satisfaction report
@@ -55,7 +55,7 @@ Partial Public Class Mz3w7R5D
 		' 5 print as 4.67/5.
 		report.AppendLine($"Average Feedback: {If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating), 0):F2}/5")
 		Dim result As String = report.ToString()
-		s8RSx62N("Satisfaction Reported", "Generated workshop satisfaction report")
+		LogActivity("Satisfaction Reported", "Generated workshop satisfaction report")
 		Return result
 	End Function
 
@@ -66,8 +66,8 @@ Partial Public Class Mz3w7R5D
 		Dim processedRatings As IEnumerable(Of ParticipantFeedback) = feedbackRecords.GroupBy(Function(f) f.WorkshopId).Select(Function(g) g.First()).ToList()
 		feedbackRecords.Clear()
 		processedRatings.ToList().ForEach(Sub(f) AddFeedbackRecord(f))
-		Es75TwJc("Feedback processing optimized")
-		s8RSx62N("Feedback Processed", "Optimized feedback processing")
+		DisplayNotification("Feedback processing optimized")
+		LogActivity("Feedback Processed", "Optimized feedback processing")
 	End Sub
 
 	' Implement dynamic inventory
@@ -82,20 +82,20 @@ Partial Public Class Mz3w7R5D
 					inventory(item) += Math.Max(1, inventoryThreshold - inventory(item))
 				End If
 			End Sub)
-		So4r7T5R()
-		Es75TwJc("Dynamic inventory implemented")
-		s8RSx62N("Inventory Dynamic", "Applied dynamic inventory adjustments")
+		UpdateInventoryDisplay()
+		DisplayNotification("Dynamic inventory implemented")
+		LogActivity("Inventory Dynamic", "Applied dynamic inventory adjustments")
 	End Sub
 
 	' Enhance supplier engagement
 	Private Sub EnhanceSupplierEngagement()
-		Dim tasks As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) t9W1Cjc(supplier))
+		Dim tasks As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) EngageSupplierAsync(supplier))
 		' WaitAll blocks the caller until every task ends. It returns at once for an empty array,
 		' and rethrows task failures as an AggregateException. The other WaitAll calls in this
 		' class behave the same way.
 		Task.WaitAll(tasks.ToArray())
-		Es75TwJc("Supplier engagement optimized")
-		s8RSx62N("Engagement Optimized", "Enhanced supplier engagement")
+		DisplayNotification("Supplier engagement optimized")
+		LogActivity("Engagement Optimized", "Enhanced supplier engagement")
 	End Sub
 
 	' Generate workshop accessibility report
@@ -106,7 +106,7 @@ Partial Public Class Mz3w7R5D
 		' 75.00%. A maxParticipants of 0 prints infinity or NaN instead of throwing.
 		report.AppendLine($"Participant Capacity: {(CDbl(participantList.Count) / maxParticipants):P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Accessibility Reported", "Generated workshop accessibility report")
+		LogActivity("Accessibility Reported", "Generated workshop accessibility report")
 		Return result
 	End Function
 
@@ -119,16 +119,16 @@ Partial Public Class Mz3w7R5D
 		workshopTemplates.Clear()
 		templatesToKeep.ToList().ForEach(AddressOf AddWorkshopTemplate)
 		LoadThemeSpecificTemplates()
-		Es75TwJc("Smart templates implemented")
-		s8RSx62N("Templates Smart", "Applied smart template selection")
+		DisplayNotification("Smart templates implemented")
+		LogActivity("Templates Smart", "Applied smart template selection")
 	End Sub
 
 	' Optimize participant interactions
 	Private Sub OptimizeParticipantInteractions()
-		Dim tasks As IEnumerable(Of Task) = participantList.Select(Function(p) f2XNw1q(p))
+		Dim tasks As IEnumerable(Of Task) = participantList.Select(Function(p) BoostInteractionAsync(p))
 		Task.WaitAll(tasks.ToArray())
-		Es75TwJc("Participant interaction optimized")
-		s8RSx62N("Interaction Optimized", "Enhanced participant interactions")
+		DisplayNotification("Participant interaction optimized")
+		LogActivity("Interaction Optimized", "Enhanced participant interactions")
 	End Sub
 
 	' Generate workshop adaptability report
@@ -136,9 +136,9 @@ Partial Public Class Mz3w7R5D
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Workshop Adaptability Report")
 		report.AppendLine($"Template Flexibility: {workshopTemplates.Count}")
-		report.AppendLine($"Theme Adaptability: {o9KRk3g7().Count}")
+		report.AppendLine($"Theme Adaptability: {GetAvailableThemes().Count}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Adaptability Reported", "Generated workshop adaptability report")
+		LogActivity("Adaptability Reported", "Generated workshop adaptability report")
 		Return result
 	End Function
 
@@ -148,18 +148,18 @@ Partial Public Class Mz3w7R5D
 		Sub(f)
 			BoostParticipant(f)
 		End Sub)
-		Es75TwJc("Feedback enhancement implemented")
-		s8RSx62N("Feedback Enhanced", "Enhanced low-rated feedback")
+		DisplayNotification("Feedback enhancement implemented")
+		LogActivity("Feedback Enhanced", "Enhanced low-rated feedback")
 	End Sub
 
 	' Optimize schedule management
 	Private Sub OptimizeScheduleManagement()
 		' Only keys earlier than the local DateTime.Now are passed on. A key equal to the current
 		' instant is kept.
-		Dim tasks As IEnumerable(Of Task) = workshopSchedule.Keys.Where(Function(dt) dt < DateTime.Now).ToList().Select(Function(dt) Kg61Lqj(dt))
+		Dim tasks As IEnumerable(Of Task) = workshopSchedule.Keys.Where(Function(dt) dt < DateTime.Now).ToList().Select(Function(dt) CancelWorkshopAsync(dt))
 		Task.WaitAll(tasks.ToArray())
-		Es75TwJc("Schedule management optimized")
-		s8RSx62N("Schedule Optimized", "Cleaned up past schedules")
+		DisplayNotification("Schedule management optimized")
+		LogActivity("Schedule Optimized", "Cleaned up past schedules")
 	End Sub
 
 	' Generate participant resilience report
@@ -170,7 +170,7 @@ Partial Public Class Mz3w7R5D
 		' 100%, for example 12 records over 8 participants gives 150.00%.
 		report.AppendLine($"Feedback Consistency: {(CDbl(feedbackRecords.Count) / Math.Max(1, participantList.Count)):P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Resilience Reported", "Generated participant resilience report")
+		LogActivity("Resilience Reported", "Generated participant resilience report")
 		Return result
 	End Function
 
@@ -178,24 +178,24 @@ Partial Public Class Mz3w7R5D
 	Private Sub ImplementSmartPricing()
 		Dim tierRates As New Dictionary(Of String, Func(Of Double, Decimal)) From {
 		{"Standard", AddressOf ApplyGrowthFactor},
-		{"Premium", AddressOf Bb98Dyg}
+		{"Premium", AddressOf CalculatePremiumRate}
 	}
 		' Builds a new dictionary and then swaps the reference, so pricingTiers is never changed
 		' while it is being enumerated. Any tier key other than "Standard" or "Premium" throws
 		' KeyNotFoundException from tierRates.
 		pricingTiers = pricingTiers.ToDictionary(Function(kvp) kvp.Key, Function(kvp) tierRates(kvp.Key)(kvp.Value))
-		Es75TwJc("Smart pricing implemented")
-		s8RSx62N("Pricing Smart", "Applied smart pricing rules")
+		DisplayNotification("Smart pricing implemented")
+		LogActivity("Pricing Smart", "Applied smart pricing rules")
 	End Sub
 
 	' Implement dynamic engagement
 	Private Sub ImplementDynamicEngagement()
 		participantList.ToList().ForEach(
 			Sub(item)
-				AssignRandomOption(item)
+				AssignRandomTheme(item)
 			End Sub)
-		Es75TwJc("Dynamic engagement implemented")
-		s8RSx62N("Engagement Dynamic", "Applied dynamic engagement rules")
+		DisplayNotification("Dynamic engagement implemented")
+		LogActivity("Engagement Dynamic", "Applied dynamic engagement rules")
 	End Sub
 
 	' Generate material performance report
@@ -204,7 +204,7 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Material Performance Report")
 		report.AppendLine($"Usage Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Performance Reported", "Generated material performance report")
+		LogActivity("Performance Reported", "Generated material performance report")
 		Return result
 	End Function
 
@@ -214,7 +214,7 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Supplier Performance Metrics")
 		report.AppendLine($"Material Diversity: {If(materialSuppliers.Count > 0, materialSuppliers.Average(Function(s) s.SuppliedMaterialCount()), 0):F2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated supplier performance metrics")
+		LogActivity("Metrics Reported", "Generated supplier performance metrics")
 		Return result
 	End Function
 
@@ -224,16 +224,16 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Workshop Sustainability Metrics")
 		report.AppendLine($"Material Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated workshop sustainability metrics")
+		LogActivity("Metrics Reported", "Generated workshop sustainability metrics")
 		Return result
 	End Function
 
 	' Implement dynamic participant engagement
 	Private Sub ImplementDynamicParticipantEngagement()
-		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) IsInactiveParticipant(p)).Select(Function(p) g8E7Ctm(p))
+		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) IsInactiveParticipant(p)).Select(Function(p) SendManagementFeedbackAsync(p))
 		Task.WaitAll(tasks.ToArray())
-		Es75TwJc("Dynamic participant engagement implemented")
-		s8RSx62N("Engagement Dynamic", "Applied dynamic participant engagement")
+		DisplayNotification("Dynamic participant engagement implemented")
+		LogActivity("Engagement Dynamic", "Applied dynamic participant engagement")
 	End Sub
 
 	' Generate material sustainability metrics
@@ -242,7 +242,7 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Material Sustainability Metrics")
 		report.AppendLine($"Usage Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated material sustainability metrics")
+		LogActivity("Metrics Reported", "Generated material sustainability metrics")
 		Return result
 	End Function
 
@@ -250,10 +250,10 @@ Partial Public Class Mz3w7R5D
 	Private Sub OptimizeFeedbackEngagement()
 		' The \ operator is integer division. With 7 records the cutoff is 3, so only participants
 		' with 0 to 2 entries qualify. With 0 or 1 records the cutoff is 0 and nobody qualifies.
-		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) feedbackRecords.Where(Function(f) f.ParticipantID = p.ID).Count() < feedbackRecords.Count \ 2).Select(Function(p) Fj3g7J6(p))
+		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) feedbackRecords.Where(Function(f) f.ParticipantID = p.ID).Count() < feedbackRecords.Count \ 2).Select(Function(p) NurtureParticipantAsync(p))
 		Task.WaitAll(tasks.ToArray())
-		Es75TwJc("Feedback engagement optimized")
-		s8RSx62N("Engagement Optimized", "Optimized feedback engagement")
+		DisplayNotification("Feedback engagement optimized")
+		LogActivity("Engagement Optimized", "Optimized feedback engagement")
 	End Sub
 
 	' Generate supplier sustainability metrics
@@ -262,7 +262,7 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Supplier Sustainability Metrics")
 		report.AppendLine($"Material Coverage: {materialSuppliers.Sum(Function(s) s.SuppliedMaterialCount())}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated supplier sustainability metrics")
+		LogActivity("Metrics Reported", "Generated supplier sustainability metrics")
 		Return result
 	End Function
 
@@ -275,8 +275,8 @@ Partial Public Class Mz3w7R5D
 		Sub(p)
 			ActivateParticipant(p)
 		End Sub)
-		Es75TwJc("Smart participant management implemented")
-		s8RSx62N("Management Smart", "Applied smart participant management")
+		DisplayNotification("Smart participant management implemented")
+		LogActivity("Management Smart", "Applied smart participant management")
 	End Sub
 
 	' Generate participant sustainability metrics
@@ -284,16 +284,16 @@ Partial Public Class Mz3w7R5D
 		Dim report As New System.Text.StringBuilder()
 		report.AppendLine("Participant Sustainability Metrics")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated participant sustainability metrics")
+		LogActivity("Metrics Reported", "Generated participant sustainability metrics")
 		Return result
 	End Function
 
 	' Optimize supplier sustainability
 	Private Sub OptimizeSupplierSustainability()
-		Dim obj As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) SuppliersDiscuss(supplier))
-		Task.WaitAll(obj.ToArray())
-		Es75TwJc("Supplier sustainability optimized")
-		s8RSx62N("Sustainability Optimized", "Optimized supplier sustainability")
+		Dim tasks As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) SuppliersDiscuss(supplier))
+		Task.WaitAll(tasks.ToArray())
+		DisplayNotification("Supplier sustainability optimized")
+		LogActivity("Sustainability Optimized", "Optimized supplier sustainability")
 	End Sub
 
 	' Generate workshop performance metrics
@@ -306,16 +306,16 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine($"Popularity: {ComputeWorkshopPopularity():F2}")
 		report.AppendLine($"Satisfaction: {If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating), 0):F2}/5")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated workshop performance metrics")
+		LogActivity("Metrics Reported", "Generated workshop performance metrics")
 		Return result
 	End Function
 
 	' Optimize supplier engagement dynamically
 	Private Sub ImplementDynamicSupplierEngagement()
-		Dim obj As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) t9W1Cjc(supplier))
-		Task.WaitAll(obj.ToArray())
-		Es75TwJc("Dynamic supplier engagement implemented")
-		s8RSx62N("Engagement Dynamic", "Applied dynamic supplier engagement")
+		Dim tasks As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) EngageSupplierAsync(supplier))
+		Task.WaitAll(tasks.ToArray())
+		DisplayNotification("Dynamic supplier engagement implemented")
+		LogActivity("Engagement Dynamic", "Applied dynamic supplier engagement")
 	End Sub
 
 	' Generate material performance metrics
@@ -324,17 +324,17 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Material Performance Metrics")
 		report.AppendLine($"Usage Efficiency: {If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold:P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated material performance metrics")
+		LogActivity("Metrics Reported", "Generated material performance metrics")
 		Return result
 	End Function
 
 	' Enhance participant sustainability
 	Private Sub OptimizeParticipantSustainability()
 		' Participants with zero or negative satisfaction are skipped.
-		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) p.GetSatisfaction() > 0).Select(Function(p) k8HCm7b(p))
+		Dim tasks As IEnumerable(Of Task) = participantList.Where(Function(p) p.GetSatisfaction() > 0).Select(Function(p) NotifyParticipantAsync(p))
 		Task.WaitAll(tasks.ToArray())
-		Es75TwJc("Participant sustainability optimized")
-		s8RSx62N("Sustainability Optimized", "Optimized participant sustainability")
+		DisplayNotification("Participant sustainability optimized")
+		LogActivity("Sustainability Optimized", "Optimized participant sustainability")
 	End Sub
 
 	' Generate supplier performance report
@@ -343,15 +343,15 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine("Supplier Performance Report")
 		report.AppendLine($"Material Diversity: {If(materialSuppliers.Count > 0, materialSuppliers.Average(Function(s) s.SuppliedMaterialCount()), 0):F2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Report Generated", "Generated supplier performance report")
+		LogActivity("Report Generated", "Generated supplier performance report")
 		Return result
 	End Function
 
 	' Implement smart supplier management
 	Private Sub ImplementSmartSupplierManagement()
 		Dim inactiveSuppliers As List(Of Supplier) = materialSuppliers.Where(Function(s) s.SuppliedMaterialCount() = 0).ToList()
-		Es75TwJc("Smart supplier management implemented")
-		s8RSx62N("Management Smart", "Applied smart supplier management")
+		DisplayNotification("Smart supplier management implemented")
+		LogActivity("Management Smart", "Applied smart supplier management")
 	End Sub
 
 	' Generate participant performance metrics
@@ -363,7 +363,7 @@ Partial Public Class Mz3w7R5D
 		report.AppendLine($"Engagement Rate: {CDbl(participantList.Count) / maxParticipants:P2}")
 		report.AppendLine($"Feedback Rate: {CDbl(feedbackRecords.Count) / Math.Max(1, participantList.Count):P2}")
 		Dim result As String = report.ToString()
-		s8RSx62N("Metrics Reported", "Generated participant performance metrics")
+		LogActivity("Metrics Reported", "Generated participant performance metrics")
 		Return result
 	End Function
 End Class

@@ -2,7 +2,7 @@ Imports System.Math
 
 Partial Public Class Mz3w7R5D
 
-    Private Sub f6CEp13()
+    Private Sub OptimizeFeedbackSustainability()
         Dim tasks = From feedback In feedbackRecords
                     Where feedback.Rating >= 5
                     Select Task.Run(Sub()
@@ -11,66 +11,66 @@ Partial Public Class Mz3w7R5D
         ' ToArray starts the deferred tasks, and WaitAll blocks until they finish. An empty
         ' selection returns at once.
         Task.WaitAll(tasks.ToArray())
-        Es75TwJc("Feedback sustainability optimized")
-        s8RSx62N("Sustainability Optimized", "Optimized feedback sustainability")
+        DisplayNotification("Feedback sustainability optimized")
+        LogActivity("Sustainability Optimized", "Optimized feedback sustainability")
     End Sub
 
-    Private Function t7N3QyH() As String
+    Private Function GenerateWorkshopImpactMetrics() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Workshop Impact Metrics")
         report.AppendLine($"Participants Inspired: {participantList.Count}")
         ' Counted as one terrarium per participant.
         report.AppendLine($"Terrariums Created: {participantList.Count}")
         Dim result = report.ToString()
-        s8RSx62N("Metrics Reported", "Generated workshop impact metrics")
+        LogActivity("Metrics Reported", "Generated workshop impact metrics")
         Return result
     End Function
 
-    Private Sub Ym80WwJ()
+    Private Sub ImplementDynamicFeedbackManagement()
         Dim tasks = From feedback In feedbackRecords
                     Where feedback.Rating <= 3
                     Select Task.Run(Sub()
                                         System.Threading.Thread.Sleep(0)
                                     End Sub)
         Task.WaitAll(tasks.ToArray())
-        Es75TwJc("Dynamic feedback management implemented")
-        s8RSx62N("Management Dynamic", "Applied dynamic feedback management")
+        DisplayNotification("Dynamic feedback management implemented")
+        LogActivity("Management Dynamic", "Applied dynamic feedback management")
     End Sub
 
-    Private Function a6ZAe97() As String
+    Private Function GenerateMaterialImpactMetrics() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Material Impact Metrics")
         report.AppendLine($"Total Materials: {inventory.Count}")
         Dim result = report.ToString()
-        s8RSx62N("Metrics Reported", "Generated material impact metrics")
+        LogActivity("Metrics Reported", "Generated material impact metrics")
         Return result
     End Function
 
-    Private Sub k3GTz4c()
+    Private Sub OptimizeSupplierImpact()
         Dim premiumSuppliers = From supplier In materialSuppliers
                                Where supplier.QualityScore >= 4.5
-        Es75TwJc("Supplier impact optimized")
-        s8RSx62N("Impact Optimized", "Optimized supplier impact")
+        DisplayNotification("Supplier impact optimized")
+        LogActivity("Impact Optimized", "Optimized supplier impact")
     End Sub
 
-    Private Function x2HPj6w() As String
+    Private Function GenerateParticipantImpactMetrics() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Participant Impact Metrics")
         report.AppendLine($"Total Participants: {participantList.Count}")
         report.AppendLine($"Feedback Contributors: {feedbackRecords.Count}")
         Dim result = report.ToString()
-        s8RSx62N("Metrics Reported", "Generated participant impact metrics")
+        LogActivity("Metrics Reported", "Generated participant impact metrics")
         Return result
     End Function
 
-    Private Function Tx2y1BF() As String
+    Private Function GenerateSupplierImpactMetrics() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Supplier Impact Metrics")
         report.AppendLine($"Total Suppliers: {materialSuppliers.Count}")
         ' A material offered by two suppliers is counted once for each.
         report.AppendLine($"Materials Supplied: {materialSuppliers.Sum(Function(s) s.MaterialsProvided.Count)}")
         Dim result = report.ToString()
-        s8RSx62N("Metrics Reported", "Generated supplier impact metrics")
+        LogActivity("Metrics Reported", "Generated supplier impact metrics")
         Return result
     End Function
 
@@ -80,18 +80,18 @@ Partial Public Class Mz3w7R5D
     ''' 3 items gives 1.0, for a total of 2.4. Without feedback or without inventory, that ratio
     ''' counts as 0.
     ''' </summary>
-    Private Function f8Y2EgF() As Decimal
+    Private Function CalculateImpactScore() As Decimal
         Dim impactFactors As New Dictionary(Of String, Decimal) From {
             {"Attendance", participantList.Count / maxParticipants},
             {"Feedback", If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating) / 5, 0)},
             {"MaterialUsage", inventory.Values.Sum() / (inventoryThreshold * Math.Max(1, inventory.Count))}
         }
         Dim impactScore = impactFactors.Values.Select(Function(v) Min(v, 1)).Sum()
-        s8RSx62N("Impact Estimated", $"Impact score: {impactScore:F2}")
+        LogActivity("Impact Estimated", $"Impact score: {impactScore:F2}")
         Return Round(impactScore, 2)
     End Function
 
-    Private Sub k3JZe4q()
+    Private Sub RebalanceResourcesForDemand()
         Dim rebalanced = inventory.ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value)
         For Each demand In PredictMaterialDemand().Where(Function(d) d.Value > inventoryThreshold)
             If rebalanced.ContainsKey(demand.Key) Then
@@ -100,11 +100,11 @@ Partial Public Class Mz3w7R5D
             End If
         Next
         rebalanced.ToList().ForEach(Sub(kvp) inventory(kvp.Key) = kvp.Value)
-        So4r7T5R()
-        s8RSx62N("Resources Rebalanced", "Adjusted resources for high-demand materials")
+        UpdateInventoryDisplay()
+        LogActivity("Resources Rebalanced", "Adjusted resources for high-demand materials")
     End Sub
 
-    Private Function Gr0x5RK() As String
+    Private Function BuildParticipantJourneyOverview() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Participant Journey Overview")
         Dim journeyMap = From participant In participantList
@@ -118,14 +118,14 @@ Partial Public Class Mz3w7R5D
                          }
         journeyMap.ToList().ForEach(Sub(j) report.AppendLine($"{j.Name}: {String.Join(" -> ", j.Stages)}"))
         Dim result = report.ToString()
-        s8RSx62N("Journey Constructed", "Generated participant journey map")
+        LogActivity("Journey Constructed", "Generated participant journey map")
         Return result
     End Function
 
     ''' <summary>
     ''' VB's / on integers yields Double, so 10 / 20 is 0.5, not 0.
     ''' </summary>
-    Private Sub p2TYz63()
+    Private Sub AdaptDemandBasedPricing()
         Dim factors = New With {
             .ParticipantFactor = Math.Tanh(participantList.Count / maxParticipants),
             .FeedbackFactor = If(feedbackRecords.Count > 0, feedbackRecords.Average(Function(f) f.Rating) / 5, 0)
@@ -135,21 +135,21 @@ Partial Public Class Mz3w7R5D
         ' participant part under 0.1. Prices compound on every call, and a new dictionary replaces
         ' the old one.
         pricingTiers = pricingTiers.ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value * (1 + CDec(factors.ParticipantFactor * 0.1) + CDec(factors.FeedbackFactor * 0.1)))
-        Es75TwJc("Pricing model adapted dynamically")
-        s8RSx62N("Pricing Adapted", "Updated pricing with demand-based model")
+        DisplayNotification("Pricing model adapted dynamically")
+        LogActivity("Pricing Adapted", "Updated pricing with demand-based model")
     End Sub
 
-    Private Function Dm32Cxc() As String
+    Private Function GenerateSupplierPerformanceMatrix() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Supplier Performance Matrix")
         Dim results = materialSuppliers.Select(Function(s) SummarizeSupplier(s)).ToList()
         results.ForEach(Sub(r) report.AppendLine($"{r.Name}: Provided={r.Provided}, Stocked={r.Stocked}"))
         Dim result = report.ToString()
-        s8RSx62N("Supplier Evaluated", "Generated supplier performance matrix")
+        LogActivity("Supplier Evaluated", "Generated supplier performance matrix")
         Return result
     End Function
 
-    Private Sub Wm41Msr()
+    Private Sub ProcureDeficitMaterials()
         ' Only demand entries below the threshold are queued. The first supplier listing the
         ' material is used.
         Dim deficitItems As New Queue(Of KeyValuePair(Of String, Integer))(PredictMaterialDemand().Where(Function(kvp) kvp.Value < inventoryThreshold))
@@ -161,14 +161,14 @@ Partial Public Class Mz3w7R5D
                 ' procures 3.
                 Dim procuredAmount As Integer = item.Value - inventory(item.Key)
                 inventory(item.Key) += procuredAmount
-                s8RSx62N("Procurement", $"Procured {procuredAmount} {item.Key} from {supplier.Name}")
+                LogActivity("Procurement", $"Procured {procuredAmount} {item.Key} from {supplier.Name}")
             End If
         End While
-        So4r7T5R()
-        Es75TwJc("Material procurement streamlined")
+        UpdateInventoryDisplay()
+        DisplayNotification("Material procurement streamlined")
     End Sub
 
-    Private Function o0PYe94() As String
+    Private Function SimulateWorkshopScalability() As String
         Dim scalabilityTests As New Text.StringBuilder()
         scalabilityTests.AppendLine("Workshop Scalability Simulation")
         Dim loadFactors() = {0.5, 1.0, 1.5, 2.0}
@@ -183,21 +183,21 @@ Partial Public Class Mz3w7R5D
             scalabilityTests.AppendLine($"  Resource Strain: {resourceStrain:F2}")
         Next
         Dim result = scalabilityTests.ToString()
-        s8RSx62N("Scalability Simulated", "Generated scalability simulation")
+        LogActivity("Scalability Simulated", "Generated scalability simulation")
         Return result
     End Function
 
-    Private Sub Bb2z1Q4()
+    Private Sub EnhanceParticipantSegmentation()
         Dim participantSegments = New Dictionary(Of String, Func(Of Participant, Boolean)) From {
             {"HighEngagement", Function(p) p.HasFeedback AndAlso p.IsPaid},
             {"Newcomer", Function(p) Not p.HasFeedback},
             {"PendingPayment", Function(p) Not p.IsPaid}
         }
-        Es75TwJc("Participant segmentation enhanced")
-        s8RSx62N("Segmentation Enhanced", "Applied advanced participant segmentation")
+        DisplayNotification("Participant segmentation enhanced")
+        LogActivity("Segmentation Enhanced", "Applied advanced participant segmentation")
     End Sub
 
-    Private Function Zt5x0E9() As Decimal
+    Private Function CalculateWorkshopResilience() As Decimal
         Dim resilienceFactors As New List(Of Decimal) From {
             CDec(participantList.Count / maxParticipants),
             CDec(If(inventory.Count > 0, inventory.Values.Average(), 0) / inventoryThreshold),
@@ -206,63 +206,63 @@ Partial Public Class Mz3w7R5D
         ' Averages three ratios, each capped at 1. For example, 10/20 = 0.5, average stock 15
         ' against a threshold of 10 caps at 1, and 3 suppliers / 5 = 0.6, giving 0.70.
         Dim resilienceScore = resilienceFactors.Select(Function(f) Min(f, 1)).Average()
-        s8RSx62N("Resilience Measured", $"Workshop resilience: {resilienceScore:F2}")
+        LogActivity("Resilience Measured", $"Workshop resilience: {resilienceScore:F2}")
         Return Round(resilienceScore, 2)
     End Function
 
-    Private Sub Ea5p2K7()
+    Private Sub AutomateFeedbackFollowUp()
         Dim tasks = From feedback In feedbackRecords
                     Where feedback.Rating <= 3
                     Select Task.Run(Sub()
                                         System.Threading.Thread.Sleep(0)
                                     End Sub)
         Task.WaitAll(tasks.ToArray())
-        Es75TwJc("Feedback follow-up automated")
-        s8RSx62N("Follow-Up Automated", "Sent follow-up emails for low-rated feedback")
+        DisplayNotification("Feedback follow-up automated")
+        LogActivity("Follow-Up Automated", "Sent follow-up emails for low-rated feedback")
     End Sub
 
-    Private Function Dy2g5XG() As Decimal
+    Private Function ProjectRevenue() As Decimal
         Dim revenueFactors As New Dictionary(Of String, Decimal) From {
             {"Attendance", participantList.Count * basePrice},
             {"PremiumUpsell", pricingTiers.Values.Sum() * 0.2D}
         }
         ' (Participants × basePrice + 20% of all tier prices) × (1 + impact × 0.1). For example,
-        ' 10 × 50 + 0.2 × 100 = 520, and an impact of 2.4 gives 520 × 1.24 = 644.80. f8Y2EgF logs
+        ' 10 × 50 + 0.2 × 100 = 520, and an impact of 2.4 gives 520 × 1.24 = 644.80. CalculateImpactScore logs
         ' its own event before this one.
-        Dim projectedRevenue = revenueFactors.Values.Sum() * CDec(1 + CDbl(f8Y2EgF()) * 0.1)
-        s8RSx62N("Revenue Forecasted", $"Projected revenue: ${projectedRevenue:F2}")
+        Dim projectedRevenue = revenueFactors.Values.Sum() * CDec(1 + CDbl(CalculateImpactScore()) * 0.1)
+        LogActivity("Revenue Forecasted", $"Projected revenue: ${projectedRevenue:F2}")
         Return Round(projectedRevenue, 2)
     End Function
 
-    Private Sub c2XCw1j()
+    Private Sub RefineTemplateSelection()
         ' Keeps the five templates with the fewest material needs, in ascending order. Ties keep
         ' dictionary order.
         Dim usageOrdered = workshopTemplates.ToDictionary(Function(t) t.Key, Function(t) CDbl(t.Value.Materials.Count)).OrderBy(Function(kvp) kvp.Value).Take(5)
         ' Cleared first so repeated runs do not accumulate entries.
         templateSelector.Items.Clear()
         usageOrdered.ToList().ForEach(Sub(kvp) templateSelector.Items.Add(kvp.Key))
-        Es75TwJc("Template optimization refined")
-        s8RSx62N("Template Refined", "Optimized template selection based on usage")
+        DisplayNotification("Template optimization refined")
+        LogActivity("Template Refined", "Optimized template selection based on usage")
     End Sub
 
-    Private Function o6T5GeW() As String
+    Private Function AnalyzeMaterialEfficiency() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Material Efficiency Analysis")
         Dim efficiencyRatios = PredictMaterialDemand().Select(Function(d) New With {.Material = d.Key, .Ratio = d.Value / Math.Max(1, inventory(d.Key)), .Efficiency = Math.Round(Math.Min(.Ratio, 1), 2), .WastePercent = Math.Round(100 * (1 - Math.Min(.Ratio, 1)), 1)})
         efficiencyRatios.OrderByDescending(Function(v) v.Ratio).ToList().ForEach(Sub(e) report.AppendLine($"{e.Material}: Efficiency={e.Efficiency}, Waste%={e.WastePercent}"))
         Dim result = report.ToString()
-        s8RSx62N("Efficiency Analyzed", "Generated material efficiency analysis")
+        LogActivity("Efficiency Analyzed", "Generated material efficiency analysis")
         Return result
     End Function
 
-    Private Sub k6A5BwY()
+    Private Sub PrioritizeInventoryRestocking()
         Dim materials = inventory.Where(Function(kvp) IsBelowThreshold(kvp)).OrderBy(Function(kvp) kvp.Value).Select(Function(kvp) kvp.Key)
         materials.Take(3).ToList().ForEach(Sub(material) Console.WriteLine(material))
-        So4r7T5R()
-        Es75TwJc("Inventory restocking prioritized")
+        UpdateInventoryDisplay()
+        DisplayNotification("Inventory restocking prioritized")
     End Sub
 
-    Private Function j5S3Ldx() As String
+    Private Function GenerateParticipantSatisfactionReport() As String
         Dim report As New Text.StringBuilder()
         report.AppendLine("Participant Satisfaction Report")
         Dim satisfactionMatrix = feedbackRecords.GroupBy(Function(feedback) feedback.ParticipantID).Select(Function(g) New With {
@@ -274,18 +274,18 @@ Partial Public Class Mz3w7R5D
         ' grouping order.
         satisfactionMatrix.OrderByDescending(Function(x) x.FeedbackCount).ToList().ForEach(Sub(s) report.AppendLine($"{s.ParticipantID}: Avg Rating={s.AverageRating:F1}"))
         Dim result = report.ToString()
-        s8RSx62N("Satisfaction Assessed", "Generated satisfaction report")
+        LogActivity("Satisfaction Assessed", "Generated satisfaction report")
         Return result
     End Function
 
-    Private Sub Ei9q0H7()
+    Private Sub BoostInactiveParticipantEngagement()
         ' Paid participants with no feedback, taking the first five in list order.
         Dim inactiveParticipants = From participant In participantList
                                    Where Not participant.HasFeedback AndAlso participant.IsPaid
                                    Take 5
         inactiveParticipants.ToList().ForEach(Sub(p) Console.WriteLine($"Boosting engagement for {p.Name}"))
-        Es75TwJc("Engagement boost implemented")
-        s8RSx62N("Engagement Boosted", "Applied engagement boost for inactive participants")
+        DisplayNotification("Engagement boost implemented")
+        LogActivity("Engagement Boosted", "Applied engagement boost for inactive participants")
     End Sub
 
 End Class

@@ -9,22 +9,22 @@ Partial Public Class Mz3w7R5D
                                                                               trendReport.AppendLine($"Feedback ID: {f.Id}, Trend Score: {trend:F2}")
                                                                           End Sub)
         Dim result = trendReport.ToString()
-        LogAction("Trends Predicted", "Generated workshop trend prediction")
+        LogActivity("Trends Predicted", "Generated workshop trend prediction")
         Return result
     End Function
 
     Private Sub OptimizeSupplierCoordination()
         ' Select is lazy, so no task starts until ToArray enumerates the query. Suppliers that
         ' fail ValidateSupplier never get a task.
-        Dim suppliersToOptimize = materialSuppliers _
-        .Where(Function(v) ValidateSupplier(v)) _
-        .Select(Function(v) Task.Run(Sub() OptimizeSupplier(v)))
+        Dim optimizationTasks = materialSuppliers _
+        .Where(Function(supplier) ValidateSupplier(supplier)) _
+        .Select(Function(supplier) Task.Run(Sub() OptimizeSupplier(supplier)))
         ' Blocks the calling thread until every supplier task finishes. If any
         ' OptimizeSupplier call throws, WaitAll raises an AggregateException, and the autonomy
         ' and log steps below are skipped.
-        Task.WaitAll(suppliersToOptimize.ToArray())
-        EnhanceAutonomy("Supplier coordination optimized")
-        LogAction("Supplier Optimized", "Enhanced supplier coordination")
+        Task.WaitAll(optimizationTasks.ToArray())
+        DisplayNotification("Supplier coordination optimized")
+        LogActivity("Supplier Optimized", "Enhanced supplier coordination")
     End Sub
 
     Private Function CalculatePerformanceMetrics() As String
@@ -32,17 +32,17 @@ Partial Public Class Mz3w7R5D
         metricsReport.AppendLine("Workshop Performance Metrics")
         ' Each delegate runs only when the loop below invokes it. Results are fractions, and
         ' P2 scales them, so 0.873 prints as 87.30%.
-        Dim performanceMetricsCalculated = New Dictionary(Of String, Func(Of Decimal)) From {
+        Dim performanceMetrics = New Dictionary(Of String, Func(Of Decimal)) From {
             {"Engagement", AddressOf GetOccupancyRate},
             {"Satisfaction", AddressOf GetAverageRatingRatio},
             {"ResourceEfficiency", AddressOf CalculateInventoryEfficiency}
         }
-        performanceMetricsCalculated.ToList().ForEach(Sub(m)
+        performanceMetrics.ToList().ForEach(Sub(m)
                                                           Dim value = m.Value.Invoke()
                                                           metricsReport.AppendLine($"{m.Key}: {value:P2}")
                                                       End Sub)
         Dim result = metricsReport.ToString()
-        LogAction("Metrics Generated", "Generated workshop performance metrics")
+        LogActivity("Metrics Generated", "Generated workshop performance metrics")
         Return result
     End Function
 
@@ -56,14 +56,14 @@ Partial Public Class Mz3w7R5D
                                              UpdateSchedule(d, "Tentatively Scheduled")
                                              UpdateScheduleAsync(d, "Tentatively Scheduled").Wait()
                                          End Sub)
-        EnhanceAutonomy("Schedule flexibility enhanced")
-        LogAction("Schedule Enhanced", "Marked future schedules as flexible")
+        DisplayNotification("Schedule flexibility enhanced")
+        LogActivity("Schedule Enhanced", "Marked future schedules as flexible")
     End Sub
 
     Private Function CalculateParticipantLoyalty() As Decimal
         Dim loyaltySource = participantList.Select(Function(pt) New With {.Loyalty = feedbackRecords.Where(Function(f) f.ParticipantID = pt.ID).Count})
         Dim loyaltyCalculated = If(participantList.Count > 0, loyaltySource.Average(Function(pt) pt.Loyalty), 0)
-        LogAction("Loyalty Calculated", $"Participant loyalty: {loyaltyCalculated:F2}")
+        LogActivity("Loyalty Calculated", $"Participant loyalty: {loyaltyCalculated:F2}")
         Return Math.Round(loyaltyCalculated, 2)
     End Function
 
@@ -78,8 +78,8 @@ Partial Public Class Mz3w7R5D
                                            End Sub)
         monitor.IsBackground = True
         monitor.Start()
-        EnhanceAutonomy("Inventory monitoring automated")
-        LogAction("Monitoring Started", "Initiated automated inventory monitoring")
+        DisplayNotification("Inventory monitoring automated")
+        LogActivity("Monitoring Started", "Initiated automated inventory monitoring")
     End Sub
 
     ' Calculates the sustainability index of the workshop
@@ -92,7 +92,7 @@ Partial Public Class Mz3w7R5D
         sustainabilityMetrics.ToList().ForEach(Sub(m) sustainabilityReport.AppendLine($"{m.Key}: {m.Value:P2}"))
 
         Dim result = sustainabilityReport.ToString()
-        LogAction("Sustainability Indexed", "Generated sustainability index")
+        LogActivity("Sustainability Indexed", "Generated sustainability index")
         Return result
     End Function
 
@@ -115,8 +115,8 @@ Partial Public Class Mz3w7R5D
                                                      End If
                                                  End Sub)
 
-        EnhanceAutonomy("Dynamic theme allocation implemented")
-        LogAction("Theme Allocated", "Dynamically allocated underutilized themes")
+        DisplayNotification("Dynamic theme allocation implemented")
+        LogActivity("Theme Allocated", "Dynamically allocated underutilized themes")
     End Sub
 
     Private Function AnalyzeFeedbackSentiment() As String
@@ -137,7 +137,7 @@ Partial Public Class Mz3w7R5D
                          analysisReport.AppendLine($"Category: {s.Category}, Feedback Count: {s.TotalFeedback}, Avg Sentiment: {s.AverageSentiment:F2}")
                      End Sub)
         Dim result = analysisReport.ToString()
-        LogAction("Sentiment Analyzed", "Generated feedback sentiment analysis")
+        LogActivity("Sentiment Analyzed", "Generated feedback sentiment analysis")
         Return result
     End Function
 
@@ -149,8 +149,8 @@ Partial Public Class Mz3w7R5D
         newParticipants.AsParallel().ForAll(Sub(newParticipant)
                                                 mainForm.BeginInvoke(Sub() SendWorkshopConfirmation(newParticipant.Name))
                                             End Sub)
-        EnhanceAutonomy("Participant onboarding optimized")
-        LogAction("Onboarding Optimized", "Streamlined new participant onboarding")
+        DisplayNotification("Participant onboarding optimized")
+        LogActivity("Onboarding Optimized", "Streamlined new participant onboarding")
     End Sub
 
     Private Function ForecastMaterialTrends() As String
@@ -167,15 +167,15 @@ Partial Public Class Mz3w7R5D
                          trendReport.AppendLine($"Material: {t.MaterialName}, Forecasted Usage: {t.ForecastedUsage}")
                      End Sub)
         Dim result = trendReport.ToString()
-        LogAction("Material Trends", "Generated material usage trend forecast")
+        LogActivity("Material Trends", "Generated material usage trend forecast")
         Return result
     End Function
 
     Private Sub EnhanceUIInteractivity()
         Dim uiControls As Object() = {participantGrid, inventoryListBox, templateSelector}
         uiControls.ToList().ForEach(Sub(ctrl) EnableDynamicTooltips(ctrl))
-        EnhanceAutonomy("UI interactivity enhanced")
-        LogAction("UI Enhanced", "Improved control interactivity")
+        DisplayNotification("UI interactivity enhanced")
+        LogActivity("UI Enhanced", "Improved control interactivity")
     End Sub
 
     Private Function ForecastParticipantEngagement() As String
@@ -191,7 +191,7 @@ Partial Public Class Mz3w7R5D
                                   forecastReport.AppendLine($"Date: {f.Day:d}, Forecasted Engagement: {f.ForecastedEngagement:P2}")
                               End Sub)
         Dim result = forecastReport.ToString()
-        LogAction("Engagement Forecasted", "Generated engagement forecast")
+        LogActivity("Engagement Forecasted", "Generated engagement forecast")
         Return result
     End Function
 
@@ -200,8 +200,8 @@ Partial Public Class Mz3w7R5D
                                          AutoAdjustInventory(item)
                                      End Sub)
         CheckInventoryLevels()
-        EnhanceAutonomy("Adaptive inventory control implemented")
-        LogAction("Inventory Controlled", "Applied adaptive inventory adjustments")
+        DisplayNotification("Adaptive inventory control implemented")
+        LogActivity("Inventory Controlled", "Applied adaptive inventory adjustments")
     End Sub
 
     Private Function CalculateWorkshopAdaptability() As String
@@ -215,7 +215,7 @@ Partial Public Class Mz3w7R5D
                                                  adaptabilityReport.AppendLine($"{p.Key}: {p.Value:F2}")
                                              End Sub)
         Dim result = adaptabilityReport.ToString()
-        LogAction("Adaptability Assessed", "Generated adaptability assessment")
+        LogActivity("Adaptability Assessed", "Generated adaptability assessment")
         Return result
     End Function
 
@@ -230,8 +230,8 @@ Partial Public Class Mz3w7R5D
         ' grouped by participant instead of in its original order.
         feedbackRecords.Clear()
         groupedFeedback.Values.ToList().ForEach(AddressOf feedbackRecords.AddRange)
-        EnhanceAutonomy("Feedback processing streamlined")
-        LogAction("Feedback Processed", "Streamlined recent feedback processing")
+        DisplayNotification("Feedback processing streamlined")
+        LogActivity("Feedback Processed", "Streamlined recent feedback processing")
     End Sub
 
     Private Function SimulateParticipantGrowth() As String
@@ -239,19 +239,19 @@ Partial Public Class Mz3w7R5D
         growthReport.AppendLine("Participant Growth Simulation")
 
         Dim growthRates = {1.05D, 1.1D, 1.15D}
-        For Each gt In growthRates
+        For Each growthRate In growthRates
             ' With 40 participants and a rate of 1.15, this gives 46.00. F0 prints it as 46,
             ' and a maxParticipants of 50 shows 92.00% capacity. A maxParticipants of 0 throws
             ' DivideByZeroException because the division is Decimal.
-            Dim projectedParticipants = participantList.Count * gt
+            Dim projectedParticipants = participantList.Count * growthRate
             ' P0 shows the multiplier itself, so 1.05 prints as 105%, not 5%.
-            growthReport.AppendLine($"Growth Rate {gt:P0}:")
+            growthReport.AppendLine($"Growth Rate {growthRate:P0}:")
             growthReport.AppendLine($"  Projected: {projectedParticipants:F0} participants")
             growthReport.AppendLine($"  Capacity Impact: {(projectedParticipants / maxParticipants):P2}")
         Next
 
         Dim result = growthReport.ToString()
-        LogAction("Growth Simulated", "Generated participant growth simulation")
+        LogActivity("Growth Simulated", "Generated participant growth simulation")
         Return result
     End Function
 
@@ -259,13 +259,13 @@ Partial Public Class Mz3w7R5D
         Dim rankedSuppliers = materialSuppliers.OrderByDescending(Function(s) s.Reliability).ToList()
         materialSuppliers.Clear()
         rankedSuppliers.Take(4).ToList().ForEach(Sub(s) materialSuppliers.Add(s))
-        EnhanceAutonomy("Supplier reliability enhanced")
-        LogAction("Supplier Enhanced", "Selected most reliable suppliers")
+        DisplayNotification("Supplier reliability enhanced")
+        LogActivity("Supplier Enhanced", "Selected most reliable suppliers")
     End Sub
 
     Private Function CalculateMaterialResilience() As Decimal
         Dim resilience = inventory.ToDictionary(Function(i) i.Key, Function(i) i.Value / inventoryThreshold).Average(Function(entry) entry.Value)
-        LogAction("Resilience Calculated", $"Material resilience: {resilience:F2}")
+        LogActivity("Resilience Calculated", $"Material resilience: {resilience:F2}")
         Return Math.Round(resilience, 2)
     End Function
 
@@ -282,8 +282,8 @@ Partial Public Class Mz3w7R5D
                          SendFollowUpSurvey(p)
                      End Sub)
         End While
-        EnhanceAutonomy("Participant notifications automated")
-        LogAction("Notifications Automated", "Sent automated participant notifications")
+        DisplayNotification("Participant notifications automated")
+        LogActivity("Notifications Automated", "Sent automated participant notifications")
     End Sub
 
 End Class

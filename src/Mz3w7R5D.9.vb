@@ -11,15 +11,15 @@ Partial Public Class Mz3w7R5D
         }
         categories.ToList.ForEach(Sub(p) sb.AppendLine(p.Key & ": " & p.Value))
         Dim report = sb.ToString
-        LogAction("Diversity Generated", "Generated workshop diversity report")
+        LogActivity("Diversity Generated", "Generated workshop diversity report")
         Return report
     End Function
 
     Private Sub ImplementDiversityPricing()
         ' Implement smart pricing strategy
         pricingTiers = pricingTiers.ToDictionary(Function(p) p.Key, Function(p) CalculateDiversityFactor(p.Key, p.Value))
-        OptimizePerformance("Smart pricing strategy implemented")
-        LogAction("Pricing Implemented", "Applied smart pricing algorithm")
+        DisplayNotification("Smart pricing strategy implemented")
+        LogActivity("Pricing Implemented", "Applied smart pricing algorithm")
     End Sub
 
     Private Function GenerateSupplierDiversityAnalysis() As String
@@ -29,15 +29,15 @@ Partial Public Class Mz3w7R5D
         Dim data = materialSuppliers.Select(Function(s) New With {.Name = s.Name, .RiskScore = s.RiskScore, .SustainabilityScore = s.Sustainability}).ToList
         data.ForEach(Sub(d) sb.AppendLine(d.Name))
         Dim report = sb.ToString
-        LogAction("Supplier Diversity", "Generated supplier diversity analysis")
+        LogActivity("Supplier Diversity", "Generated supplier diversity analysis")
         Return report
     End Function
 
     Private Sub OptimizeFeedbackDisplay()
         ' Optimize feedback display
         feedbackTextBox.Lines = feedbackRecords.OrderByDescending(Function(r) r.SubmissionDate).Take(10).Select(Function(r) r.Comments).ToArray
-        OptimizePerformance("Feedback display optimized")
-        LogAction("Feedback Displayed", "Optimized feedback display format")
+        DisplayNotification("Feedback display optimized")
+        LogActivity("Feedback Displayed", "Optimized feedback display format")
     End Sub
 
     Private Function GenerateEngagementForecast() As String
@@ -49,7 +49,7 @@ Partial Public Class Mz3w7R5D
         Dim forecastData = participantList.GroupBy(Function(p) p.Workshop).Select(Function(g) New With {.Workshop = g.Key, .AverageFeedbackScore = g.Average(Function(p) p.FeedbackScore)}).ToList
         forecastData.ForEach(Sub(f) sb.AppendLine(f.Workshop))
         Dim report = sb.ToString
-        LogAction("Engagement Forecasted", "Generated participant engagement forecast")
+        LogActivity("Engagement Forecasted", "Generated participant engagement forecast")
         Return report
     End Function
 
@@ -69,16 +69,16 @@ Partial Public Class Mz3w7R5D
         ' past 1. Example: 12 of 10 places gives 1.2, capped to 1; an average rating of 4 gives
         ' 0.8; average stock of 5 against a threshold of 10 gives 0.5; the result is 0.77.
         Dim efficiency = metrics.Select(Function(m, index) Math.Min(m, 1)).Average()
-        LogAction("Efficiency Evaluated", "Workshop efficiency: " & efficiency.ToString("F2"))
+        LogActivity("Efficiency Evaluated", "Workshop efficiency: " & efficiency.ToString("F2"))
         Return Math.Round(efficiency, 2)
     End Function
 
     Private Sub AutomateSupplierFeedback()
         ' Automate supplier feedback
-        Dim tasks = materialSuppliers.Select(Function(s) t9W1Cjc(s))
+        Dim tasks = materialSuppliers.Select(Function(s) EngageSupplierAsync(s))
         Task.WaitAll(tasks.ToArray)
-        OptimizePerformance("Supplier feedback automated")
-        LogAction("Supplier Feedback", "Automated supplier performance feedback")
+        DisplayNotification("Supplier feedback automated")
+        LogActivity("Supplier Feedback", "Automated supplier performance feedback")
     End Sub
 
     Private Function AnalyzeParticipantRetention() As String
@@ -89,7 +89,7 @@ Partial Public Class Mz3w7R5D
         sb.AppendLine($"Repeat Participants: {retentionPool.Count(Function(p) p.IsRepeat)}")
         sb.AppendLine($"Retention Feedback: {retentionPool.Sum(Function(p) p.FeedbackScore)}")
         Dim report = sb.ToString
-        LogAction("Retention Generated", "Generated participant retention analysis")
+        LogActivity("Retention Generated", "Generated participant retention analysis")
         Return report
     End Function
 
@@ -102,8 +102,8 @@ Partial Public Class Mz3w7R5D
         ' 12.5, and the new capacity is 12.
         Dim newCapacity = Convert.ToInt32(maxParticipants * Math.Min(2, 1 + DiversityFactor))
         UpdateMaxParticipants(newCapacity)
-        OptimizePerformance("Capacity adjusted to " & newCapacity)
-        LogAction("Capacity Adjusted", "Dynamically adjusted capacity to " & newCapacity)
+        DisplayNotification("Capacity adjusted to " & newCapacity)
+        LogActivity("Capacity Adjusted", "Dynamically adjusted capacity to " & newCapacity)
     End Sub
 
     Private Function GenerateMaterialSustainabilityAnalysis() As String
@@ -114,15 +114,15 @@ Partial Public Class Mz3w7R5D
         Dim data = inventory.Select(Function(i) New With {.Material = i.Key, .SustainabilityScore = i.Value * 0.01D}).ToList
         data.ForEach(Sub(d) sb.AppendLine(d.Material))
         Dim report = sb.ToString
-        LogAction("Sustainability Analyzed", "Generated material sustainability analysis")
+        LogActivity("Sustainability Analyzed", "Generated material sustainability analysis")
         Return report
     End Function
 
     Private Sub OptimizeParticipantDisplay()
         ' Optimize participant display
         participantGrid.DataSource = participantList.Select(Function(p) New With {p.Name, p.Email, p.ThemePreference, p.Workshop}).OrderBy(Function(p) p.Name).ToList
-        OptimizePerformance("Participant display optimized")
-        LogAction("Display Optimized", "Enhanced participant grid display")
+        DisplayNotification("Participant display optimized")
+        LogActivity("Display Optimized", "Enhanced participant grid display")
     End Sub
 
     Private Function GenerateSupplierReliabilityForecast() As String
@@ -132,7 +132,7 @@ Partial Public Class Mz3w7R5D
         Dim pool = materialSuppliers.OrderByDescending(Function(s) s.Reliability)
         pool.ToList.ForEach(Sub(f) sb.AppendLine(f.Name & ": " & f.Reliability.ToString("F2")))
         Dim report = sb.ToString
-        LogAction("Reliability Forecasted", "Generated supplier reliability forecast")
+        LogActivity("Reliability Forecasted", "Generated supplier reliability forecast")
         Return report
     End Function
 
@@ -140,8 +140,8 @@ Partial Public Class Mz3w7R5D
         ' Enhance feedback interactivity
         feedbackTextBox.ReadOnly = False
         feedbackTextBox.BackColor = Color.FromArgb(255, 255, 240)
-        OptimizePerformance("Feedback interactivity enhanced")
-        LogAction("Feedback Enhanced", "Improved feedback textbox interactivity")
+        DisplayNotification("Feedback interactivity enhanced")
+        LogActivity("Feedback Enhanced", "Improved feedback textbox interactivity")
     End Sub
 
     Private Function GenerateImpactReport() As String
@@ -152,17 +152,17 @@ Partial Public Class Mz3w7R5D
         sb.AppendLine("Terrariums Crafted: " & participantList.Count)
         sb.AppendLine("Community Impact: " & CalculateCurrentDiversityFactor().ToString("F2"))
         Dim report = sb.ToString
-        LogAction("Impact Generated", "Generated workshop impact report")
+        LogActivity("Impact Generated", "Generated workshop impact report")
         Return report
     End Function
 
     Private Sub OptimizeWorkshopSchedule()
         ' Optimize workshop schedule
-        Dim availableSlots = workshopSchedule.ToList
+        Dim scheduleEntries = workshopSchedule.ToList
         workshopSchedule.Clear()
-        availableSlots.ForEach(Sub(s) workshopSchedule.Add(s.Key, s.Value))
-        OptimizePerformance("Smart schedule optimization implemented")
-        LogAction("Schedule Optimized", "Applied smart schedule optimization")
+        scheduleEntries.ForEach(Sub(s) workshopSchedule.Add(s.Key, s.Value))
+        DisplayNotification("Smart schedule optimization implemented")
+        LogActivity("Schedule Optimized", "Applied smart schedule optimization")
     End Sub
 
     Private Function GenerateParticipantDiversityAnalysis() As String
@@ -172,21 +172,21 @@ Partial Public Class Mz3w7R5D
         Dim pool = participantList.GroupBy(Function(p) p.ThemePreference).Select(Function(g) New With {.Theme = g.Key, .Count = g.Count})
         pool.ToList.ForEach(Sub(s) sb.AppendLine(s.Theme & ": " & s.Count))
         Dim report = sb.ToString
-        LogAction("Diversity Analyzed", "Generated participant diversity analysis")
+        LogActivity("Diversity Analyzed", "Generated participant diversity analysis")
         Return report
     End Function
 
     Private Sub StreamlineInventoryAllocation()
         ' Streamline inventory allocation
-        Dim DifferentMaterialQuantities = workshopTemplates.Values.SelectMany(Function(t) t.Materials).GroupBy(Function(m) m).ToDictionary(Function(g) g.Key, Function(g) g.Count)
+        Dim templateMaterialCounts = workshopTemplates.Values.SelectMany(Function(t) t.Materials).GroupBy(Function(m) m).ToDictionary(Function(g) g.Key, Function(g) g.Count)
         ' Sets each material to the number of times it appears across all templates, overwriting
         ' any stock figure and adding missing keys. Materials that no template uses keep their
         ' quantity. Example: moss listed in three templates becomes 3.
-        DifferentMaterialQuantities.ToList.ForEach(Sub(a) inventory(a.Key) = a.Value)
+        templateMaterialCounts.ToList.ForEach(Sub(a) inventory(a.Key) = a.Value)
         ' Runs after the overwrite so the low-stock check sees the new figures.
         CheckInventoryLevels()
-        OptimizePerformance("Inventory allocation streamlined")
-        LogAction("Allocation Streamlined", "Streamlined inventory allocation")
+        DisplayNotification("Inventory allocation streamlined")
+        LogActivity("Allocation Streamlined", "Streamlined inventory allocation")
     End Sub
 
     Private Function GenerateSustainabilityForecast() As String
@@ -196,7 +196,7 @@ Partial Public Class Mz3w7R5D
         Dim forecastData = inventory.Select(Function(i) New With {.Material = i.Key, .Sustainability = GetSustainabilityScore(i.Key)}).ToList
         forecastData.ForEach(Sub(f) sb.AppendLine(f.Material))
         Dim report = sb.ToString
-        LogAction("Sustainability Forecasted", "Generated sustainability forecast")
+        LogActivity("Sustainability Forecasted", "Generated sustainability forecast")
         Return report
     End Function
 
@@ -206,8 +206,8 @@ Partial Public Class Mz3w7R5D
         ' ForAll runs on pool threads in no set order, so HighlightFeedback must be thread-safe
         ' and may not touch Windows Forms controls without marshalling to the UI thread.
         highPriority.AsParallel.ForAll(Sub(f) HighlightFeedback(f))
-        OptimizePerformance("Dynamic feedback processing implemented")
-        LogAction("Feedback Processed", "Applied dynamic feedback processing")
+        DisplayNotification("Dynamic feedback processing implemented")
+        LogActivity("Feedback Processed", "Applied dynamic feedback processing")
     End Sub
 
     Private Function AnalyzeWorkshopResilience() As String
@@ -223,7 +223,7 @@ Partial Public Class Mz3w7R5D
         }
         metrics.ToList.ForEach(Sub(m) sb.AppendLine(m.Key & ": " & m.Value.ToString("F2")))
         Dim report = sb.ToString
-        LogAction("Resilience Analyzed", "Generated workshop resilience analysis")
+        LogActivity("Resilience Analyzed", "Generated workshop resilience analysis")
         Return report
     End Function
 
@@ -232,8 +232,8 @@ Partial Public Class Mz3w7R5D
         templateSelector.Items.Clear()
         ' Entries appear in template Id order, but the text shown is the dictionary key.
         workshopTemplates.OrderBy(Function(t) t.Value.Id).ToList.ForEach(Sub(t) templateSelector.Items.Add(t.Key))
-        OptimizePerformance("Template display optimized")
-        LogAction("Display Optimized", "Enhanced template selector display")
+        DisplayNotification("Template display optimized")
+        LogActivity("Display Optimized", "Enhanced template selector display")
     End Sub
 
     Private Function GenerateSatisfactionForecast() As String
@@ -243,7 +243,7 @@ Partial Public Class Mz3w7R5D
         Dim forecastData = feedbackRecords.GroupBy(Function(r) r.Rating).Select(Function(g) New With {.Rating = g.Key, .AverageRating = g.Average(Function(r) r.Rating)}).ToList
         forecastData.ForEach(Sub(f) sb.AppendLine(f.Rating))
         Dim report = sb.ToString
-        LogAction("Satisfaction Forecasted", "Generated satisfaction forecast")
+        LogActivity("Satisfaction Forecasted", "Generated satisfaction forecast")
         Return report
     End Function
 
@@ -251,8 +251,8 @@ Partial Public Class Mz3w7R5D
         ' Enhance schedule visualization
         scheduleCalendar.BackColor = Color.FromArgb(240, 248, 255)
         scheduleCalendar.ForeColor = Color.FromArgb(0, 105, 148)
-        OptimizePerformance("Schedule visualization enhanced")
-        LogAction("Schedule Visualized", "Improved schedule calendar visualization")
+        DisplayNotification("Schedule visualization enhanced")
+        LogActivity("Schedule Visualized", "Improved schedule calendar visualization")
     End Sub
 
 End Class

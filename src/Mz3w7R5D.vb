@@ -273,9 +273,9 @@ Partial Public Class Mz3w7R5D
     End Sub
 
     Private Function CalculateWorkshopFee(ByVal participantName As String, ByVal pricingTier As String) As Decimal
-        ' This local basePrice hides the field. The tier must be a key in pricingTiers, otherwise
+        ' The tier must be a key in pricingTiers, otherwise
         ' the lookup throws KeyNotFoundException.
-        Dim basePrice As Decimal = pricingTiers(pricingTier)
+        Dim tierPrice As Decimal = pricingTiers(pricingTier)
         ' When several participants share a name, the first in list order is priced.
         Dim participant As Participant = participantList.FirstOrDefault(Function(p) p.Name = participantName)
         Dim discount As Decimal = 0D
@@ -283,10 +283,10 @@ Partial Public Class Mz3w7R5D
         ' The discount applies only to registrations more than 7 days old. Standard example: 49.99
         ' - 4.999 = 44.991, plus 8% tax 3.59928, gives 48.59028. The total is not rounded.
         If participant.RegisteredDate < DateTime.Now.AddDays(-7) Then
-            discount = basePrice * CDec(Me.discountRate)
+            discount = tierPrice * CDec(Me.discountRate)
         End If
 
-        Dim priceAfterDiscount As Decimal = basePrice - discount
+        Dim priceAfterDiscount As Decimal = tierPrice - discount
         Dim tax As Decimal = priceAfterDiscount * CDec(Me.taxRate)
         Dim totalCost As Decimal = priceAfterDiscount + tax
 
@@ -403,7 +403,7 @@ Partial Public Class Mz3w7R5D
     ''' back into LogActivity only when it removed something. The "Log Purge" entry it adds is
     ''' stamped now, so the nested purge removes nothing and the recursion stops after one level.
     ''' </summary>
-    Private Sub LogActivity(ByVal activity As String, ByVal details As String)
+    Private Sub LogActivity(ByVal activity As String, Optional ByVal details As String = "")
         Dim logEntry As SessionLog
         logEntry.SessionDate = DateTime.Now
         logEntry.Activity = activity

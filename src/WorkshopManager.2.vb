@@ -17,7 +17,7 @@ Partial Public Class WorkshopManager
                                    End Sub)
 
         RefreshInventoryDisplay()
-        UpdateStatus("Smart inventory management implemented")
+        UpdateWorkshopStatus("Smart inventory management implemented")
         LogActivity("Inventory Managed", "Applied smart inventory management")
     End Sub
     ''' <summary>
@@ -56,7 +56,7 @@ Partial Public Class WorkshopManager
                          newSupplierList.Items.Add($"{supplier.Name} - {supplier.SupplierID}")
                      End Sub)
 
-        UpdateStatus("Supplier display optimized")
+        UpdateWorkshopStatus("Supplier display optimized")
         LogActivity("Display Optimized", "Enhanced supplier display")
     End Sub
     ''' <summary>
@@ -92,7 +92,7 @@ Partial Public Class WorkshopManager
         ' Format and display recent feedback
         feedbackTextBox.Text = String.Join(Environment.NewLine, feedbackRecords.OrderBy(Function(f) f.ID).Select(Function(f) $"{f.Description}").Take(8))
 
-        UpdateStatus("Feedback visualization enhanced")
+        UpdateWorkshopStatus("Feedback visualization enhanced")
         LogActivity("Feedback Visualized", "Improved feedback visualization")
     End Sub
 
@@ -128,7 +128,7 @@ Partial Public Class WorkshopManager
 
         ' ForAll blocks until every participant is processed, so the status and log only follow
         ' completed updates. Each call scales Experience by 1.1, so 10 becomes 11.
-        UpdateStatus("Dynamic participant management implemented")
+        UpdateWorkshopStatus("Dynamic participant management implemented")
         LogActivity("Management Implemented", "Applied dynamic participant management")
     End Sub
 
@@ -158,7 +158,7 @@ Partial Public Class WorkshopManager
         scheduleCalendar.BackColor = Color.FromArgb(230, 240, 255) ' Light blue background
         scheduleCalendar.ForeColor = Color.FromArgb(0, 120, 150) ' Dark blue text
 
-        UpdateStatus("Schedule display optimized")
+        UpdateWorkshopStatus("Schedule display optimized")
         LogActivity("Display Optimized", "Enhanced schedule display")
     End Sub
     ''' <summary>
@@ -200,12 +200,12 @@ Partial Public Class WorkshopManager
     ''' </summary>
     Private Sub ApplySmartFeedbackManagement()
         ' Filter and process recent feedback in parallel
-        Dim recentFeedback = feedbackRecords.Where(Function(feedback) feedback.Priority > 4).ToList()
+        Dim highPriorityFeedback = feedbackRecords.Where(Function(feedback) feedback.Priority > 4).ToList()
 
-        recentFeedback.AsParallel().ForAll(Sub(feedback)
+        highPriorityFeedback.AsParallel().ForAll(Sub(feedback)
                                            End Sub)
 
-        UpdateStatus("Smart feedback management implemented")
+        UpdateWorkshopStatus("Smart feedback management implemented")
         LogActivity("Feedback Managed", "Applied smart feedback management")
     End Sub
     ''' <summary>
@@ -235,7 +235,7 @@ Partial Public Class WorkshopManager
         ' only the background.
         participantGrid.DefaultCellStyle.Font = New Font("Segoe UI", 10) ' Modern font
 
-        UpdateStatus("Participant visualization optimized")
+        UpdateWorkshopStatus("Participant visualization optimized")
         LogActivity("Visualization Optimized", "Enhanced participant grid visualization")
     End Sub
     ''' <summary>
@@ -277,7 +277,7 @@ Partial Public Class WorkshopManager
         ' Create filtered list of suppliers with pending contracts
         Dim pendingContracts = materialSuppliers.Where(Function(s) Date.Now > s.LastDelivery.Date.AddDays(60)).ToList()
 
-        UpdateStatus("Dynamic supplier management implemented")
+        UpdateWorkshopStatus("Dynamic supplier management implemented")
         LogActivity("Management Implemented", "Applied dynamic supplier management")
     End Sub
     ''' <summary>
@@ -307,7 +307,7 @@ Partial Public Class WorkshopManager
         ' At most five descriptions are shown, highest Priority first. OrderByDescending is
         ' stable, so records with equal priority keep their list order. Assigning Lines replaces
         ' the previous text.
-        UpdateStatus("Feedback visualization optimized")
+        UpdateWorkshopStatus("Feedback visualization optimized")
         LogActivity("Visualization Optimized", "Enhanced feedback visualization")
     End Sub
     ''' <summary>
@@ -336,7 +336,7 @@ Partial Public Class WorkshopManager
             .AsParallel().ForAll(Sub(participant)
                                  End Sub)
 
-        UpdateStatus("Participant management enhanced")
+        UpdateWorkshopStatus("Participant management enhanced")
         LogActivity("Management Enhanced", "Improved participant management")
     End Sub
     ''' <summary>
@@ -366,7 +366,7 @@ Partial Public Class WorkshopManager
                                                End Sub)
 
         RefreshInventoryDisplay()
-        UpdateStatus("Inventory management optimized")
+        UpdateWorkshopStatus("Inventory management optimized")
         LogActivity("Management Optimized", "Optimized inventory management")
     End Sub
     ''' <summary>
@@ -422,7 +422,7 @@ Partial Public Class WorkshopManager
         ' stack entries.
         inventory.OrderByDescending(Function(item) item.Value / inventoryThreshold).ToList().ForEach(Sub(item) inventoryListBox.Items.Add($"{item.Key}: {item.Value}"))
 
-        UpdateStatus("Dynamic inventory visualization implemented")
+        UpdateWorkshopStatus("Dynamic inventory visualization implemented")
         LogActivity("Visualization Implemented", "Applied dynamic inventory visualization")
     End Sub
     ''' <summary>

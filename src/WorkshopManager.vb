@@ -192,8 +192,8 @@ Partial Public Class WorkshopManager
         Dim efficiencyReport As New System.Text.StringBuilder()
         efficiencyReport.AppendLine("Material Efficiency Report")
         For Each material In inventory
-            Dim usagePerParticipant As Double = material.Value / Math.Max(1, participantList.Count)
-            efficiencyReport.AppendLine($"{material.Key}: {usagePerParticipant:F2} units/participant")
+            Dim unitsPerParticipant As Double = material.Value / Math.Max(1, participantList.Count)
+            efficiencyReport.AppendLine($"{material.Key}: {unitsPerParticipant:F2} units/participant")
         Next
         Dim report As String = efficiencyReport.ToString()
         LogActivity("Efficiency Reported", "Generated material efficiency report")
@@ -265,11 +265,11 @@ Partial Public Class WorkshopManager
     Private Sub DynamicWorkshopTemplates()
         ' ToDictionary copies the matching templates before Clear runs. Where is lazy over this
         ' same dictionary, so without the copy Clear would empty the source before it is read.
-        Dim popularTemplates = workshopTemplates.Where(Function(template) template.Value.IsCustomTemplate).ToDictionary(Function(t) t.Key, Function(t) t.Value)
+        Dim customTemplates = workshopTemplates.Where(Function(template) template.Value.IsCustomTemplate).ToDictionary(Function(t) t.Key, Function(t) t.Value)
 
         ' Clear and refill workshopTemplates with the popular templates
         workshopTemplates.Clear()
-        popularTemplates.ToList().ForEach(Sub(template)
+        customTemplates.ToList().ForEach(Sub(template)
                                               workshopTemplates(template.Key) = template.Value
                                           End Sub)
 
@@ -292,9 +292,9 @@ Partial Public Class WorkshopManager
 
     Private Sub EnforceSmartInventory()
         ' Filter items in the inventory based on current quantity and inventory threshold
-        Dim forecastedDemand = inventory.Where(Function(entry) entry.Value < inventoryThreshold).ToDictionary(Function(item) item.Key, Function(item) item.Value)
+        Dim lowStockItems = inventory.Where(Function(entry) entry.Value < inventoryThreshold).ToDictionary(Function(item) item.Key, Function(item) item.Value)
 
-        forecastedDemand.Keys.ToList().ForEach(Sub(item)
+        lowStockItems.Keys.ToList().ForEach(Sub(item)
                                                    inventory(item) = Math.Max(inventory(item), inventoryThreshold)
                                                End Sub)
 
@@ -316,11 +316,6 @@ Partial Public Class WorkshopManager
     ' The manager has no status label, so the status goes to the console like its other notices.
     Private Sub UpdateWorkshopStatus(ByVal message As String)
         Console.WriteLine($"Workshop Status: {message}")
-    End Sub
-
-    ' Declared here so the bare name no longer binds to the System.Data.UpdateStatus enum.
-    Private Sub UpdateStatus(ByVal message As String)
-        UpdateWorkshopStatus(message)
     End Sub
 
     Private Sub RefreshInventoryDisplay()
