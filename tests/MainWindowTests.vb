@@ -1,12 +1,12 @@
 Public Class MainWindowTests
-    Private ReadOnly app As New Mz3w7R5D
+    Private ReadOnly app As New MainWindow
 
     Private Function Field(ByVal name As String) As Object
-        Return GetType(Mz3w7R5D).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(app)
+        Return GetType(MainWindow).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(app)
     End Function
 
     Private Function CallPrivate(ByVal name As String, ParamArray args() As Object) As Object
-        Return GetType(Mz3w7R5D).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(app, args)
+        Return GetType(MainWindow).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(app, args)
     End Function
 
     Private Function Shown() As Form
@@ -129,8 +129,8 @@ Public Class MainWindowTests
 
     <Fact>
     Public Sub UpdateUserSuppliersHoldsTheSupplierItIsHanded()
-        app.UpdateUserSuppliers(New Mz3w7R5D.Supplier With {.SupplierID = "S1", .Name = "Moss & More", .MaterialsProvided = New List(Of String) From {"Moss"}})
-        Dim held As List(Of Mz3w7R5D.Supplier) = Field("UserSuppliers")
+        app.UpdateUserSuppliers(New MainWindow.Supplier With {.SupplierID = "S1", .Name = "Moss & More", .MaterialsProvided = New List(Of String) From {"Moss"}})
+        Dim held As List(Of MainWindow.Supplier) = Field("UserSuppliers")
         Assert.Equal("Moss & More", held.Single().Name)
     End Sub
 End Class

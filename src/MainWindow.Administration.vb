@@ -1,6 +1,6 @@
 Imports System.Text
 
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     ' Generates a report on material orders for low inventory items
     Private Function GenerateMaterialOrderReport() As String

@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private Function GenerateDiversityReport() As String
         ' Generate workshop diversity report

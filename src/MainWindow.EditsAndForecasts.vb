@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
     ' Change a participant's name using their identifier
     Private Sub ModifyParticipantName(identifier As String, newName As String)
         Dim pos = participantList.FindIndex(Function(p) p.ID = identifier)

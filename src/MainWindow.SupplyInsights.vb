@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private Sub GenerateSupplyForecastInsights()
         ' Each participant adds 0.04 to their theme, so five participants sharing a theme give

@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
     Friend Structure WorkshopTemplate
         Public TemplateName As String
         ''' <summary>

@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private Function ForecastDailyDemand(day As Integer) As Object
         ' Example: 10 participants, day 2, factor 3 gives 10 × 1.3 = 13.

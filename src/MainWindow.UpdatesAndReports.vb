@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
     Private Sub AddTemplate(templateName As String, materials As List(Of String), complexity As Integer, instructions As String)
         ' Complexity is clamped to 1..templateComplexityLimit, but the time estimate uses the
         ' argument as passed: 60 minutes plus 15 per unit, so 3 gives 105 and a limit of 5 with an

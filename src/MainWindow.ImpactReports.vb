@@ -1,6 +1,6 @@
 Imports System.Text
 
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private Function GenerateEcoImpactAnalysis() As String
         Dim report As New StringBuilder

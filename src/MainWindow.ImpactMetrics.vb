@@ -1,6 +1,6 @@
 Imports System.Math
 
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private Sub OptimizeFeedbackSustainability()
         Dim tasks = From feedback In feedbackRecords

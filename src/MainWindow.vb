@@ -1,7 +1,7 @@
 Imports System.Text
 Imports System.Net.Mail
 
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private workshopID As String
     Private workshopTheme As String = "Default Floral Theme"

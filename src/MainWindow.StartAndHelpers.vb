@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
     Private supplyInsights As New List(Of String)
     Private usagePatternLines As New List(Of String)
     Private materialShareLines As New List(Of String)
@@ -17,7 +17,7 @@ Partial Public Class Mz3w7R5D
 
     <STAThread>
     Public Shared Sub Main()
-        Application.Run(New Mz3w7R5D().mainForm)
+        Application.Run(New MainWindow().mainForm)
     End Sub
 
     ' Puts the data back as the start leaves it; ResetWorkshop reloads the default templates.

@@ -1,6 +1,6 @@
 Imports System.Text
 
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     Private Sub RecommendTemplatesByPreference()
         Dim guestCounts = participantList.GroupBy(Function(p) p.ThemePreference).ToDictionary(Function(g) g.Key, Function(g) g.Count())

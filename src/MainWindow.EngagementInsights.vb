@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
     ' Compute the weighted workshop engagement index
     Private Function CalculateEngagementIndex() As Double

@@ -1,4 +1,4 @@
-Partial Public Class Mz3w7R5D
+Partial Public Class MainWindow
 
 	' Generate material diversity report
 	Private Function GenerateMaterialDiversityReport() As String
