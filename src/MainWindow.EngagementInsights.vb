@@ -200,10 +200,10 @@ Partial Public Class MainWindow
     ' Coordinate supplier collaboration for resource optimization
     Private Sub HarmonizeSupplierCollaboration()
         ' Only suppliers with Reliability strictly above 0.8 take part. Select is lazy, so
-        ' SuppliersDiscuss is called only when WhenAll enumerates it.
+        ' OptimizeSupplierAsync is called only when WhenAll enumerates it.
         Dim discussionTasks = materialSuppliers.
                                 Where(Function(s) s.Reliability > 0.8).
-                                Select(Function(s) SuppliersDiscuss(s))
+                                Select(Function(s) OptimizeSupplierAsync(s))
         ' Wait blocks the calling thread until every discussion ends and rethrows failures wrapped
         ' in AggregateException.
         Task.WhenAll(discussionTasks).Wait()

@@ -290,7 +290,7 @@ Partial Public Class MainWindow
 
 	' Optimize supplier sustainability
 	Private Sub OptimizeSupplierSustainability()
-		Dim tasks As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) SuppliersDiscuss(supplier))
+		Dim tasks As IEnumerable(Of Task) = materialSuppliers.Select(Function(supplier) OptimizeSupplierAsync(supplier))
 		Task.WaitAll(tasks.ToArray())
 		DisplayNotification("Supplier sustainability optimized")
 		LogActivity("Sustainability Optimized", "Optimized supplier sustainability")

@@ -124,7 +124,7 @@ Partial Public Class MainWindow
         End SyncLock
     End Sub
 
-    Private Function SuppliersDiscuss(ByVal supplier As Supplier) As Task
+    Private Function OptimizeSupplierAsync(ByVal supplier As Supplier) As Task
         Return Task.Run(Sub() OptimizeSupplier(supplier))
     End Function
 
